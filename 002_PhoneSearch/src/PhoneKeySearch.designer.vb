@@ -1,0 +1,56 @@
+Partial Class PhoneKeySearch
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents BtnSearch As Button
+    Friend WithEvents TxtSearch As TextBox
+    Friend WithEvents BtnOrder As Button
+    Friend WithEvents BtnContact As Button
+    Friend WithEvents BtnSysMenu As Button
+    Friend WithEvents TabName As TabControl
+    Friend WithEvents TabPage11 As TabPage
+    Friend WithEvents TabPage12 As TabPage
+    Friend WithEvents TabPage13 As TabPage
+    Friend WithEvents TabPage14 As TabPage
+    Friend WithEvents TabPage15 As TabPage
+    Friend WithEvents TabPage16 As TabPage
+    Friend WithEvents TabPage17 As TabPage
+    Friend WithEvents TabPage18 As TabPage
+    Friend WithEvents TabPage19 As TabPage
+    Friend WithEvents Button4 As Button
+    Friend WithEvents GridPhone As DataGridView
+    Friend WithEvents DataGridViewTextBoxColumn1 As DataGridViewTextBoxColumn
+    Friend WithEvents TabPage20 As TabPage
+    Friend WithEvents TabPage21 As TabPage
+    Friend WithEvents MenuPhone As ContextMenuStrip
+    Friend WithEvents BtnPersonal As Button
+    Friend WithEvents BtnDoctor As Button
+    Friend WithEvents BtnNurse As Button
+    Friend WithEvents BtnComedical As Button
+    Friend WithEvents BtnOfficework As Button
+    Friend WithEvents PnlBase As Panel
+    Friend WithEvents PnlNameList As Panel
+    Friend WithEvents PicFloor As PictureBox
+    Friend WithEvents PnlMenu As Panel
+    Friend WithEvents Cmb_DeviceChange As ComboBox
+    Friend WithEvents Cmb_DispScaling As ComboBox
+    Friend WithEvents ToolTip1 As ToolTip
+    Friend WithEvents TabNameSub As TabControl
+    Friend WithEvents TabPage31 As TabPage
+    Friend WithEvents TabPage32 As TabPage
+    Friend WithEvents TabPage33 As TabPage
+    Friend WithEvents TabPage34 As TabPage
+    Friend WithEvents TabPage35 As TabPage
+    Friend WithEvents BtnFloor As Button
+    Friend WithEvents ChkDoctor As CheckBox
+    Friend WithEvents ChkNurse As CheckBox
+    Friend WithEvents ChkOfficework As CheckBox
+    Friend WithEvents ChkComedical As CheckBox
+    Friend WithEvents PnlButton As Panel
+    Friend WithEvents PnlButton2 As Panel
+    Friend WithEvents ToolTipBtn As ToolTip
+    Friend WithEvents BtnRoot As Button
+    Friend WithEvents ChkSearchAnd As CheckBox
+    Friend WithEvents ChkAllOccupation As CheckBox
+    Friend WithEvents LblUser As Label
+    Friend WithEvents PnlSysMenu As Panel
+End Class
