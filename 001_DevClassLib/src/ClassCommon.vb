@@ -261,8 +261,8 @@ Public Class ClassCommon
     ''' Restores a form's saved bounds, scale and image folder from its per-machine file. Saved
     ''' bounds are used only if the saved corner is on a connected screen.
     ''' </summary>
-    Public Sub All_load(ByRef FormId As System.Windows.Forms.Form, ByRef TxtDir As TextBox, ByRef Parameita As String,
-                        ByRef Gl_scale As String, ByRef Gl_FrmResize As String, ByVal w_利用者CD As String,
+    Public Sub All_load(ByRef FormId As System.Windows.Forms.Form, Optional ByRef TxtDir As TextBox = Nothing, Optional ByRef Parameita As String = "",
+                        Optional ByRef Gl_scale As String = "", Optional ByRef Gl_FrmResize As String = "", Optional ByVal w_利用者CD As String = "",
                         Optional ByRef PanelHeight As Integer = 0, Optional ByRef PanelWidth As Integer = 0,
                         Optional ByRef BaseHeight As Integer = 0, Optional ByRef BaseWidth As Integer = 0,
                         Optional ByRef RemarksHeight As Integer = 0, Optional ByRef RemarksWidth As Integer = 0,
@@ -411,7 +411,7 @@ Public Class ClassCommon
         End If
     End Sub
     ''画面クローズ処理
-    Public Sub All_UNload(ByRef FormId As System.Windows.Forms.Form, ByRef Parameita As String, ByVal w_利用者CD As String, Optional ByVal ImgFolder As String = "", Optional ByVal PanelHeight As Integer = 0, Optional ByVal PanelWidth As Integer = 0, Optional ByVal BaseHeight As Integer = 0, Optional ByVal BaseWidth As Integer = 0, Optional ByVal RemarksHeight As Integer = 0, Optional ByVal RemarksWidth As Integer = 0, Optional ByVal otherData As String = "") '// Last Parameter Added 2022/02/02
+    Public Sub All_UNload(ByRef FormId As System.Windows.Forms.Form, ByRef Parameita As String, Optional ByVal w_利用者CD As String = "", Optional ByVal ImgFolder As String = "", Optional ByVal PanelHeight As Integer = 0, Optional ByVal PanelWidth As Integer = 0, Optional ByVal BaseHeight As Integer = 0, Optional ByVal BaseWidth As Integer = 0, Optional ByVal RemarksHeight As Integer = 0, Optional ByVal RemarksWidth As Integer = 0, Optional ByVal otherData As String = "") '// Last Parameter Added 2022/02/02
 
         Dim w_frmName As String
         Dim w_Path As String

@@ -147,7 +147,7 @@ Public Class ClassConfig
     ''' <param name="i">レコード位置</param>
     ''' <returns>構造体データ</returns>
     ''' <remarks></remarks>
-    Public Function Get_Back_Config(ByVal i As Short) As TYPE_Config
+    Public Function Get_Back_Config(Optional ByVal i As Short = 0) As TYPE_Config
         ' i runs from 0 to Config_Cnt. After a read that found nothing, Back_Config is erased.
         Return Back_Config(i)
     End Function

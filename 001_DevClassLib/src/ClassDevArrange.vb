@@ -1626,3 +1626,8 @@ err_rtn:
     End Function
 
 End Class
+
+''' <summary>DeviceSelect の読込モード</summary>
+Public Enum Enum_Get_Order As Short
+    GetTargetRowCount = 13  '配置コード指定による取り込みデータ
+End Enum

@@ -28,6 +28,10 @@ Public Class ClassName
     Private cnn As ADODB.Connection
     Private HiKg As String
     Private HiKan As String
+    ''' <summary>NameSelect の検索条件モード</summary>
+    Public Enum ComboType As Short
+        IndexNo_C14 = 18    '名称コード前方一致＆名称区分で抽出
+    End Enum
 
     Public Data_Name As TYPE_Name
     Public Back_Name() As TYPE_Name

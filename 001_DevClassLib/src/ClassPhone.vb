@@ -57,6 +57,8 @@ Public Class ClassPhone
         'オリジナルフィールド（テーブルには含まれない）
         Dim MultiFlg As String      '選択チェックフラグ ("0":チェック無し / "1":チェックあり)
         Dim OriginalIndex As String 'Type_History配列上のインデックス情報（直接テーブルとリンクしていないので使用に注意！）
+        Dim MultiIndex As Integer   '展開時の電話種別インデックス
+        Dim MultiCnt As Integer     '展開時の電話種別カウント
         Dim UpdateFlg As String     '更新フラグ ("1":変更 / それ以外:不変)
         Public OptData As String    'オプションデータ(ClassPhoneでは未使用)
     End Structure

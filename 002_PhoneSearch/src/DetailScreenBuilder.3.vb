@@ -5,6 +5,7 @@ Partial Public Class DetailScreenBuilder
     Inherits System.Windows.Forms.Form
 
     'ARRANGEデータ 工程デバイスで内容が違うので取り出してDevClassConfig.CtrlArrange_Configに共用で入れておく
+    Private CtrlArrange_Config() As ClassConfig.TYPE_Config
     'INIその他の内容
     'フォーム高さ
     'フォーム幅
@@ -13,6 +14,7 @@ Partial Public Class DetailScreenBuilder
     'タブページpage
     'ArrangeData数
     '親の画面名
+    Private DevArrangeDetail_Config As ClassConfig.TYPE_Config
 
 
     Private Sub DetailScreenBuilder_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -83,7 +85,7 @@ Partial Public Class DetailScreenBuilder
         Dim Config_Pexec_Select As New ClassConfig
         Config_Pexec_Select.KeyD_Config.M90_configname = R_ProcName
         'データ読込
-        If Config_Pexec_Select.ConfigSelect(, Config_Pexec_Select.KeyD_Config, w_diviceChange) = "NG" Then
+        If Config_Pexec_Select.ConfigSelect(15, Config_Pexec_Select.KeyD_Config, w_diviceChange) = "NG" Then
             ' On "NG", the config is cleared so that every check below falls back to its default.
             Call Config_Pexec_Select.ConfigClear(DevArrangeDetail_Config)
             Select_Config_Detail = False
@@ -180,7 +182,7 @@ Partial Public Class DetailScreenBuilder
         For i = 1 To 5
             Config_Pexec_Select.KeyD_Config.M90_configname = R_ProcName & i
             'データ読込
-            If Config_Pexec_Select.ConfigSelect(, Config_Pexec_Select.KeyD_Config) <> "NG" Then
+            If Config_Pexec_Select.ConfigSelect(14, Config_Pexec_Select.KeyD_Config) <> "NG" Then
                 For ix = 0 To Config_Pexec_Select.GetConfig_Cnt
                     ReDim Preserve CtrlArrange_Config(CtrlArrange_ConfigCnt)
                     CtrlArrange_Config(CtrlArrange_ConfigCnt) = Config_Pexec_Select.Get_Back_Config(ix)

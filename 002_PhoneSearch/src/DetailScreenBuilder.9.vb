@@ -1,6 +1,40 @@
 Partial Public Class DetailScreenBuilder
     Inherits Form
 
+    'プロパティグリッドの列（GridProperty）
+    Private Enum PropColumn
+        value = 1       '値
+    End Enum
+    'プロパティグリッドの行（GridProperty、DetailScreenBuilder_ES の表示順）
+    Private Enum PropRow
+        Number = 1
+        FieldName = 2
+        Remarks = 3
+        Line = 4
+        DelFlg = 5
+        CtrlName = 7
+        CtrlText = 8
+        Left = 9
+        Top = 10
+        Width = 11
+        Height = 12
+        MaxLength = 13
+        TextFormat = 14
+        ForeColor = 15
+        BackColor = 16
+        FontName = 17
+        FontSize = 18
+        FontOther = 19
+        Enabled = 20
+        Other1 = 21
+        Other2 = 22
+        Other3 = 23
+        Other4 = 24
+        RelationName = 25
+        RelationData = 26
+        TabIndex = 27
+    End Enum
+
     ''' <summary>
     ''' One entry per control placed on a detail screen, plus entries whose Number is 0 that stand
     ''' for the tab page itself. Clear resets an entry for reuse, with Enabled defaulting to True.

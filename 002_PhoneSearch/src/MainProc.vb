@@ -62,15 +62,23 @@ Public Module MainProc
     'ヘルプリーダー
     Public cDevHelp As New DevHelp("K08")
     Sub Main()
-        Dim cKDConfig As New DevClassLib.ClassConfig
-        cKDConfig.KeyD_Config.M90_configname = ""
-        ' Only the exact result "NG" counts as missing settings; any other result passes without a
-        ' message.
-        If cKDConfig.ConfigChek(cKDConfig.KeyD_Config) = "NG" Then
-            MsgBox("設定データがありません。", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "設定データエラー")
-            ' Resets the pointer after the message so a wait cursor set elsewhere is not left
-            ' showing.
-            System.Windows.Forms.Cursor.Current = Cursors.Default
+        Application.EnableVisualStyles()
+        '設定ファイル（DEFAULT_P.ini、無ければ DEFAULT.ini）を先に読み込む。DB接続はこの内容を使う
+        '（どちらも無い場合の確認・終了は電話帳一覧の起動処理が行う）
+        Dim ClsCmn As New DevClassLib.ClassCommon
+        If ClsCmn.Get_Defalut_Read("..\..\..\..\DEFAULT_P.ini") = "OK" OrElse ClsCmn.Get_Defalut_Read() = "OK" Then
+            Dim cKDConfig As New DevClassLib.ClassConfig
+            cKDConfig.KeyD_Config.M90_configname = ""
+            ' Only the exact result "NG" counts as missing settings; any other result passes without a
+            ' message.
+            If cKDConfig.ConfigChek(cKDConfig.KeyD_Config) = "NG" Then
+                MsgBox("設定データがありません。", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "設定データエラー")
+                ' Resets the pointer after the message so a wait cursor set elsewhere is not left
+                ' showing.
+                System.Windows.Forms.Cursor.Current = Cursors.Default
+            End If
         End If
+        '電話帳一覧（メイン画面）でメッセージループを開始する。起動画面の表示、/u の読取りは電話帳一覧が行う
+        Application.Run(New PhoneKeySearch)
     End Sub
 End Module

@@ -1019,7 +1019,7 @@ Public Class PhoneChangeDisp
         TextRenderer.DrawText(
             e.Graphics,
             (e.RowIndex + 1).ToString(),
-            e.InheritedRowStyle.Font,
+            If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font),
             rect,
             Color.Black,
             sFormat)

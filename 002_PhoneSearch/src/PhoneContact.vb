@@ -21,6 +21,9 @@ Public Class PhoneContact
     Private tabIndexInfo() As TabIndexInfo_type     ' フォーカス制御情報 Index,Page,TabIndex
     Private tabIndexInfo_Cnt As Integer
     Private wConfig_Cnt As Short = 0            ' 設定マスタ件数
+    Private wConfig() As DevClassLib.ClassConfig.TYPE_Config       ' 設定マスタ
+    Private PhoneContact_Config As DevClassLib.ClassConfig.TYPE_Config
+    Private Data_PhJournal As DevClassLib.ClassPhJournal.Type_PhJournal
     Dim Form_Height As Integer
     Dim Form_Width As Integer
     Dim Sagyou_heigth As Integer = Screen.PrimaryScreen.WorkingArea.Height     ' マルチディスプレイ考慮

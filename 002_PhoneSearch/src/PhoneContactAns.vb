@@ -32,6 +32,7 @@ Public Class PhoneContactAns
 
 
     Private wConfig_Cnt As Short = 0
+    Private PhoneContactAns_Config As DevClassLib.ClassConfig.TYPE_Config
 
     '問合せレコードデータ
     Private PhJournalRec_Cnt As Integer = 0

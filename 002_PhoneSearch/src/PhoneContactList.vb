@@ -41,6 +41,8 @@ Public Class PhoneContactList
     ''' </summary>
     Private h() As PhoneContactList_Type        '配列内容
     Private PhoneContact_Cnt As Integer         'phoneconfig レコード数
+    Private PhoneContactMain As DevClassLib.ClassConfig.TYPE_Config        '画面設定(PhoneContactListMain)
+    Private PhoneContactConfig() As DevClassLib.ClassConfig.TYPE_Config    '列設定(PhoneContactList)
 
     Private Color_Back1 As Color                'GridView背景色１
     Private Color_Back2 As Color                'GridView背景色２
@@ -49,9 +51,12 @@ Public Class PhoneContactList
     Private Form_MinHeight As Integer           '画面最小高さ
     Private Form_MinWidth As Integer            '画面最小幅
 
+    Private PhJournalRec() As DevClassLib.ClassPhJournal.Type_PhJournal
     Private PhJournalRec_Cnt As Integer         'PhJournal 読込レコード数
 
+    Private AutoSendRec() As DevClassLib.ClassPhJournal.Type_PhJournal
     Private AutoSendRec_Cnt As Integer          'PhJournal 未送信レコード数
+    Private AutoSendConfig As DevClassLib.ClassConfig.TYPE_Config           '自動送信設定(PhoneContact)
 
     Private copyRowIndex As Integer         'コピー行番号
     Private copyColIndex As Integer         '       列番号
@@ -919,7 +924,7 @@ Public Class PhoneContactList
                                            e.RowBounds.Location.Y,
                                            GridView1.RowHeadersWidth - 4,
                                            e.RowBounds.Height)
-        System.Windows.Forms.TextRenderer.DrawText(e.Graphics, (e.RowIndex + 1).ToString(), e.InheritedRowStyle.Font, R, e.InheritedRowStyle.ForeColor, SF)
+        System.Windows.Forms.TextRenderer.DrawText(e.Graphics, (e.RowIndex + 1).ToString(), If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font), R, e.InheritedRowStyle.ForeColor, SF)
 
     End Sub
 

@@ -91,10 +91,15 @@ Public Class PhoneDetail
 
     '''''カスタマイズされたテキストボックス設定
     Private wConfig_Cnt As Short = 0
+    Private wConfig() As DevClassLib.ClassConfig.TYPE_Config
+    Private PhoneDetail_Config As DevClassLib.ClassConfig.TYPE_Config
+    Private PhoneName() As DevClassLib.ClassConfig.TYPE_Config
 
 
     ''''カスタマイズされたレコードキー
+    Private PhoneRec() As DevClassLib.ClassPhone.Type_Phone
     Private PhoneRec_Cnt As Integer = 0
+    Private Data_PhoneRec As DevClassLib.ClassPhone.Type_Phone
     Const MAX_PhoneRec_yobi As Integer = 49
 
     'カスタマイズされたフォームの基本サイズ

@@ -14,6 +14,12 @@ Partial Public Class PhoneDisp
         Number  '内線
         All
     End Enum
+    '----列の配置（DataGridViewContentAlignment の値）
+    Enum enl As Integer
+        MIDDLE_LEFT = 16
+        MIDDLE_CENTER = 32
+        MIDDLE_RIGHT = 64
+    End Enum
 
     'フィルター一覧
     Private Sub Filter_Create(targetcol As Integer, xGridView As Integer, yGridView As Integer)

@@ -400,8 +400,13 @@ Partial Class PhoneDisp
     Private PhoneName() As PhoneName_Type
     Private PhoneName_Cnt As Integer
     Private PhoneCols As Integer
+    Private PhoneRec() As DevClassLib.ClassPhone.Type_Phone
     Private PhoneRec_Cnt As Integer
+    Private PhoneRecMulti() As DevClassLib.ClassPhone.Type_Phone
     Private PhoneRecMulti_Cnt As Integer
+    Private PhoneKeySearchConfig As DevClassLib.ClassConfig.TYPE_Config
+    Private PhoneDispConfig As DevClassLib.ClassConfig.TYPE_Config
+    Private PhoneNameConfig() As DevClassLib.ClassConfig.TYPE_Config
     Private PersonalTabName() As String
     Private PersonalTabName_Cnt As Integer
     Private SpecialTabName() As String

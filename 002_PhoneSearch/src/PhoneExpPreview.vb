@@ -40,7 +40,10 @@ Public Class PhoneExpPreview
     ''' </summary>
     Private OrderByString(9) As String
 
+    Private PhoneName() As DevClassLib.ClassConfig.TYPE_Config
     Private PhoneName_Cnt As Integer                         'PhoneNameのレコードカウンタ
+    Private PhoneKeySearchConfig As DevClassLib.ClassConfig.TYPE_Config
+    Private PhoneExpPreview_Config As DevClassLib.ClassConfig.TYPE_Config
 
     Private AdminPassword As String = ""           '管理者パスワード
     Private Authenticated As Boolean = False       '管理者パスワード認証済み
@@ -52,7 +55,9 @@ Public Class PhoneExpPreview
         All
     End Enum
 
+    Private PhoneRec() As DevClassLib.ClassPhone.Type_Phone
     Private PhoneRec_Cnt As Integer                     'Phoneテーブルでヒットしたレコードカウンタ
+    Private PhoneRecMulti() As DevClassLib.ClassPhone.Type_Phone
     Private PhoneRecMulti_Cnt As Integer                     'PhoneテーブルでヒットしたレコードカウンタMulti
     Private Structure PersonalList_Type
         Dim AllText As String
@@ -846,7 +851,7 @@ Public Class PhoneExpPreview
         'DataGridView.RowHeadersDefaultCellStyleを使うともうちょっと細かい設定ができる
         TextRenderer.DrawText(e.Graphics,
             (e.RowIndex + 1).ToString(),
-            e.InheritedRowStyle.Font,
+            If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font),
             rect,
             e.InheritedRowStyle.ForeColor,
             flgs)

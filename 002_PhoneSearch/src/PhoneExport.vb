@@ -38,6 +38,7 @@ Public Class PhoneExport
 
     Private GridView() As DataGridView
     Private GridCnt As Integer
+    Private PhoneName() As DevClassLib.ClassConfig.TYPE_Config
     Private PhoneName_Cnt As Integer
     ''' <summary>
     ''' Field that holds each field's title; ExcelColField is chosen in Select_Config_PhoneName.
@@ -45,7 +46,11 @@ Public Class PhoneExport
     Private TitleField As String = "yobi1"
     Private ExcelColField As String = ""
     Private PhoneNameInfo() As PhoneNameInfo_Type
+    Private ExportList() As DevClassLib.ClassConfig.TYPE_Config
     Private ExportList_Cnt As Integer
+    Private PhoneExportConfig As DevClassLib.ClassConfig.TYPE_Config
+    Public ExportConfig As DevClassLib.ClassConfig.TYPE_Config     '列選択ダイアログ(Dialog1)の設定
+    Private PhoneKeySearchConfig As DevClassLib.ClassConfig.TYPE_Config
 
     Private AdminPassword As String = ""
     Private Authenticated As Boolean = False

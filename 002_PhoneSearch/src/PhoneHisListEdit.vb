@@ -28,7 +28,9 @@ Public Class PhoneHisListEdit
     Private Data_JournalRec As ClassMainJournal.Type_PhoneMainJournal
     Private TargetRecordKey As String ' 戻り用（他メニュー起動時）
 
+    Private PhoneName() As ClassConfig.TYPE_Config
     Private PhoneName_Cnt As Integer
+    Private PhoneHisListEditConfig As ClassConfig.TYPE_Config
     Private Structure PhoneNameInfo_Type
         Dim Number As Integer
         Dim FieldName As String
@@ -66,7 +68,9 @@ Public Class PhoneHisListEdit
     Private R_SearchFloorTbl() As String
     Private IsAndSearch As Boolean = False
 
+    Private Icon_config() As ClassConfig.TYPE_Config
     Private Icon_config_UBound As Integer
+    Private Icon_config2() As ClassConfig.TYPE_Config
     Private Icon_config2_UBound As Integer
 
     Private SagyouHeight As Integer = Screen.PrimaryScreen.WorkingArea.Height
@@ -511,7 +515,7 @@ Public Class PhoneHisListEdit
                                 e.RowBounds.Height)
         System.Windows.Forms.TextRenderer.DrawText(e.Graphics,
                                                    (e.RowIndex + 1).ToString(),
-                                                   e.InheritedRowStyle.Font,
+                                                   If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font),
                                                    rc,
                                                    e.InheritedRowStyle.ForeColor,
                                                    flags)

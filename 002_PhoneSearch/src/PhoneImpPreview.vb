@@ -298,7 +298,7 @@ Public Class PhoneImpPreview
 
         TextRenderer.DrawText(
             e.Graphics, (e.RowIndex + 1).ToString(),
-            e.InheritedRowStyle.Font,
+            If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font),
             rect,
             e.InheritedRowStyle.ForeColor,
             flags)

@@ -51,12 +51,25 @@ Public Class PhoneImport
     Private Col_Name As Integer = 4
     Private GridView As DataGridView()
     Private GridCnt As Integer
+    Private PhoneName() As DevClassLib.ClassConfig.TYPE_Config
     Private PhoneName_Cnt As Integer
     Private TitleField As String = "yobi1"
     Private ExcelColField As String = ""
     Private PhoneNameInfo As PhoneNameInfo_Type()
 
+    Private ImportList() As DevClassLib.ClassConfig.TYPE_Config
     Private ImportList_Cnt As Short
+    Private PhoneImportConfig As DevClassLib.ClassConfig.TYPE_Config
+    Public ImportConfig As DevClassLib.ClassConfig.TYPE_Config     '列選択ダイアログ(Dialog1)・プレビューの設定
+    Private PhoneKeySearchConfig() As DevClassLib.ClassConfig.TYPE_Config
+    Private Data_Config As DevClassLib.ClassConfig.TYPE_Config
+    Private Data_PhoneRec As DevClassLib.ClassPhone.Type_Phone
+    Private sPhoneRec As DevClassLib.ClassPhone.Type_Phone
+    'ConfigSelect の読込モード
+    Private Enum Procflg
+        Config = 14         '設定名で読込（番号順）
+        ConfigDevice = 15   '設定名＋デバイス切替で読込（値・番号順）
+    End Enum
     Private Excel_Name As String
     Private Start_Line As Integer
     Private Serial_Year As Integer

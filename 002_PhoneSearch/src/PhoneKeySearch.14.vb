@@ -567,7 +567,7 @@ Partial Public Class PhoneKeySearch '電話キーマスター検索
 
         Dim x As String = Ini_ChangeDispDate
         If Not IsDate(x) Then
-            x = Now.AddDays(Val(M90_yobi43) * -1).ToString("yyyy/MM/dd")
+            x = Now.AddDays(Val(PhoneKeySearchConfig.M90_yobi43) * -1).ToString("yyyy/MM/dd")
         End If
         clsChgDisp.KeyD_Phone.M20_AddDate = CDate(x).ToString("yyyy/MM/dd")
         If clsChgDisp.PhoneGetRowsCount(enmSearch.search_ChildKey_ChgDisp) > 0 Then

@@ -507,7 +507,7 @@ Partial Public Class PhoneKeySearch
 
         End If
 
-        CollectedGarbage()
+        GC.Collect()
 
         Me.ResumeLayout()
         cDev = Nothing
@@ -551,7 +551,7 @@ Partial Public Class PhoneKeySearch
             Next
 
             lstrSQL &= ",updatedate     = '" & Format(Now, "yyyy/MM/dd HH:mm:ss") & "'"
-            lstrSQL &= ",updateid       = '" & lError.LoginID & "'"
+            lstrSQL &= ",updateid       = '" & R_UserCode & "'"
             lstrSQL &= ",updateterminal = '" & Dns.GetHostName() & "'"
             ' Rows flagged as deleted are never updated.
             lstrSQL &= " Where delflg   = '0'"

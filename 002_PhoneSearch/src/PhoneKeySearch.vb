@@ -27,24 +27,35 @@ Partial Public Class PhoneKeySearch
     Dim HiKan As String
     Dim cnn As ADODB.Connection
     Dim lstrSQL As String
+    Public PhoneKeySearchConfig As DevClassLib.ClassConfig.TYPE_Config
+    Private PhoneNameConfig() As DevClassLib.ClassConfig.TYPE_Config
+    Private PhonePasswordConfig() As DevClassLib.ClassConfig.TYPE_Config
+    Private PhoneSortConfig As DevClassLib.ClassConfig.TYPE_Config
+    Private DepartInfoConfig As DevClassLib.ClassConfig.TYPE_Config
+    'ボタン画像ファイル名
+    Private IconFolder, SearchFile, PersonalFile, DoctorFile, NurseFile, ComedicalFile, JimuFile, FloorFile, IraiFormFile, OtoiawasereFile As String
+    Private AdminMenuFile, gojyuFile, ExcelOutFile, ExcelInFile, CSVtorikomiFile, ColumnHenkouFile, DenwaIraiTorikomiFile, ToiawaseItirannFile, SpecialFile, HenkouFile As String
 
 #End Region
 
     Private Const MAX_TabCount As Integer = 99
+    Private Const GetUserInfo_PPKS As Short = 13    'NameSelect 名称コード＆名称区分で抽出
+    ''' <summary>ClassMainJournal.PhoneGetRowsCount の読込条件</summary>
+    Private Enum enmSearch
+        search_ChildKey_ChgDisp = 101   '全行 + 指定日時以降
+    End Enum
 
     Private PhoneTabName As String
     ''' <summary>
     ''' PhoneName_Type is a Structure, so PhoneName(i) copied into a local is a separate value;
     ''' updates have to be written back through the array index.
     ''' </summary>
-    Private Structure PhoneName_Type
-        Dim baitai_Group As String
-        Dim GroupName As String
-    End Structure
     Private PhoneName() As PhoneName_Type
     Private PhoneName_Cnt As Integer
     Private PhoneCols As Integer
+    Private PhoneRec() As DevClassLib.ClassPhone.Type_Phone
     Private PhoneRec_Cnt As Integer
+    Private PhoneRecMulti() As DevClassLib.ClassPhone.Type_Phone
     Private PhoneRecMulti_Cnt As Integer
 
 
@@ -53,108 +64,11 @@ Partial Public Class PhoneKeySearch
     Private SpecialTabName() As String
     Private SpecialTabName_Cnt As Integer
 
-    Private Structure DepartPassInfo_Type
-        Dim tab_Index As Integer
-        Dim button_Index As Integer
-        Dim depart_Name As String
-        Dim pass_Name As String
-        Dim Button_Name As String
-        Dim Multi_pass As String
-        Dim policy As String
-    End Structure
     Private DepartPassInfo() As DepartPassInfo_Type
     Private DepartPassInfo_Cnt As Integer
     Private Color_Back1 As Color      '背景の残った色
     Private Color_Back2 As Color      '背景の消した色
 
-
-    ''' <summary>
-    ''' PersonalList_Type is a value type with many String fields. Assigning an element to a
-    ''' variable or looping with For Each copies the whole record, so changes to that copy never
-    ''' reach PersonalList or SpecialList; write through the index instead.
-    ''' </summary>
-    Private Structure PersonalList_Type
-        Dim shimei_Code As String
-        Dim shimei As String
-        Dim furi As String
-        Dim soshiki_Code As String
-        Dim soshiki As String
-        Dim soshiki_formal As String
-        Dim kinmusaki As String
-        Dim kinmusaki_formal As String
-        Dim HeadCode As String
-        Dim UpCode As String
-        Dim GrpCode As String
-        Dim ForeColor As String
-        Dim BackColor As String
-        Dim TabIndex As Integer
-        Dim AreaMin_X As Integer
-        Dim AreaMin_Y As Integer
-        Dim AreaMax_X As Integer
-        Dim AreaMax_Y As Integer
-        Dim phone_num1 As String
-        Dim phone_L1 As String
-        Dim phone_num1_short As String
-        Dim phone_num2 As String
-        Dim phone_L2 As String
-        Dim phone_num2_short As String
-        Dim phone_num3 As String
-        Dim phone_L3 As String
-        Dim phone_num3_short As String
-        Dim phone_num4 As String
-        Dim phone_L4 As String
-        Dim phone_num4_short As String
-        Dim phone_num5 As String
-        Dim phone_L5 As String
-        Dim phone_num5_short As String
-        Dim phone_num6 As String
-        Dim phone_L6 As String
-        Dim phone_num6_short As String
-        Dim phone_num7 As String
-        Dim phone_num8 As String
-        Dim phone_num9 As String
-        Dim phone_num10 As String
-        Dim IP1 As String
-        Dim IP2 As String
-        Dim IP3 As String
-        Dim IP4 As String
-        Dim idenol2 As String
-        Dim names As String
-        Dim name6_1 As String
-        Dim name6_2 As String
-        Dim name3_1 As String
-        Dim name3_2 As String
-
-        Dim shokui1 As String
-        Dim shokui2 As String
-
-        Dim kubun1 As String
-        Dim kubun2 As String
-
-        Dim base_group1 As String
-        Dim base_group2 As String
-
-        Dim dianogram_name As String
-        Dim data_flg As String
-
-        Dim keitai_yuryou As String
-        Dim keitai_name As String
-        Dim MailAdress As String
-        Dim Sisetu_yuryou As String
-        Dim Sisetu_name As String
-        Dim Sisetu_code2 As String
-        Dim Fonet_L1 As String
-        Dim Fonet_L2 As String
-        Dim Fonet_L3 As String
-        Dim Fonet_L4 As String
-        Dim Fonet_L5 As String
-        Dim Fonet_L6 As String
-        Dim Fonet_L7 As String
-        Dim Fonet_L8 As String
-        Dim Fonet_L9 As String
-        Dim Fonet_L10 As String
-        Dim Remarks As String
-    End Structure
 
     ''' <summary>
     ''' PersonalList and SpecialList share PersonalList_Type, so adding a field here adds it to both
@@ -221,25 +135,12 @@ Partial Public Class PhoneKeySearch
     ''' </summary>
     Private Icon_config_Cnt As Int16
     Private Icon_config_Cnt2 As Int16
-
-    Private Structure AdjustmentInfo_Type
-        Dim Align_Sw As String     '1.下揃え　2.右揃え 3.広げる 4.広げる+下揃え  5.広げる+右揃え
-        Dim Move_Sw As String     '1.下　2.右 3.広げる 4.広げる+下揃え  5.広げる+右揃え
-        Dim Size_Sw As String     '0.除外　1.高さのみ　2.幅のみ　3.高さと幅
-        Dim Block_Sw As String     '0.除外　1.高さのみ　2.幅のみ　3.高さと幅
-        Dim haba_Sw As String 'ｄ１
-        Dim DoubleSw As String 'ｄ２
-        Dim kugiri_Width As Integer
-        Dim kugiri_Height As Integer
-    End Structure
+    Private Icon_config() As DevClassLib.ClassConfig.TYPE_Config
+    Private Icon_config2() As DevClassLib.ClassConfig.TYPE_Config
 
     Private AdjustmentInfo As AdjustmentInfo_Type      'Excel調整情報
     Private IconMoveInfo As AdjustmentInfo_Type      'アイコン移動情報
     Private IconAlignInfo() As AdjustmentInfo_Type      'アイコン移動情報
-    Private Structure ShapeArrange_Type
-        Dim bAlign As Boolean
-    End Structure
-
     Private ShapeArrange() As ShapeArrange_Type
     '----------------------------
     '2020/10/13 Filter関連変数 Add
@@ -255,9 +156,6 @@ Partial Public Class PhoneKeySearch
     ''' </summary>
     Private Const TV_AllSelect As String = "（すべて選択）"
     Private Const TV_Space As String = "（空白）"
-    Private Structure FilterColumn_Type
-        Dim Value As String
-    End Structure
     Private FilterColumn() As FilterColumn_Type
 
     '******************************
@@ -290,4 +188,6 @@ Partial Public Class PhoneKeySearch
     ''' Like the other Int16 counters, RDevice_Cnt holds at most 32767.
     ''' </summary>
     Dim RDevice_Cnt As Int16
+    Dim RDevice() As DevClassLib.ClassDevArrange.Type_DevArrange
+    Dim Data_DevArrange As DevClassLib.ClassDevArrange.Type_DevArrange
 End Class

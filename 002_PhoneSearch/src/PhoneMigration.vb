@@ -48,7 +48,12 @@ Public Class PhoneMigration
     Private PhoneName() As PhoneName_Type
     Private PhoneName_Cnt As Integer
     Private PhoneCols As Integer
+    Private PhoneRec() As ClassPhone.Type_Phone
+    Private PhoneRecMerged() As ClassPhone.Type_Phone
     Private PhoneRec_Cnt As Integer
+    Private PhoneNameConfig() As ClassConfig.TYPE_Config
+    Private PhoneKeySearchConfig() As ClassConfig.TYPE_Config
+    Private PhoneMigrationConfig As ClassConfig.TYPE_Config
     Private AdminPassword As String = ""
     Private Authenticated As Boolean = False
     Private Color_Back1 As Color
@@ -399,7 +404,7 @@ Public Class PhoneMigration
                                   e.RowBounds.Location.Y, _
                                   GridPhone.RowHeadersWidth - 4, _
                                   e.RowBounds.Height)
-        TextRenderer.DrawText(e.Graphics, (e.RowIndex + 1).ToString(), e.InheritedRowStyle.Font, rect, e.InheritedRowStyle.ForeColor, textFormat)
+        TextRenderer.DrawText(e.Graphics, (e.RowIndex + 1).ToString(), If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font), rect, e.InheritedRowStyle.ForeColor, textFormat)
     End Sub
 
     Private Sub GetConfig()

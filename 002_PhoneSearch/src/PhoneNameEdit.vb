@@ -54,10 +54,19 @@ Public Class PhoneNameEdit
 
     Private Const COLUMN_COUNT As Integer = 5
 
+    Public PhoneNameConfig() As DevClassLib.ClassConfig.TYPE_Config
     Public PhoneNameConfig_UBound As Integer
+    Public PhoneName2Config() As DevClassLib.ClassConfig.TYPE_Config
     Public PhoneName2Config_UBound As Integer
+    Private wNameConfig() As DevClassLib.ClassConfig.TYPE_Config      '読込時の内容（変更確認用）
+    Private wName2Config() As DevClassLib.ClassConfig.TYPE_Config     '読込時の内容（変更確認用）
+    Private PhonePasswordConfig() As DevClassLib.ClassConfig.TYPE_Config
     Private PhonePasswordConfig_Cnt As Integer
+    Private Data_Config As DevClassLib.ClassConfig.TYPE_Config
+    Private PhoneExportConfig As DevClassLib.ClassConfig.TYPE_Config
+    Public ExportConfig As DevClassLib.ClassConfig.TYPE_Config     '列選択ダイアログ(Dialog1)の設定
 
+    Private wPhoneNameEdit() As DevClassLib.ClassConfig.TYPE_Config
     Private wPhoneNameEdit_Cnt As Integer ' 旧マスタ互換
     Private wList_Cnt As Integer
 

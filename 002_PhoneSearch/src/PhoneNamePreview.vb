@@ -44,6 +44,10 @@ Public Class PhoneNamePreview
     Private PhoneName() As PhoneName_Type
     Private PhoneName_Cnt As Integer
     Private PhoneCols As Integer
+    Private PhoneKeySearchConfig As DevClassLib.ClassConfig.TYPE_Config
+    Private PhonePersonalConfig As DevClassLib.ClassConfig.TYPE_Config
+    Private PhoneDispConfig As DevClassLib.ClassConfig.TYPE_Config
+    Private PhoneRecListEditConfig As DevClassLib.ClassConfig.TYPE_Config
 
     Private R_Proc As String
     Private R_DispType As Integer

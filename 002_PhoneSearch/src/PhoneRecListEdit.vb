@@ -22,9 +22,16 @@ Public Class PhoneRecListEdit
     Private r_scale As String = "100"
 
     ' ＜ローカル構造体定義＞
+    Private PhoneRec() As DevClassLib.ClassPhone.Type_Phone
     Private PhoneRec_Cnt As Integer
+    Private Data_PhoneRec As DevClassLib.ClassPhone.Type_Phone
     Private TargetRecordKey As String               '一覧から修正/削除/参照追加した場合それぞれに渡すキー
+    Private PhoneName() As DevClassLib.ClassConfig.TYPE_Config
     Private PhoneName_Cnt As Integer
+    Private PhoneKeySearchConfig As DevClassLib.ClassConfig.TYPE_Config
+    Private PhoneRecListEditConfig As DevClassLib.ClassConfig.TYPE_Config
+    Private PhoneNameOptionConfig As DevClassLib.ClassConfig.TYPE_Config
+    Private PhoneName2OptionConfig As DevClassLib.ClassConfig.TYPE_Config
     Private FixCol As Integer = 0
     Private PhoneNameInfo() As PhoneNameInfo_Type
     Private PhoneCols As Integer
@@ -442,7 +449,7 @@ Public Class PhoneRecListEdit
         '行番号用の矩形を作成
         Dim rect As Rectangle = New Rectangle(e.RowBounds.Location.X, e.RowBounds.Location.Y, MeisaiGridView.RowHeadersWidth - 4, e.RowBounds.Height)
 
-        System.Windows.Forms.TextRenderer.DrawText(e.Graphics, (e.RowIndex + 1).ToString(), e.InheritedRowStyle.Font, rect, e.InheritedRowStyle.ForeColor, rtLeftBottom)
+        System.Windows.Forms.TextRenderer.DrawText(e.Graphics, (e.RowIndex + 1).ToString(), If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font), rect, e.InheritedRowStyle.ForeColor, rtLeftBottom)
     End Sub
     Private Sub MeisaiGridView_RowValidating(ByVal sender As Object, ByVal e As DataGridViewCellCancelEventArgs) Handles MeisaiGridView.RowValidating
         Try
