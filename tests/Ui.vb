@@ -1,0 +1,41 @@
+' Drives the program's windows in tests: shows a form and answers the message boxes it opens.
+Public Module Ui
+    ''' <summary>Texts of the message boxes answered so far (caption and message).</summary>
+    Public ReadOnly Answered As New List(Of String)
+
+    ''' <summary>Runs action; each message box it opens is answered with the named button (OK, Yes, No, Cancel).</summary>
+    Public Sub Answering(button As String, action As Action)
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub() AnswerOpenBoxes(button)
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Stop()
+            timer.Dispose()
+        End Try
+    End Sub
+
+    Private Sub AnswerOpenBoxes(button As String)
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+            If f.GetType().Name <> "MessageBoxForm" Then Continue For
+            Dim msg = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Answered.Add(f.Text & ": " & If(msg Is Nothing, "", CStr(msg.GetValue(f))))
+            For Each c In f.Controls.OfType(Of Button)()
+                If c.Text.Replace("&", "") = button Then c.PerformClick()
+            Next
+        Next
+    End Sub
+
+    ''' <summary>Shows the form and lets it finish loading.</summary>
+    Public Function Shown(Of T As Form)(form As T) As T
+        form.Show()
+        Application.DoEvents()
+        Return form
+    End Function
+
+    ''' <summary>The control of that name anywhere on the form.</summary>
+    Public Function Find(Of T As Control)(form As Control, name As String) As T
+        Return CType(form.Controls.Find(name, True).First(), T)
+    End Function
+End Module
