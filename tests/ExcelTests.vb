@@ -21,25 +21,28 @@ Public Class ExcelTests
         Return g
     End Function
 
-    ' Clicks OK (or Cancel) in the save dialog once it is open.
-    Private Shared Sub AnswerSaveDialog(ok As Boolean)
-        Dim t As New Timer With {.Interval = 200}
-        AddHandler t.Tick, Sub()
-                               Dim dlg = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal)
-                               If dlg Is Nothing Then Return
-                               t.Stop()
-                               If ok Then dlg.AcceptButton.PerformClick() Else dlg.CancelButton.PerformClick()
-                           End Sub
-        t.Start()
-    End Sub
+    ' Runs action, clicking OK (or Cancel) in each dialog it opens: the save dialog, or a message box.
+    Private Shared Function SavingAs(Of T)(ok As Boolean, action As Func(Of T)) As T
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   Dim dlg = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal)
+                                   If dlg Is Nothing Then Return
+                                   If ok Then dlg.AcceptButton?.PerformClick() Else dlg.CancelButton?.PerformClick()
+                               End Sub
+        timer.Start()
+        Try
+            Return action()
+        Finally
+            timer.Dispose()
+        End Try
+    End Function
 
     Private Shared ReadOnly People As DataGridView = Grid({"氏名", "電話"}, {"山田", "TEL:03-1111-2222"}, {"佐藤", "1002"})
 
     <Fact>
     Public Sub ExcelOutputSavesTheListWithTitleHeadersAndEveryRow()
         Dim root = NewSite()
-        AnswerSaveDialog(True)
-        Assert.Equal("OK", New DevClassLib.ClassOutput().Excel_Output("DataOutput", "ＭＳ ゴシック", 10, People, 2, "電話帳", "ア行"))
+        Assert.Equal("OK", SavingAs(True, Function() New DevClassLib.ClassOutput().Excel_Output("DataOutput", "ＭＳ ゴシック", 10, People, 2, "電話帳", "ア行")))
         Using wb As New ClosedXML.Excel.XLWorkbook(Path.Combine(root, "Data", "ExcelOut", "電話帳_ア行.xlsx"))
             Dim ws = wb.Worksheet("ア行")
             Assert.Equal("電話帳 (ア行)", ws.Cell(1, 1).GetString())
@@ -52,8 +55,7 @@ Public Class ExcelTests
     <Fact>
     Public Sub ExcelOutputLinksTelCellsOfTheNamedColumns()
         Dim root = NewSite()
-        AnswerSaveDialog(True)
-        Call New DevClassLib.ClassOutput().Excel_Output("DataOutput", "ＭＳ ゴシック", 10, People, 2, "電話帳", "モバイル", "TEL", "電話")
+        SavingAs(True, Function() New DevClassLib.ClassOutput().Excel_Output("DataOutput", "ＭＳ ゴシック", 10, People, 2, "電話帳", "モバイル", "TEL", "電話"))
         Using wb As New ClosedXML.Excel.XLWorkbook(Path.Combine(root, "Data", "ExcelOut", "電話帳_モバイル.xlsx"))
             Dim ws = wb.Worksheet(1)
             Assert.Equal("tel:03-1111-2222", ws.Cell(3, 3).Hyperlink.ExternalAddress.OriginalString)
@@ -67,8 +69,7 @@ Public Class ExcelTests
         Dim output As New DevClassLib.ClassOutput()
         output.Excel_Output("DataOutputStart", "ＭＳ ゴシック", 10, People, 2, "電話帳50音", "ア行")
         output.Excel_Output("DataOutputNext", "ＭＳ ゴシック", 10, Grid({"氏名"}, {"加藤"}), 2, "電話帳50音", "カ行")
-        AnswerSaveDialog(True)
-        Assert.Equal("OK", output.Excel_Output("DataOutputEnd", "ＭＳ ゴシック", 10, People, 2, "電話帳50音", ""))
+        Assert.Equal("OK", SavingAs(True, Function() output.Excel_Output("DataOutputEnd", "ＭＳ ゴシック", 10, People, 2, "電話帳50音", "")))
         Using wb As New ClosedXML.Excel.XLWorkbook(Path.Combine(root, "Data", "ExcelOut", "電話帳50音.xlsx"))
             Assert.Equal({"ア行", "カ行"}, wb.Worksheets.Select(Function(w) w.Name))
             Assert.Equal("加藤", wb.Worksheet("カ行").Cell(3, 2).GetString())
@@ -78,8 +79,7 @@ Public Class ExcelTests
     <Fact>
     Public Sub ExcelOutputCancelledSavesNothing()
         Dim root = NewSite()
-        AnswerSaveDialog(False)
-        Assert.Equal("OK", New DevClassLib.ClassOutput().Excel_Output("DataOutput", "ＭＳ ゴシック", 10, People, 2, "電話帳", "ア行"))
+        Assert.Equal("OK", SavingAs(False, Function() New DevClassLib.ClassOutput().Excel_Output("DataOutput", "ＭＳ ゴシック", 10, People, 2, "電話帳", "ア行")))
         Assert.Empty(Directory.GetFiles(Path.Combine(root, "Data", "ExcelOut"), "*.xlsx"))
     End Sub
 

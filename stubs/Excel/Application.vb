@@ -14,6 +14,7 @@ Namespace Excel
         Friend ReadOnly Books As New Workbooks(Me)
         Private _visible As Boolean
 
+        ' Kept only: the stand-in asks nothing anyway (SaveAs overwrites, Delete does not confirm).
         Public Property DisplayAlerts As Boolean = True
 
         Public ReadOnly Property Workbooks As Workbooks
@@ -67,8 +68,9 @@ Namespace Excel
             Me.App = app
         End Sub
 
-        ' ReadOnly only guards the file itself, which this stand-in never writes back unasked.
-        Public Function Open(Filename As Object, Optional UpdateLinks As Object = Nothing, Optional [ReadOnly] As Object = False) As Workbook
+        ' The file is read into memory and written only by SaveAs or SaveCopyAs, so ReadOnly
+        ' changes nothing.
+        Public Function Open(Filename As Object, Optional [ReadOnly] As Object = False) As Workbook
             Dim book As New Workbook(App, CStr(Filename))
             Items.Add(book)
             book.ShowWindow()
@@ -126,8 +128,8 @@ Namespace Excel
             Book.SaveAs(IO.Path.GetFullPath(CStr(Filename)))
         End Sub
 
+        ' Closes without saving: the project always passes SaveChanges:=False.
         Public Sub Close(Optional SaveChanges As Object = False)
-            If CBool(SaveChanges) Then Book.SaveAs(FullName)
             App.Books.Items.Remove(Me)
             If Window IsNot Nothing Then Window.Close()
             Window = Nothing

@@ -11,7 +11,7 @@ Namespace Excel
     Public Class Range
         Friend ReadOnly Sheet As Worksheet
         Friend ReadOnly R1, C1, R2, C2 As Integer
-        ' What Count and Item count: "C" cells, "R" rows, "L" columns.
+        ' What Count counts: "C" cells, "R" rows, "L" columns.
         Private ReadOnly Kind As Char
 
         Friend Sub New(sheet As Worksheet, r1 As Integer, c1 As Integer, r2 As Integer, c2 As Integer, Optional kind As Char = "C"c)
@@ -20,15 +20,12 @@ Namespace Excel
             Me.Kind = kind
         End Sub
 
-        ' "B3", "$A$1:$N$26", "A3:E5", "5:10" (rows), "A:C" (columns).
+        ' "B3", "$A$1:$N$26", "A3:E5" or "5:10" (whole rows).
         Friend Shared Function Parse(sheet As Worksheet, address As String) As Range
             Dim parts = address.Replace("$", "").ToUpperInvariant().Split(":"c)
             If parts.Length = 1 Then parts = {parts(0), parts(0)}
             If parts(0).All(AddressOf Char.IsDigit) Then
                 Return New Range(sheet, CInt(parts(0)), 1, CInt(parts(1)), Worksheet.MaxCol)
-            End If
-            If parts(0).All(AddressOf Char.IsLetter) Then
-                Return New Range(sheet, 1, XLHelper.GetColumnNumberFromLetter(parts(0)), Worksheet.MaxRow, XLHelper.GetColumnNumberFromLetter(parts(1)))
             End If
             Dim col = Function(p As String) XLHelper.GetColumnNumberFromLetter(New String(p.TakeWhile(AddressOf Char.IsLetter).ToArray()))
             Dim row = Function(p As String) CInt(p.Substring(p.TakeWhile(AddressOf Char.IsLetter).Count()))
@@ -73,8 +70,9 @@ Namespace Excel
             Return v
         End Function
 
-        ' One cell gives its value; a block gives a 1-based Object(,). Setting an array fills the
-        ' block from its top left; setting one value fills every cell.
+        ' One cell gives its value; a block gives a 1-based Object(,). Setting a 2-D array fills the
+        ' block from its top left; setting one value fills every cell. Text that reads as a number,
+        ' date or truth value is stored as one, as Excel does with typed or assigned text.
         Public Property Value As Object
             Get
                 If R1 = R2 AndAlso C1 = C2 Then Return CellValue(R1, C1)
@@ -89,10 +87,9 @@ Namespace Excel
             Set(value As Object)
                 If TypeOf value Is Array Then
                     Dim a As Array = value
-                    Dim rows = If(a.Rank = 2, a.GetLength(0), 1), cols = a.GetLength(a.Rank - 1)
-                    For r = 0 To Math.Min(rows, R2 - R1 + 1) - 1
-                        For c = 0 To Math.Min(cols, C2 - C1 + 1) - 1
-                            Dim v = If(a.Rank = 2, a.GetValue(a.GetLowerBound(0) + r, a.GetLowerBound(1) + c), a.GetValue(a.GetLowerBound(0) + c))
+                    For r = 0 To Math.Min(a.GetLength(0), R2 - R1 + 1) - 1
+                        For c = 0 To Math.Min(a.GetLength(1), C2 - C1 + 1) - 1
+                            Dim v = a.GetValue(a.GetLowerBound(0) + r, a.GetLowerBound(1) + c)
                             Sheet.Ws.Cell(R1 + r, C1 + c).Value = If(v, "")
                         Next
                     Next
@@ -131,11 +128,10 @@ Namespace Excel
             End Get
         End Property
 
-        Public ReadOnly Property Columns(Optional Index As Object = Nothing) As Range
+        ' The same block, counted by columns.
+        Public ReadOnly Property Columns As Range
             Get
-                If Index Is Nothing Then Return New Range(Sheet, R1, C1, R2, C2, "L"c)
-                Dim c = C1 + CInt(Index) - 1
-                Return New Range(Sheet, R1, c, R2, c)
+                Return New Range(Sheet, R1, C1, R2, C2, "L"c)
             End Get
         End Property
 
@@ -191,16 +187,13 @@ Namespace Excel
             End Set
         End Property
 
-        ' False shows the rows the sheet holds; True hides the block's rows.
+        ' Of EntireRow: hides or shows the block's rows that the sheet holds (rows it does not hold
+        ' are empty and shown).
         Public WriteOnly Property Hidden As Boolean
             Set(value As Boolean)
-                If value Then
-                    Sheet.Ws.Rows(R1, R2).Hide()
-                Else
-                    For Each x In Sheet.Ws.Rows().Where(Function(w) w.RowNumber() >= R1 AndAlso w.RowNumber() <= R2)
-                        x.Unhide()
-                    Next
-                End If
+                For Each x In Sheet.Ws.Rows().Where(Function(w) w.RowNumber() >= R1 AndAlso w.RowNumber() <= R2)
+                    If value Then x.Hide() Else x.Unhide()
+                Next
             End Set
         End Property
 
@@ -238,9 +231,10 @@ Namespace Excel
             Dim vertical = (Direction = -4162 OrElse Direction = -4121)
             Dim stepBy = If(Direction = -4162 OrElse Direction = -4159, -1, 1)
             Dim pos = If(vertical, R1, C1), last = If(vertical, Worksheet.MaxRow, Worksheet.MaxCol)
-            Dim line = If(vertical, Sheet.Ws.Column(C1).CellsUsed(XLCellsUsedOptions.Contents).Select(Function(x) x.Address.RowNumber),
-                                    Sheet.Ws.Row(R1).CellsUsed(XLCellsUsedOptions.Contents).Select(Function(x) x.Address.ColumnNumber))
-            Dim filled As New HashSet(Of Integer)(line)
+            ' The filled cells of this row or column, read without adding rows or columns to the sheet.
+            Dim filled As New HashSet(Of Integer)(Sheet.Ws.CellsUsed(XLCellsUsedOptions.Contents).
+                Where(Function(x) If(vertical, x.Address.ColumnNumber = C1, x.Address.RowNumber = R1)).
+                Select(Function(x) If(vertical, x.Address.RowNumber, x.Address.ColumnNumber)))
             If filled.Contains(pos) AndAlso filled.Contains(pos + stepBy) Then
                 Do While filled.Contains(pos + stepBy)
                     pos += stepBy

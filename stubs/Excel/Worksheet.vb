@@ -76,9 +76,9 @@ Namespace Excel
             End Get
         End Property
 
-        Public ReadOnly Property Columns(Optional Index As Object = Nothing) As Range
+        Public ReadOnly Property Columns As Range
             Get
-                Return Cells.Columns(Index)
+                Return Cells.Columns
             End Get
         End Property
 
@@ -122,9 +122,11 @@ Namespace Excel
             End Get
         End Property
 
-        ' Clears the filter criteria and shows every row.
+        ' Clears the filter criteria and shows every row; the filter stays on its range.
         Public Sub ShowAllData()
+            Dim area = Ws.AutoFilter.Range
             Ws.AutoFilter.Clear()
+            area.SetAutoFilter()
         End Sub
 
         ' Type 0 is PDF: the sheet becomes one page.
@@ -216,19 +218,13 @@ Namespace Excel
             End Set
         End Property
 
-        Public Property Left As Double
-            Get
-                Return Pic.Left / PxPerPt
-            End Get
+        Public WriteOnly Property Left As Double
             Set(value As Double)
                 Pic.MoveTo(CInt(value * PxPerPt), Pic.Top)
             End Set
         End Property
 
-        Public Property Top As Double
-            Get
-                Return Pic.Top / PxPerPt
-            End Get
+        Public WriteOnly Property Top As Double
             Set(value As Double)
                 Pic.MoveTo(Pic.Left, CInt(value * PxPerPt))
             End Set
@@ -249,7 +245,7 @@ Namespace Excel
             Me.Ws = ws
         End Sub
 
-        ' True while the filter hides rows.
+        ' True while the filter hides rows (ClosedXML keeps the criteria themselves out of reach).
         Public ReadOnly Property FilterMode As Boolean
             Get
                 Return Ws.AutoFilter.HiddenRows.Any()
