@@ -19,7 +19,7 @@ Public Module TestSite
         File.Copy(Path.Combine(source, "DEFAULT_P.ini"), Path.Combine(root, "DEFAULT_P.ini"))
         Using db As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & Path.Combine(root, "Data", "PhoneSearch.db"))
             db.Open()
-            For Each script In {"schema.sql"}.Concat(Directory.GetFiles(Path.Combine(source, "Data"), "seed*.sql").Select(AddressOf Path.GetFileName).OrderBy(Function(n) n, StringComparer.Ordinal))
+            For Each script In {"schema.sql"}.Concat(Directory.GetFiles(Path.Combine(source, "Data"), "seed*.sql").Select(AddressOf Path.GetFileName).OrderBy(Function(n) n <> "seed.sql").ThenBy(Function(n) n, StringComparer.Ordinal))
                 Using cmd As New Mono.Data.Sqlite.SqliteCommand(File.ReadAllText(Path.Combine(source, "Data", script)), db)
                     cmd.ExecuteNonQuery()
                 End Using

@@ -272,12 +272,12 @@ INSERT INTO M02_Room (delflg, departcode, Roomcode, Roomname, line) VALUES
 ('0', '0101', 'R02', '処置室',    2),
 ('0', '0201', 'R01', '事務室',    3);
 
--- Icons on the root floor (yobi3 = its image name). other is the icon tag:
--- arrange code|back|fore||sub-type||text|icon|font|height|width|type||top|left|start|end|picture flag|picture.
+-- Icons on the root floor (yobi3 = its image name), in icon set 1 of the ｱｲｺﾝ切替 combo (devicechange). other is
+-- the icon tag: arrange code|back|fore||sub-type||text|icon|font|height|width|type||top|left|start|end|picture flag|picture.
 INSERT INTO M01_DevArrange (delflg, serialno, arrangecode, departcode, roomcode, devicetype, devicesubtype, devicechange, devicecode, devicename, icontop, icontophig, iconleft, iconleftwid, spliticontop, spliticonleft, other, yobi3, adddate, addid) VALUES
-('0', 1, '00000001', '0101', 'R01', 'TL', 'TEL',   'D', 'TL01', '内科',   179, 209, 206, 236, 179, 206, '00000001|#FFFFFF|#000000||TEL-NAIKA||電話|icon|9|30|30|TEL||179|206|0100|0109|3|..\..\..\..\Data\Icon\\電話-内線(標準).png',   'レイアウト.jpg', '2026/01/05 09:00:00', 'U001'),
-('0', 2, '00000002', '0201', 'R01', 'TL', 'TEL',   'D', 'TL01', '総務課', 179, 209, 406, 436, 179, 406, '00000002|#FFFFFF|#000000||TEL-SOUMU||電話|icon|9|30|30|TEL||179|406|0100|0109|3|..\..\..\..\Data\Icon\\電話-内線(標準).png',   'レイアウト.jpg', '2026/01/05 09:00:00', 'U001'),
-('0', 3, '00000003', '',     '',    'FL', 'FLOOR', 'D', 'FL01', '本館1F', 379, 409, 306, 336, 379, 306, '00000003|#FFFFFF|#000000||FLOOR||電話|icon|9|30|30|FLOOR||379|306|0100|0109|3|..\..\..\..\Data\Icon\\案内-フロア(標準).png', 'レイアウト.jpg', '2026/01/05 09:00:00', 'U001');
+('0', 1, '00000001', '0101', 'R01', 'TL', 'TEL',   '1', 'TL01', '内科',   179, 209, 206, 236, 179, 206, '00000001|#FFFFFF|#000000||TEL-NAIKA||電話|icon|9|30|30|TEL||179|206|0100|0109|3|..\..\..\..\Data\Icon\\電話-内線(標準).png',   'レイアウト.jpg', '2026/01/05 09:00:00', 'U001'),
+('0', 2, '00000002', '0201', 'R01', 'TL', 'TEL',   '1', 'TL01', '総務課', 179, 209, 406, 436, 179, 406, '00000002|#FFFFFF|#000000||TEL-SOUMU||電話|icon|9|30|30|TEL||179|406|0100|0109|3|..\..\..\..\Data\Icon\\電話-内線(標準).png',   'レイアウト.jpg', '2026/01/05 09:00:00', 'U001'),
+('0', 3, '00000003', '',     '',    'FL', 'FLOOR', '1', 'FL01', '本館1F', 379, 409, 306, 336, 379, 306, '00000003|#FFFFFF|#000000||FLOOR||電話|icon|9|30|30|FLOOR||379|306|0100|0109|3|..\..\..\..\Data\Icon\\案内-フロア(標準).png', 'レイアウト.jpg', '2026/01/05 09:00:00', 'U001');
 
 -- A dozen people across the kana rows, occupations and phone types.
 INSERT INTO M01_Phone (recordkey, delflg, serialno, building, floor, depart, occupation, post, phonebook, kananame, syurui, extnumber, phsInPhone, companyInPhone, status, adddate, addid) VALUES

@@ -52,8 +52,9 @@ Partial Public Class DetailScreenBuilder
                                 TabControl1.TabPages(tabNumber - 1).BackColor = ColorTranslator.FromHtml(stWork)
                             End If
                             ' The tab page itself is recorded in the layout list, with the page as
-                            ' its control.
-                            Call CtrlArrange_Set(TabControl1.TabPages(tabNumber - 1), CtrlArrange_Config(i))
+                            ' its control. CType passes a copy, so the ByRef argument is not written
+                            ' back into TabPages (Mono removes the page on that write).
+                            Call CtrlArrange_Set(CType(TabControl1.TabPages(tabNumber - 1), Control), CtrlArrange_Config(i))
                         Else
                             stMsg = stMsg & ",Type:" & .M90_yobi2
                             Select Case .M90_yobi2.ToUpper.Trim
@@ -504,6 +505,7 @@ Err_Control_LoadTab:
             .TabIndex = CInt(Val(cnfData.M90_yobi23))
 
             .Status = "Load"
+            .Config = cnfData
             CtrlArrangeCnt += 1
         End With
 

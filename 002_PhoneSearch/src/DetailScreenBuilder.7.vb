@@ -206,6 +206,8 @@ Partial Public Class DetailScreenBuilder
                 If CtrlArrange(i).Status = "Delete" Then Continue For
 
                 classConf.ConfigClear(config)
+                ' 読込んだ行から始めるので、ここで設定しない yobi24～50 と devicechange は残る
+                If CtrlArrange(i).Config.M90_configname IsNot Nothing Then config = CtrlArrange(i).Config
                 With CtrlArrange(i)
                     badCtrlName = .CtrlName
                     ' The row key is the process name plus the tab number, for example R_ProcName

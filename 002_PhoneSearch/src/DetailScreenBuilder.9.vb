@@ -72,6 +72,7 @@ Partial Public Class DetailScreenBuilder
         Dim Status As String 'Add,Update,MoveA,MoveB,Delete
         Dim Selected As Boolean
         Dim SavedColor As Color 'SelectCtrl_Init/Resetで選択/非選択色相互に保存/復旧
+        Dim Config As DevClassLib.ClassConfig.TYPE_Config '読込んだ行（保存時にyobi24～50・devicechangeを引継ぐ）
         Sub Clear()
             TabNo = 0
             Ctrl = Nothing
@@ -252,9 +253,9 @@ Partial Public Class DetailScreenBuilder
                             .Number = Val(value)
                         Case PropRow.FieldName
                             .FieldName = value
-                            ' A tab-page entry's FieldName doubles as the tab caption.
+                            ' A tab-page entry's FieldName doubles as the tab caption of its own page.
                             If .Number = 0 Then
-                                BaseTabPage.Text = value
+                                CType(.Ctrl, Control).Text = value
                             End If
                         Case PropRow.Remarks
                             .Remarks = value

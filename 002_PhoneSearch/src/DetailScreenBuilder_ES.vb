@@ -167,7 +167,7 @@ Partial Public Class DetailScreenBuilder
             Me.GridProperty.Item(0, 18).Value = "FontSize (yobi14)"
             Me.GridProperty.Item(1, 18).Value = If(.FontSize = 0, "", CStr(.FontSize))
             Me.GridProperty.Item(0, 19).Value = "Font詳細 (yobi15)"
-            Me.GridProperty.Item(1, 19).Value = ""
+            Me.GridProperty.Item(1, 19).Value = .FontOther
 
             Me.GridProperty.Item(0, 20).Value = "Enabled (yobi16)"
             Me.GridProperty.Item(1, 20).Value = If(.Enabled, "True", "False")

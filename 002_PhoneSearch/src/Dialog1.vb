@@ -53,9 +53,11 @@ Public Class Dialog1
                 Me.ClientSize = New Size(CInt(Val(R_Config.M90_yobi24)), Me.ClientSize.Height)
                 BtnColCancel.Left = Me.ClientSize.Width - BtnColCancel.Width - 8
                 flpLbl_Disp(If(R_Mode = "COLUMN_PhoneIMP" AndAlso cPhoneImport.TargetColumnType, "On", "Off"))
-                ' Kept inside the working area when opened near its right or bottom edge.
+                ' Kept inside the working area when opened near its edges (the callers lift it above
+                ' their own bottom edge, which can put it above the screen).
                 If Me.Right > SagyouWidth Then Me.Left = SagyouWidth - Me.Width
                 If Me.Bottom > SagyouHeight Then Me.Top = SagyouHeight - Me.Height
+                If Me.Top < 0 Then Me.Top = 0
 
             Case "INFO_S_Phone", "INFO_E_Phone"
                 Me.ClientSize = New Size(LblInfo.Right + LblInfo.Left, BtnInfoOK.Bottom + LblInfo.Top)

@@ -832,7 +832,8 @@ Public Class PhoneChangeDisp
         '共通終了処理
         clsCommon.All_UNload(Me, R_scale & "|" & Text, "", "", 0, 0, 0, 0, 0, 0, FormPos)
     End Sub
-    Private Sub GridPhone_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles GridPhone.CellMouseClick
+    ' Mono raises CellMouseClick for data cells only; a click on a column header comes as ColumnHeaderMouseClick.
+    Private Sub GridPhone_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles GridPhone.CellMouseClick, GridPhone.ColumnHeaderMouseClick
         If e.Button = MouseButtons.Right Then
             Dim targetGrid As DataGridView = CType(sender, DataGridView)
             '右クリックされたセルを選択する

@@ -280,7 +280,8 @@ Public Class PhoneContact
             InitDetailScreenTab(tabIndex, "PhoneContact" & tabIndex)
         Next
 
-        For Each tp As TabPage In TabControl1.TabPages
+        ' A copy is walked: Mono's TabPages enumerator skips the page after a removed one.
+        For Each tp As TabPage In TabControl1.TabPages.Cast(Of TabPage).ToArray()
             ' Tabs whose configuration produced no controls are dropped.
             If tp.Controls.Count = 0 Then
                 TabControl1.TabPages.Remove(tp)
@@ -1517,8 +1518,8 @@ Public Class PhoneContact
                 End If
                 ' Only the bare name of the copy is kept, for M60_Yobi(11). It stays empty when
                 ' there is no attachment or the copy fails, because failures here are swallowed.
-                strAttachment = Path.GetFileName(destinationPath)
                 File.Copy(sourceFile, destinationPath, True)
+                strAttachment = Path.GetFileName(destinationPath)
             End If
         Catch ex As Exception
         End Try
@@ -1818,7 +1819,7 @@ Public Class PhoneContact
             Dim accounts As Object = outlookApp.Session.Accounts
             For Each account As Object In accounts
                 ReDim Preserve GetOutlookMailAddress(Ix)
-                GetOutlookMailAddress(Ix) = account.SmtpAddress
+                GetOutlookMailAddress.SetValue(CStr(account.SmtpAddress), Ix)
                 Ix += 1
             Next
 

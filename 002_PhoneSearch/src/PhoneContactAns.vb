@@ -67,6 +67,7 @@ Public Class PhoneContactAns
         ' The mode is lowercased so the comparisons elsewhere match "add", "refadd", "upd" and
         ' "del" whatever case the caller passes.
         Me.R_EditMode = editMode.ToLower
+        Me.R_UserCode = userCode
         Me.R_DisplayOptionMode = optMode
         Me.R_DisplayOptionData = optData
 
@@ -443,7 +444,8 @@ Public Class PhoneContactAns
             Call InitDetailInfoTab(i, "PhoneContactAns" + CStr(i))
         Next
         ' Tabs whose config produced no controls are removed.
-        For Each wp As TabPage In Me.TabControl1.TabPages
+        ' A copy is walked: Mono's TabPages enumerator skips the page after a removed one.
+        For Each wp As TabPage In Me.TabControl1.TabPages.Cast(Of TabPage).ToArray()
             If wp.Controls.Count = 0 Then
                 Me.TabControl1.TabPages.Remove(wp)
             End If
@@ -1194,14 +1196,14 @@ Public Class PhoneContactAns
                 ' "Text5(*.txt;*.csv;*.ini)|*.txt;*.csv;*.ini|すべてのファイル(*.*)|*.*"
                 ' デフォルト ディレクトリを設定
                 If .Name.IndexOf("画像") >= 0 Or .Name.IndexOf("Pic") >= 0 Then
-                    Me.OpenFileDialog1.InitialDirectory = CStr(39)
+                    Me.OpenFileDialog1.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures)
 
                     ' フィルタを設定する
                     Me.OpenFileDialog1.Filter =
                         "JPEGファイル(*.jpg;*.jpeg)|*.jpg;*.jpeg|" +
                        "すべてのファイル(*.*)|*.*"
                 Else
-                    Me.OpenFileDialog1.InitialDirectory = CStr(5)
+                    Me.OpenFileDialog1.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
 
                     ' フィルタを設定する
                     Me.OpenFileDialog1.Filter =

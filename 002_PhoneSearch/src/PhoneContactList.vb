@@ -63,6 +63,8 @@ Public Class PhoneContactList
     Private spasteText As String
     Private pasteText As String
     Private TargetRows() As Integer
+    Private RowEdited As Boolean            ' 編集確定済みの行あり
+    Private EditStartValue As Object        ' 編集開始時の値
 
     Private startRowIndex As Integer        '開始行番号
     Private startColIndex As Integer        '      列番号
@@ -620,8 +622,8 @@ Public Class PhoneContactList
 
     'GridView1 データセルEnter時に、入力モードを切り替え、編集可能モードに遷移する
     Private Sub GridView1_CellEnter(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles GridView1.CellEnter
-        ' h is indexed here by column index, so this relies on config record i sitting at grid
-        ' column i (Pos = i + 1). inputMode 0 turns IME on; any other value turns it off.
+        ' The config entry is the one whose Pos is the column index + 1. inputMode 0 turns IME on;
+        ' any other value turns it off.
         Dim dgv As DataGridView = CType(sender, DataGridView)
 
         'データGrid
@@ -632,7 +634,7 @@ Public Class PhoneContactList
 
 
             '入力モード
-            If h(e.ColumnIndex).inputMode = 0 Then
+            If h(Array.FindIndex(h, Function(x) x.Pos = e.ColumnIndex - COL_HeadCnt + 1)).inputMode = 0 Then
                 GridView1.ImeMode = ImeMode.On
             Else
                 GridView1.ImeMode = ImeMode.Off
@@ -646,7 +648,8 @@ Public Class PhoneContactList
     End Sub
 
     'GridView1 マウスクリック時イベント
-    Private Sub GridView1_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles GridView1.CellMouseClick
+    ' Mono raises no CellMouseClick for a header click, only ColumnHeaderMouseClick.
+    Private Sub GridView1_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles GridView1.CellMouseClick, GridView1.ColumnHeaderMouseClick
         Dim dgv As DataGridView = CType(sender, DataGridView)
 
         ' A right click on a column header (row -1) opens the filter panel just below that header
@@ -928,14 +931,23 @@ Public Class PhoneContactList
 
     End Sub
 
+    ' Mono raises no RowValidating and its IsCurrentRowDirty misses committed edits, so an edit
+    ' that changed the cell is remembered here and the row is saved on RowLeave as well.
+    Private Sub GridView1_CellBeginEdit(sender As Object, e As DataGridViewCellCancelEventArgs) Handles GridView1.CellBeginEdit
+        EditStartValue = GridView1(e.ColumnIndex, e.RowIndex).Value
+    End Sub
+    Private Sub GridView1_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs) Handles GridView1.CellEndEdit
+        RowEdited = RowEdited OrElse CStr(EditStartValue) <> CStr(GridView1(e.ColumnIndex, e.RowIndex).Value)
+    End Sub
+
     '行確定時の更新処理
-    Private Sub GridView1_RowValidating(sender As Object, e As DataGridViewCellCancelEventArgs) Handles GridView1.RowValidating
+    Private Sub GridView1_RowValidating(sender As Object, e As Object) Handles GridView1.RowValidating, GridView1.RowLeave
         Dim senderGrid As DataGridView = CType(sender, DataGridView)
 
         Dim t_Control As DataGridViewCell = senderGrid.Rows(e.RowIndex).Cells(e.ColumnIndex)
 
         ' Only a row with uncommitted edits is saved, and only that row.
-        If e.RowIndex <> senderGrid.NewRowIndex AndAlso (senderGrid.IsCurrentRowDirty) Then
+        If e.RowIndex <> senderGrid.NewRowIndex AndAlso (senderGrid.IsCurrentRowDirty OrElse RowEdited) Then
             '更新処理
             ReDim TargetRows(PhJournalRec_Cnt)
 
@@ -943,6 +955,7 @@ Public Class PhoneContactList
             TargetRows(e.RowIndex) = -1
 
             Call PhJournalRec_Save(TargetRows)
+            RowEdited = False
 
         End If
 

@@ -16,6 +16,7 @@ Public Class PhoneDetail
             Case Else
         End Select
 
+        R_UserCode = userCode
         R_DisplayOptionMode = optMode
         R_DisplayOptionData = optData
     End Sub
@@ -887,7 +888,7 @@ Public Class PhoneDetail
             InitDetailInfoTab(i, "PhoneDetail" & i)
         Next
 
-        For Each tp As TabPage In TabControl1.TabPages
+        For Each tp As TabPage In TabControl1.TabPages.Cast(Of TabPage).ToArray()
             ''フィールド設定で無効にしてるタブは消す
             If tp.Controls.Count = 0 Then
                 Me.TabControl1.TabPages.Remove(tp)
@@ -1882,7 +1883,8 @@ Public Class PhoneDetail
     End Sub
     Private Sub Me_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         Local_Unload()
-        cPhoneDetail = Nothing
+        ' A read-only window opened from the change history is held in cPhoneDetailRef, not cPhoneDetail.
+        If cPhoneDetailRef Is Me Then cPhoneDetailRef = Nothing Else cPhoneDetail = Nothing
     End Sub
 
 

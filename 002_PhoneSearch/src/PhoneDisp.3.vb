@@ -343,7 +343,8 @@ Partial Public Class PhoneDisp
 
     End Sub
 
-    Private Sub GridPhone_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles GridPhone.CellMouseClick
+    ' Mono raises CellMouseClick for data cells only; a click on a column header comes as ColumnHeaderMouseClick.
+    Private Sub GridPhone_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles GridPhone.CellMouseClick, GridPhone.ColumnHeaderMouseClick
         Dim dgv1 As DataGridView = CType(sender, DataGridView)
         If e.Button = MouseButtons.Right Then
             If e.RowIndex >= 0 Then

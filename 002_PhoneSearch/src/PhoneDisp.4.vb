@@ -466,6 +466,11 @@ DataGridViewContentAlignment.MiddleRight Then
                 Case "フロア_部門"
                     PnlButton.Hide()
                     TabMain.TabPages(0).Text = "全職種"
+                    ' A reload builds the occupation tabs again, so those of the last load are removed first.
+                    TabMain.SelectedIndex = 0
+                    While TabMain.TabPages.Count > 1
+                        TabMain.TabPages.RemoveAt(1)
+                    End While
                     ' With PhoneRec_Cnt = 0 this is an empty array, so only the first tab remains.
                     Dim tabnames(0 To PhoneRec_Cnt - 1) As String
                     For i As Integer = 0 To PhoneRec_Cnt - 1

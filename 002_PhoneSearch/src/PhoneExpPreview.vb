@@ -1367,8 +1367,11 @@ ReadExit:
     ''' </summary>
     Private Sub CmbTarget_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CmbTarget.SelectedIndexChanged
         If Flg_Shown Then
+            ' The filtered rows are read again unfiltered, or the current tab would go out filtered.
+            Dim hadFilter As Boolean = HasFilter
             HasFilter = False
             LblFilter.Hide()
+            If hadFilter Then MeisaiGrid_ReDisp("TabChange")
 
             If CmbTarget.SelectedIndex = 2 Then
                 PnlCheck.Show()

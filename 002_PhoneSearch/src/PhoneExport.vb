@@ -287,8 +287,8 @@ Public Class PhoneExport
     ''' <summary>
     ''' Moves duplicate columns rightward. For each column, every other entry holding the same
     ''' number is pushed one place right, and this can cascade into later columns. For example,
-    ''' A,A,B becomes 1,1,2, then 1,2,2, then 1,2,3, so the result is A,B,C. The earliest entry
-    ''' keeps its column. Empty entries (0) are never moved.
+    ''' A,A,B becomes 1,1,2, then 1,2,2, then 1,2,3, so the result is A,B,C, and B,A,A becomes
+    ''' B,A,B and then B,A,C. The earliest entry keeps its column. Empty entries (0) are never moved.
     ''' </summary>
     Private Sub ExcelColSetting_Sort()
         Dim cnt As Integer = PhoneNameInfo.Length
@@ -306,6 +306,9 @@ Public Class PhoneExport
         Next
 
         'チェック
+        Dim moved As Boolean
+Recheck:
+        moved = False
         For I As Integer = 0 To cnt - 2
             targetColNumber = colNumber(I)
             If targetColNumber = 0 Then
@@ -316,6 +319,7 @@ Public Class PhoneExport
                 cntColNumber = colNumber(J)
                 If targetColNumber = cntColNumber Then
                     'ダブっている場合の処理
+                    moved = True
                     For K As Integer = 0 To cnt - 1
                         If K <> I Then
                             If colNumber(K) = targetColNumber Then
@@ -326,6 +330,9 @@ Public Class PhoneExport
                 End If
             Next
         Next
+        ' A moved entry can land on an earlier entry's column, so the check runs again until
+        ' nothing moves.
+        If moved Then GoTo Recheck
 
         '文字列に戻す。
         workStr = ""
@@ -980,7 +987,8 @@ Public Class PhoneExport
         Select Case sendCommand
             Case "AdminMode"
                 IsAdminMode = (sendValue = 1)
-                Me.Text = If(IsAdminMode = True, "電話帳 Excel出力 (50音 ※管理者)", "電話帳 Excel出力 (50音)")
+                ' Only the 50音 caption shows the mode; the other views keep theirs.
+                If R_Proc = "50音" Then Me.Text = If(IsAdminMode = True, "電話帳 Excel出力 (50音 ※管理者)", "電話帳 Excel出力 (50音)")
                 ' The open preview belongs to the previous mode, so it is closed before the
                 ' reload.
                 If cPhoneExpPreview IsNot Nothing Then cPhoneExpPreview.Close()

@@ -399,6 +399,9 @@ Public Class PhoneHisListEdit
         Catch ex As Exception
         End Try
 
+        ' Mono makes the first cell current when rows are added, and CellEnter starts editing it; the
+        ' edit must end before the fill, or ending it later writes the empty edit box over the value.
+        MeisaiGridView.CurrentCell = Nothing
         iRow = 0
 
 
@@ -538,6 +541,16 @@ Public Class PhoneHisListEdit
     End Sub
 
 
+    ' Mono raises no RowValidating and keeps no dirty state, so there a cell is saved when its edit ends changed.
+    Private EditStartValue As String = ""
+    Private Sub MeisaiGridView_CellBeginEdit(sender As Object, e As DataGridViewCellCancelEventArgs) Handles MeisaiGridView.CellBeginEdit
+        EditStartValue = CStr(MeisaiGridView(e.ColumnIndex, e.RowIndex).Value)
+    End Sub
+
+    Private Sub MeisaiGridView_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs) Handles MeisaiGridView.CellEndEdit
+        If CStr(MeisaiGridView(e.ColumnIndex, e.RowIndex).Value) <> EditStartValue Then Save_ChangeRec(e.RowIndex, e.ColumnIndex)
+    End Sub
+
     Private Sub MeisaiGridView_SortCompare(sender As Object, e As DataGridViewSortCompareEventArgs) Handles MeisaiGridView.SortCompare
         ' Right-aligned columns compare as integers, so 9 sorts before 10. Other columns keep the
         ' default text comparison.
@@ -594,6 +607,15 @@ Public Class PhoneHisListEdit
             Call SetFieldNameList(e.ColumnIndex)
         End If
 
+    End Sub
+
+    ' Mono raises CellMouseClick for data cells only; clicks on the headers and the corner are passed on here.
+    Private Sub MeisaiGridView_MouseClick(sender As Object, e As MouseEventArgs) Handles MeisaiGridView.MouseClick
+        Dim ht As DataGridView.HitTestInfo = MeisaiGridView.HitTest(e.X, e.Y)
+        Select Case ht.Type
+            Case DataGridViewHitTestType.ColumnHeader, DataGridViewHitTestType.RowHeader, DataGridViewHitTestType.TopLeftHeader
+                MeisaiGridView_CellMouseClick(sender, New DataGridViewCellMouseEventArgs(ht.ColumnIndex, ht.RowIndex, e.X, e.Y, e))
+        End Select
     End Sub
 
     Private Sub MenuPhone_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles MenuPhone.ItemClicked
@@ -970,9 +992,9 @@ Public Class PhoneHisListEdit
 
         Cursor.Current = Cursors.WaitCursor
         Try
-            ' This loop does not test Rows(i).Visible, so rows hidden by a filter are replaced as
-            ' well.
+            ' Rows hidden by a filter are skipped, as they were in the count confirmed above.
             For i As Integer = 0 To MeisaiGridView.RowCount - 1
+                If MeisaiGridView.Rows(i).Visible = False Then Continue For
                 sqlMsg = 1 + i & "行目"
                 hit = False
                 cCell = MeisaiGridView.Rows(i).Cells(k)
@@ -1008,6 +1030,9 @@ Public Class PhoneHisListEdit
 
                     ' 置換
                     lstrSQL = "UPDATE M20_MainJournal SET " & setStr
+                    lstrSQL += ",updatedate     = '" & Format(Now(), "yyyy/MM/dd HH:mm:ss") & "'"
+                    lstrSQL += ",updateid       = '" & SqlText(R_UserCode) & "'"
+                    lstrSQL += ",updateterminal = '" & SqlText(Dns.GetHostName()) & "'"
                     lstrSQL += " WHERE delflg   = '0'"
                     lstrSQL += " AND   jnlrecordkey = '" & SqlText(Data_JournalRec.M20_JnlRecordKey) & "'"
 

@@ -142,7 +142,8 @@ Public Class PhoneImpPreview
                              "処理結果",
                              MessageBoxButtons.OK,
                              MessageBoxIcon.Information)
-            Pf_Close.PerformClick()
+            ' Clicked once Show has finished: a button does not click while Load keeps the form hidden.
+            BeginInvoke(New MethodInvoker(AddressOf Pf_Close.PerformClick))
             Exit Sub
         End If
 

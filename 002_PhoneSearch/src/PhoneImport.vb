@@ -848,6 +848,10 @@ Public Class PhoneImport
                                         hasError = True
                                         errCnt += 1
                                         Exit For
+                                    Else
+                                        ' Taken here: SetFieldData turns it into serialno 0, which
+                                        ' would be added as a new row.
+                                        isEndLine = True
                                     End If
                                 End If
                                 Call cls.SetFieldData(PhoneNameInfo(j).FieldName, Data_PhoneRec, cellValue)
@@ -1439,11 +1443,10 @@ Public Class PhoneImport
 
         Dim i As Integer
 
-        ' Number of grids = entries divided by MeisaiGrid_Items, rounded up, using UBound (last
-        ' index). With UBound 29 and 25 items: 29 \ 25 = 1, remainder 4, so 2 grids covering
-        ' indices 0–24 and 25–29.
-        GridCnt = UBound(PhoneName, 1) \ MeisaiGrid_Items
-        If UBound(PhoneName, 1) Mod MeisaiGrid_Items > 0 Then
+        ' Number of grids = entries (UBound + 1) divided by MeisaiGrid_Items, rounded up. With 30
+        ' entries and 25 items: 30 \ 25 = 1, remainder 5, so 2 grids covering indices 0–24 and 25–29.
+        GridCnt = (UBound(PhoneName, 1) + 1) \ MeisaiGrid_Items
+        If (UBound(PhoneName, 1) + 1) Mod MeisaiGrid_Items > 0 Then
             GridCnt += 1
         End If
 

@@ -64,7 +64,7 @@ Partial Public Class PhoneKeySearch
                 If cPhoneDisp Is Nothing = False Then
                     cPhoneDisp.Close()
                 End If
-                cPhoneDisp = New PhoneDisp("", Bak_SearchText, "", "", Bak_SearchOpt)
+                cPhoneDisp = New PhoneDisp("", Bak_SearchText, Bak_SearchOpt, "", R_UserCode)
                 cPhoneDisp.Show()
             End If
             DisplayForm.Close()
@@ -713,7 +713,7 @@ Partial Public Class PhoneKeySearch
                 Dim wk2 As String = LinkInfo.ToLower
                 If wk2.StartsWith("#exact") = True Then
                     LblLinkPrefix.Text = "#Exact"
-                    TxtLinkName.Text = wk2.Substring(("#exact").Length).Trim
+                    TxtLinkName.Text = LinkInfo.Substring(("#exact").Length).Trim
                     ChkExactMatching2.Checked = True
                 Else
                     LblLinkPrefix.Text = ""

@@ -124,12 +124,15 @@ Partial Public Class PhoneKeySearch
             Dim pic_wid As Double = SystemInformation.CaptionHeight
             ' Icon_Count is incremented first, so icons occupy indices from 1 and index 0 is never
             ' filled here. The control name runs one higher, e.g. index 1 is "PictureBox2".
-            ReDim Preserve PictureBox_DevArrange(Icon_Count)
+            ReDim Preserve PictureBox_DevArrange(Math.Max(Icon_Count, Dev_Count))
             PictureBox_DevArrange(Icon_Count) = New PictureBox With {.Name = "PictureBox" & Trim(Icon_Count + 1), .Visible = False}
             Controls.Add(PictureBox_DevArrange(Icon_Count))
-            Dim w_point As Point = Me.PointToClient(Cursor.Position)
-            ' Top and left centre the icon on the cursor in form client coordinates: cursor
-            ' (300,200) with a 40x30 icon gives top 185, left 280.
+            ' The cursor point on the floor at 100% plus the offsets Icon_Disp subtracts, so the
+            ' icon lands under the cursor whatever the panning and the display ratio.
+            Dim w_point As Point = PicFloor.PointToClient(Cursor.Position)
+            w_point = New Point(w_point.X / R_SplitRatio + 6, w_point.Y / R_SplitRatio + R_SplitTop_ScrollBarMoving)
+            ' Top and left centre the icon on that point: (300,200) with a 40x30 icon gives top
+            ' 185, left 280.
             Dim w_top As Integer = w_point.Y - (Fix(R_IconHigth / 2))
 
             Dim w_left As Integer = w_point.X - Fix(R_IconWidth / 2)

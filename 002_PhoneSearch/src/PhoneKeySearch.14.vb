@@ -278,6 +278,7 @@ Partial Public Class PhoneKeySearch '電話キーマスター検索
         Dim work As Integer
 
         Dim VecCount As Integer = 0
+        IconAlignInfo = New AdjustmentInfo_Type() {}
 
         If start_x > end_x Then
             work = end_x
@@ -406,15 +407,17 @@ Partial Public Class PhoneKeySearch '電話キーマスター検索
 
                             '最上位置取得
                             tmpNewPositionTop = PictureBox_DevArrange(BaseTopPosition).Top
+                            Dim isPlaced(IconAlignInfo.Length - 1) As Boolean
 
                             For Index2 As Integer = 0 To IconAlignInfo.Length - 1
                                 For Index As Integer = 0 To IconAlignInfo.Length - 1
 
-                                    ' Each sorted top is matched back to its icon, and the next
-                                    ' slot starts 30 px below that icon's bottom. For example, a
-                                    ' base top of 100 with heights 40 and 50 gives tops 100, 170
-                                    ' and 250.
-                                    If TopPosition(Index2) = IconAlignInfo(Index).StartPositionTop Then
+                                    ' Each sorted top is matched back to an icon not yet placed,
+                                    ' and the next slot starts 30 px below that icon's bottom. For
+                                    ' example, a base top of 100 with heights 40 and 50 gives tops
+                                    ' 100, 170 and 250.
+                                    If Not isPlaced(Index) AndAlso TopPosition(Index2) = IconAlignInfo(Index).StartPositionTop Then
+                                        isPlaced(Index) = True
                                         IconAlignInfo(Index).NewPositionTop = tmpNewPositionTop
                                         IconAlignInfo(Index).NewPositionLeft = IconAlignInfo(Index).StartPositionLeft
 
@@ -445,6 +448,29 @@ Partial Public Class PhoneKeySearch '電話キーマスター検索
                                 IconAlignInfo(Index).NewPositionTop = IconAlignInfo(Index).StartPositionTop
                             Next
                             '2023/08/05========================================================================== ADD END
+
+                        Case "LeftRight"
+                            ' As "UpDown" across: the icons line up in left order from the
+                            ' leftmost one, each 30 px right of the previous one's right edge.
+                            ReDim TopPosition(IconAlignInfo.Length - 1)
+                            For Index As Integer = 0 To IconAlignInfo.Length - 1
+                                TopPosition(Index) = IconAlignInfo(Index).StartPositionLeft
+                            Next
+                            Array.Sort(TopPosition)
+
+                            Dim tmpNewPositionLeft As Integer = TopPosition(0)
+                            Dim isPlaced(IconAlignInfo.Length - 1) As Boolean
+                            For Index2 As Integer = 0 To IconAlignInfo.Length - 1
+                                For Index As Integer = 0 To IconAlignInfo.Length - 1
+                                    If Not isPlaced(Index) AndAlso TopPosition(Index2) = IconAlignInfo(Index).StartPositionLeft Then
+                                        isPlaced(Index) = True
+                                        IconAlignInfo(Index).NewPositionLeft = tmpNewPositionLeft
+                                        IconAlignInfo(Index).NewPositionTop = IconAlignInfo(Index).StartPositionTop
+                                        tmpNewPositionLeft += PictureBox_DevArrange(IconAlignInfo(Index).IconIndex).Width + 30 '間隔
+                                        Exit For
+                                    End If
+                                Next
+                            Next
 
                     End Select
 
@@ -502,8 +528,8 @@ Partial Public Class PhoneKeySearch '電話キーマスター検索
 
                     For Index As Integer = 0 To IconAlignInfo.Length - 1
                         With IconAlignInfo(Index)
-                            intUpdPartsTop = .NewPositionTop - .StartPositionTop
-                            intUpdPartsLeft = .NewPositionLeft - .StartPositionLeft
+                            intUpdPartsTop = (.NewPositionTop - .StartPositionTop) / R_SplitRatio
+                            intUpdPartsLeft = (.NewPositionLeft - .StartPositionLeft) / R_SplitRatio
 
                             ' Icons whose planned position equals their start position get no
                             ' database write.
@@ -669,7 +695,8 @@ Partial Public Class PhoneKeySearch '電話キーマスター検索
 
             Me.PicFloor.DrawToBitmap(wBitmap, New Rectangle(0, 0, imgWidth, imgHeight))
 
-            wBitmap.Save(wTempImageFile, Imaging.ImageFormat.Png)
+            ' GDI+ on Mono writes the name as given, so the "\" of the settings become separators here.
+            wBitmap.Save(wTempImageFile.Replace("\", IO.Path.DirectorySeparatorChar), Imaging.ImageFormat.Png)
             wBitmap.Dispose()
 
             retImagePath = wTempImageFile

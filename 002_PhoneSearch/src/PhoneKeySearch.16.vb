@@ -206,9 +206,9 @@ Partial Public Class PhoneKeySearch
             End If
 
             If convertFlg Then
-                Dim appStartPath As String = Application.StartupPath
-                If Not appStartPath.EndsWith("\") Then appStartPath &= "\"
-                Dim pdf2pngExeName As String = appStartPath & "PDF2PNG\pdf2png.exe"
+                ' Built with the system separator: Mono looks for the converter's own DLLs in the
+                ' folder before the last "/" of this path.
+                Dim pdf2pngExeName As String = Path.Combine(Application.StartupPath, "PDF2PNG", "pdf2png.exe")
                 If File.Exists(pdf2pngExeName) Then
                     Dim currentDir As String = Environment.CurrentDirectory
                     ' The converter is started with the PDF folder as the process current

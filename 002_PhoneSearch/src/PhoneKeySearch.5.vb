@@ -2,7 +2,8 @@ Partial Public Class PhoneKeySearch
     Inherits System.Windows.Forms.Form
 
 
-    Private Sub GridPhone_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles GridPhone.CellMouseClick
+    ' Mono raises CellMouseClick for data cells only; a click on a column header comes as ColumnHeaderMouseClick.
+    Private Sub GridPhone_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles GridPhone.CellMouseClick, GridPhone.ColumnHeaderMouseClick
 
         Dim lobjGrid As DataGridView
         Dim ptn As Rectangle
@@ -497,8 +498,6 @@ Partial Public Class PhoneKeySearch
         Catch ex As Exception
             Throw
         End Try
-
-        classDB.DB_Disconnect(cnn)
 
     End Sub
 

@@ -31,10 +31,10 @@ Partial Public Class PhoneKeySearch
 
                 ' Using the difference rather than the absolute Left/Top keeps the offsets that
                 ' Icon_Disp subtracts (6 and R_SplitTop_ScrollBarMoving) out of the stored value.
-                ' The pixel delta is added to the stored values unchanged, which lines up with the
-                ' screen because FloorImage_Disp leaves R_SplitRatio at 1.0.
-                Dim moveDistY As Integer = picIcon.Top - .StartPositionTop
-                Dim moveDistX As Integer = picIcon.Left - .StartPositionLeft
+                ' The pixel delta is divided by the display ratio, so a move at 150% stores the
+                ' distance on the floor at 100%.
+                Dim moveDistY As Integer = (picIcon.Top - .StartPositionTop) / R_SplitRatio
+                Dim moveDistX As Integer = (picIcon.Left - .StartPositionLeft) / R_SplitRatio
 
                 ' Leaving here still runs the Finally block, so KeyPreview and IconMoveInfo are
                 ' reset even when the icon did not move.
@@ -402,6 +402,7 @@ Partial Public Class PhoneKeySearch
             w_Image.Dispose()
 
             Me.PnlBase.Controls.Add(PicFloor)
+            PicFloor.SendToBack()
 
         Catch ex As System.Exception
 
@@ -440,7 +441,7 @@ Partial Public Class PhoneKeySearch
 
         ' 検索パターンに該当するデバイス配置情報を取得する
         MyBase.Text = "データを取得中 し ばらくお待ちください"
-        If cDev.DeviceSelect(272, cDev.KeyD_DevArrange, "", 0, 0, 0, 0, R_SplitName) = "OK" Then
+        If cDev.DeviceSelect(272, cDev.KeyD_DevArrange, R_DeviceChange, 0, 0, 0, 0, R_SplitName) = "OK" Then
 
             MyBase.Text = "データ取得完了"
 

@@ -58,6 +58,7 @@ Partial Public Class PhoneKeySearch
         R_SplitRatio = Val(Cmb_DispScaling.Text.Replace("%", "")) / 100
         PicFloor.Width = R_SplitWidth * R_SplitRatio
         PicFloor.Height = R_SplitHeight * R_SplitRatio
+        PicFloor.SizeMode = PictureBoxSizeMode.Zoom
         FloorImage_Center()
 
         'アイコン再配置

@@ -786,8 +786,8 @@ Public Class PhoneMigration
         MergeCnt = 0
         ' Rows are walked in the order PhoneRec_Read gives them, so one jcode/depart/status group
         ' is always a run of adjacent rows. The first row of each run is the base, and every later
-        ' row of the run is merged into it and marked deleted. A blank jcode always starts a new
-        ' run, so rows without a code are never merged.
+        ' row of the run that gives it a number is merged into it and marked deleted. A blank jcode
+        ' always starts a new run, so rows without a code are never merged.
         For i As Integer = 0 To PhoneRec_Cnt - 1
             ' Cleared so that only fills made in this run mark a row for update.
             PhoneRecMerged(i).UpdateFlg = ""
@@ -808,16 +808,17 @@ Public Class PhoneMigration
             Else
                 r_nextCnt = r_nextCnt + 1
                 r_nextNo = i
-                ' The return value is the base's flag, which stays "1" once any earlier row of the
-                ' group set it. A later row therefore adds to MergeCnt even when it fills nothing.
+                ' The return value is the base's flag, so it is cleared first to see whether this
+                ' row gave the base a number; only such a row is merged away and marked deleted.
+                ' A row whose numbers moved nowhere (電話, FAX, 携帯 ...) stays as it is.
+                Dim baseFlg As String = PhoneRecMerged(r_baseNo).UpdateFlg
+                PhoneRecMerged(r_baseNo).UpdateFlg = ""
                 If PhoneMergeJCode_SetPhone(PhoneRecMerged(r_baseNo), PhoneRecMerged(r_nextNo)) = "1" Then
                     MergeCnt = MergeCnt + 1
+                    PhoneRecMerged(r_nextNo).M01_DelFlg = "9"
+                    PhoneRecMerged(r_nextNo).UpdateFlg = "1"
                 End If
-                ' The row is marked deleted whether or not it gave the base any number. When
-                ' MergeCnt stays 0, these marks are never written, because PhoneRec_Update is not
-                ' called.
-                PhoneRecMerged(r_nextNo).M01_DelFlg = "9"
-                PhoneRecMerged(r_nextNo).UpdateFlg = "1"
+                If baseFlg = "1" Then PhoneRecMerged(r_baseNo).UpdateFlg = "1"
             End If
         Next
         LogDisp("　更新対象：" & MergeCnt & " 件")
