@@ -1751,12 +1751,10 @@ EndSec:
         ' Ini_Value survives only when no header row with this name exists. A found row with a
         ' blank column gives Val("") = 0.
         Col_Value = Ini_Value
-        For wCnt = 0 To Config_Cnt + 1
+        For wCnt = 0 To Config_Cnt
             ' Only the first row with this name and number 0 is used.
             If Trim(wk_PG) = Trim(Back_Config(wCnt).M90_configname) And Back_Config(wCnt).M90_number = 0 Then
-                ' The array index wCnt, not 0, is passed as the number. The value therefore comes
-                ' from the row whose number equals that index.
-                Col_Value = Val(Dat_Defalut_Array(wk_PG, wCnt, colname, Config_Cnt, Back_Config, Point))
+                Col_Value = Val(Dat_Defalut_Array(wk_PG, 0, colname, Config_Cnt, Back_Config, Point))
                 Exit For
             End If
         Next
@@ -1767,11 +1765,11 @@ EndSec:
         Dim wCnt As Integer
 
         Col_Value = Ini_Value
-        For wCnt = 0 To Config_Cnt + 1
+        For wCnt = 0 To Config_Cnt
             If Trim(wk_PG) = Trim(Back_Config(wCnt).M90_configname) And Back_Config(wCnt).M90_number = 0 Then
                 ' Same lookup as ConfigInt without Val, so a blank column returns its text, not
                 ' Ini_Value.
-                Col_Value = Dat_Defalut_Array(wk_PG, wCnt, colname, Config_Cnt, Back_Config, Point)
+                Col_Value = Dat_Defalut_Array(wk_PG, 0, colname, Config_Cnt, Back_Config, Point)
                 Exit For
             End If
         Next
@@ -1781,10 +1779,10 @@ EndSec:
         Dim wCnt As Integer
 
         Col_Value = Ini_Value
-        For wCnt = 0 To Config_Cnt + 1
+        For wCnt = 0 To Config_Cnt
             If Trim(wk_PG) = Trim(Back_Config(wCnt).M90_configname) And Back_Config(wCnt).M90_number = 0 Then
                 ' Same as ConfigInt, kept as Decimal.
-                Col_Value = Val(Dat_Defalut_Array(wk_PG, wCnt, colname, Config_Cnt, Back_Config, Point))
+                Col_Value = Val(Dat_Defalut_Array(wk_PG, 0, colname, Config_Cnt, Back_Config, Point))
                 Exit For
             End If
         Next

@@ -855,10 +855,11 @@ err_rtn:
         lstrSQL = "select * from M01_DevArrange"
         lstrSQL = lstrSQL & " Where delflg = '0'"
         If Trim(Wk_Cd1) <> "" Then
-            lstrSQL = lstrSQL & " AND   assetno        = '" & SqlText(Trim(Wk_Cd1)) & "'"
+            lstrSQL = lstrSQL & " AND  (assetno        = '" & SqlText(Trim(Wk_Cd1)) & "'"
             If Trim(Wk_Cd2) <> "" Then
                 lstrSQL = lstrSQL & " OR    yobi5     = '" & SqlText(Trim(Wk_Cd2)) & "'"
             End If
+            lstrSQL = lstrSQL & ")"
         ElseIf Trim(Wk_Cd2) <> "" Then
             lstrSQL = lstrSQL & " AND   yobi5     = '" & SqlText(Trim(Wk_Cd2)) & "'"
         Else

@@ -299,7 +299,7 @@ Partial Public Class ClassExcel
                                     If B > Col_Cnt Then
                                         B = 1
                                         cnt = cnt + 1
-                                        If cnt > (Page * 頁行) Then
+                                        If a + cnt > (Page * 頁行) Then
                                             Call UsageGuidePrint_NewPage(Page)
                                             cnt = 0
                                             a = Stline
@@ -317,7 +317,7 @@ Partial Public Class ClassExcel
                             Else
                                 cnt = cnt + 2
                             End If
-                            If cnt > (Page * 頁行) Then
+                            If a + cnt > (Page * 頁行) Then
                                 Call UsageGuidePrint_NewPage(Page)
                                 cnt = 0
                                 a = Stline
@@ -339,7 +339,7 @@ Partial Public Class ClassExcel
                                         ColCnt = ColCnt + 1
                                         If ColCnt > (Page * 頁行) Then
                                             Call UsageGuidePrint_NewPage(Page)
-                                            ColCnt = 1
+                                            ColCnt = Stline
                                             a = Stline
                                             cnt = 0
                                             B = 1
@@ -360,9 +360,10 @@ Partial Public Class ClassExcel
                                     B = B + 1
                                     If B > Col_Cnt Then
                                         B = 1
-                                        cnt = MaxSet
+                                        ' The next band starts one blank row below the lowest row written.
+                                        cnt = MaxSet + 1 - a
                                         MaxSet = 0
-                                        If cnt > (Page * 頁行) Then
+                                        If a + cnt > (Page * 頁行) Then
                                             Call UsageGuidePrint_NewPage(Page)
                                             cnt = 0
                                             a = Stline

@@ -153,7 +153,7 @@ Public Class ClassMail
                 If KeyMaskStatus <> "" Then
                     SqlCmd = SqlCmd & " AND status IN(" & Xs & ")"    '2015.10.17)
                 End If
-                SqlCmd = SqlCmd & " ORDER BY kananame, recordkey "
+                SqlCmd = SqlCmd & " ORDER BY tantouKana, recordkey "
             Case 11 '部順
                 SqlCmd = SqlCmd & " WHERE delflg = '0'"
                 If KeyMaskStatus <> "" Then

@@ -187,6 +187,8 @@ Partial Public Class ClassExcel
             Else
                 If Proc = "FacilityAssetsMeisai" Then
                     For SheetsBreak As Integer = 1 To SheetsCnt
+                        objSheet = objWorkbook.Sheets(SheetsBreak)
+                        FacilityAssets_Excel_Print(FontName, FontSize, DataGridView, Midasi_Gyo, DepName, objExcel, objSheet, SleepTime, DspCount)
                     Next
                 Else
                     objSheet = objWorkbook.Sheets(1)
@@ -198,7 +200,8 @@ Partial Public Class ClassExcel
             Sheet_Cnt = 1
             wrkYosin = ""
             Post_Colmn = 1
-            If DataGridView.Rows.Count <> 0 Then
+            ' FacilityAssets_Excel_Print has written the assets list above.
+            If DataGridView.Rows.Count <> 0 AndAlso Proc <> "FacilityAssetsMeisai" Then
                 If Trim(FloorName) <> "" Then
                     Select Case Proc
                         Case "Meisai", "Input"
@@ -607,8 +610,6 @@ Partial Public Class ClassExcel
                         DataColumn2 = CType(objSheet.UsedRange.Rows.Count, Long)
                         ' This deletes template rows left below the data. It also removes the
                         ' scratch cells, which sit on the first row after the data.
-                        ' "FacilityAssetsMeisai" is not listed, so its template rows and columns
-                        ' are kept.
                         objSheet.Range(DataColumn1 & ":" & DataColumn2).Delete()
                         ' The first column to delete is Columns.Count + Post_Colmn + 1. With a
                         ' number column, data ends at Columns.Count + 1. Without one, it ends at

@@ -558,25 +558,25 @@ Public Class PhoneNameEdit
                                         Exit For
                                     End If
                                     If Not Me.MeisaiGridView.Columns(insertColIndex + h + ColExte).ReadOnly Then
-                                        Dim wCell As DataGridViewTextBoxCell = DirectCast(wGrid.Rows(insertRowIndex).Cells(insertColIndex + h), DataGridViewTextBoxCell)
+                                        Dim wCell As DataGridViewTextBoxCell = DirectCast(wGrid.Rows(insertRowIndex).Cells(insertColIndex + h + ColExte), DataGridViewTextBoxCell)
                                         If wCell.MaxInputLength = 1 Then
                                             If SpsData(h) = "1" Then
-                                                MeisaiGridView(insertColIndex + h, insertRowIndex).Value = SpsData(h)
+                                                MeisaiGridView(insertColIndex + h + ColExte, insertRowIndex).Value = SpsData(h)
                                             Else
-                                                MeisaiGridView(insertColIndex + h, insertRowIndex).Value = "0"
+                                                MeisaiGridView(insertColIndex + h + ColExte, insertRowIndex).Value = "0"
                                             End If
                                         ElseIf wCell.MaxInputLength = 3 Then
                                             If SpsData(h) = "0" Then
-                                                If MeisaiCol_Type(insertColIndex + h + 1) = "Length" Then
-                                                    MeisaiGridView(insertColIndex + h, insertRowIndex).Value = "50"
+                                                If MeisaiCol_Type(insertColIndex + h + ColExte + 1) = "Length" Then
+                                                    MeisaiGridView(insertColIndex + h + ColExte, insertRowIndex).Value = "50"
                                                 Else
-                                                    MeisaiGridView(insertColIndex + h, insertRowIndex).Value = "999"
+                                                    MeisaiGridView(insertColIndex + h + ColExte, insertRowIndex).Value = "999"
                                                 End If
                                             Else
-                                                MeisaiGridView(insertColIndex + h, insertRowIndex).Value = SpsData(h)
+                                                MeisaiGridView(insertColIndex + h + ColExte, insertRowIndex).Value = SpsData(h)
                                             End If
                                         Else
-                                            MeisaiGridView(insertColIndex + h, insertRowIndex).Value = SpsData(h)
+                                            MeisaiGridView(insertColIndex + h + ColExte, insertRowIndex).Value = SpsData(h)
                                         End If
                                     End If
                                 Next
@@ -652,7 +652,8 @@ Public Class PhoneNameEdit
         Dim wCellTexBox As DataGridViewTextBoxCell = DirectCast(wGridView.Rows(e.RowIndex).Cells(e.ColumnIndex), DataGridViewTextBoxCell)
         If e.RowIndex <> wGridView.NewRowIndex Then
             'newCellがDirty状態の時だけ、検証を行う
-            If wGridView.IsCurrentRowDirty Then
+            If wGridView.IsCurrentRowDirty OrElse RowEdited Then
+                RowEdited = False
                 Dim wRowIndex = CInt(Me.MeisaiGridView.Rows(e.RowIndex).Cells(0).Value) - 1 ' No
                 Dim newValue As String
                 Dim textError As String = ""
@@ -668,11 +669,23 @@ Public Class PhoneNameEdit
                         e.Cancel = True
                     End If
                 End If
-                Call Me.DataSave(Me.TargetRows)
-                MainProc.cPhoneNamePreview?.NotifyProcess(Me.Name, "ValueChange", Me.RadioButton_List, "")
+                If Not e.Cancel Then Call Me.DataSave(Me.TargetRows)
+                If Not e.Cancel Then MainProc.cPhoneNamePreview?.NotifyProcess(Me.Name, "ValueChange", Me.RadioButton_List, "")
                 Me.MeisaiGridView.BeginEdit(True)
             End If
         End If
+    End Sub
+
+    ' Mono raises no RowValidating and its IsCurrentRowDirty misses committed edits, so a cell whose
+    ' edit ended changed is validated and saved here.
+    Private EditStartValue As String = ""
+    Private RowEdited As Boolean = False
+    Private Sub MeisaiGridView_CellBeginEdit(sender As Object, e As DataGridViewCellCancelEventArgs) Handles MeisaiGridView.CellBeginEdit
+        EditStartValue = CStr(MeisaiGridView(e.ColumnIndex, e.RowIndex).Value)
+    End Sub
+    Private Sub MeisaiGridView_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs) Handles MeisaiGridView.CellEndEdit
+        RowEdited = CStr(MeisaiGridView(e.ColumnIndex, e.RowIndex).Value) <> EditStartValue
+        If RowEdited Then MeisaiGridView_RowValidating(sender, New DataGridViewCellCancelEventArgs(e.ColumnIndex, e.RowIndex))
     End Sub
 
     Private Sub MeisaiGridView_SortCompare(sender As Object, e As DataGridViewSortCompareEventArgs) Handles MeisaiGridView.SortCompare

@@ -155,6 +155,7 @@ Public Class PhoneNamePreview
 
                 ' Rebuilds with the current type so that positions, titles and widths are read
                 ' again from the edit window.
+                Call Select_Config_PhoneName()
                 Call Switch_DispType(R_DispType)
                 Call MeisaiGrid_Disp()
         End Select

@@ -310,10 +310,8 @@ Public Class PhoneRecListEdit
 
             '一括置換項目選択部
             CmbField.Items.Clear()
-            For ii As Integer = 0 To MeisaiGridView.ColumnCount - 1
-                If MeisaiGridView.Columns(ii).HeaderText <> "" Then
-                    CmbField.Items.Add(MeisaiGridView.Columns(ii).HeaderText)
-                End If
+            For ii As Integer = 0 To MeisaiGridView.ColumnCount - 2
+                CmbField.Items.Add(MeisaiGridView.Columns(ii).HeaderText)
             Next
             If CmbField.Items.Count > 0 Then
                 CmbField.SelectedIndex = 0
@@ -472,6 +470,14 @@ Public Class PhoneRecListEdit
             MessageBox.Show("Error:" & ex.Message, "RowValidating", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
+    ' Mono raises no RowValidating and keeps no dirty state, so there a cell is saved when its edit ends changed.
+    Private EditStartValue As String = ""
+    Private Sub MeisaiGridView_CellBeginEdit(sender As Object, e As DataGridViewCellCancelEventArgs) Handles MeisaiGridView.CellBeginEdit
+        EditStartValue = CStr(MeisaiGridView(e.ColumnIndex, e.RowIndex).Value)
+    End Sub
+    Private Sub MeisaiGridView_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs) Handles MeisaiGridView.CellEndEdit
+        If CStr(MeisaiGridView(e.ColumnIndex, e.RowIndex).Value) <> EditStartValue AndAlso Me.ActiveControl?.Name <> BtnClose.Name Then Save_ChangeRec(e.RowIndex, e.ColumnIndex)
+    End Sub
     Private Sub MeisaiGridView_SortCompare(ByVal sender As Object, ByVal e As DataGridViewSortCompareEventArgs) Handles MeisaiGridView.SortCompare
         Try
             If MeisaiGridView.Columns(e.Column.Index).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight Then
@@ -540,6 +546,14 @@ Public Class PhoneRecListEdit
         Else
             Call SetFieldNameList(e.ColumnIndex)
         End If
+    End Sub
+    ' Mono raises CellMouseClick for data cells only; clicks on the headers and the corner are passed on here.
+    Private Sub MeisaiGridView_MouseClick(sender As Object, e As MouseEventArgs) Handles MeisaiGridView.MouseClick
+        Dim ht As DataGridView.HitTestInfo = MeisaiGridView.HitTest(e.X, e.Y)
+        Select Case ht.Type
+            Case DataGridViewHitTestType.ColumnHeader, DataGridViewHitTestType.RowHeader, DataGridViewHitTestType.TopLeftHeader
+                MeisaiGridView_CellMouseClick(sender, New DataGridViewCellMouseEventArgs(ht.ColumnIndex, ht.RowIndex, e.X, e.Y, e))
+        End Select
     End Sub
     'メニュー選択
     Private Sub MenuPhone_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles MenuPhone.ItemClicked
@@ -796,6 +810,12 @@ Public Class PhoneRecListEdit
     'SQL用フィールド名の取得
     Private Function GetCorrectFieldName(fieldName As String) As String
 
+        ' Fields that ClassPhone keeps in yobi columns (inputperson in yobi31 ...) are written there.
+        Dim w_classPhone As New DevClassLib.ClassPhone
+        Dim w_rec As DevClassLib.ClassPhone.Type_Phone = Nothing
+        w_classPhone.PhoneClear(w_rec)
+        w_classPhone.SetFieldData(fieldName.Trim, w_rec, vbTab)
+        If Array.IndexOf(w_rec.M01_Yobi, vbTab) >= 0 Then fieldName = "yobi" & Array.IndexOf(w_rec.M01_Yobi, vbTab)
         GetCorrectFieldName = fieldName.ToUpper.Trim
         Select Case GetCorrectFieldName
             Case "CHECK", "MEMO"
@@ -946,9 +966,9 @@ Public Class PhoneRecListEdit
                     If serchTxt = "" Then
                         If textVal2 = "" Then findRow = True
                     Else
-                        ' This test always uses substring matching and does not consult ChkExact.
-                        ' An empty search text matches only empty cells.
-                        If textVal2.Contains(serchTxt) Then findRow = True
+                        ' The same test as TargetCell_SetColor, so the rows replaced are the rows
+                        ' counted. An empty search text matches only empty cells.
+                        If If(ChkExact.Checked, textVal2 = serchTxt, textVal2.Contains(serchTxt)) Then findRow = True
                     End If
 
                     If findRow Then

@@ -16,10 +16,27 @@ Namespace Excel
 
         ' Kept only: the stand-in asks nothing anyway (SaveAs overwrites, Delete does not confirm).
         Public Property DisplayAlerts As Boolean = True
+        ' What Select chose last (a Range or a picture) and what Copy took.
+        Friend Selected As Object
+        Friend Copied As Range
 
         Public ReadOnly Property Workbooks As Workbooks
             Get
                 Return Books
+            End Get
+        End Property
+
+        Public ReadOnly Property Selection As Object
+            Get
+                Return Selected
+            End Get
+        End Property
+
+        ' The top left cell of the selected range.
+        Public ReadOnly Property ActiveCell As Range
+            Get
+                Dim r As Range = Selected
+                Return New Range(r.Sheet, r.R1, r.C1, r.R1, r.C1)
             End Get
         End Property
 
@@ -195,6 +212,17 @@ Namespace Excel
         End Sub
 
         Friend Sub ShowSheet(title As String, ws As IXLWorksheet)
+            Fill(title, ws)
+            If Not Visible Then Show()
+        End Sub
+
+        ' A print preview: modal, as Excel's, until the user closes it.
+        Friend Sub Preview(title As String, ws As IXLWorksheet)
+            Fill(title, ws)
+            ShowDialog()
+        End Sub
+
+        Private Sub Fill(title As String, ws As IXLWorksheet)
             Text = title
             Grid.Rows.Clear()
             Grid.Columns.Clear()
@@ -210,7 +238,6 @@ Namespace Excel
                     Grid.Rows(r - 1).HeaderCell.Value = r.ToString()
                 Next
             End If
-            If Not Visible Then Show()
         End Sub
     End Class
 

@@ -200,7 +200,63 @@ Namespace Excel
         Public Sub [Select]()
             Sheet.Ws.SelectedRanges.RemoveAll()
             Block().Select()
+            Sheet.Book.App.Selected = Me
         End Sub
+
+        ' Remembers the block for Worksheet.Paste and PasteSpecial, which read it when they run.
+        Public Sub Copy()
+            Sheet.Book.App.Copied = Me
+        End Sub
+
+        ' Only Paste 12 (xlPasteValuesAndNumberFormats) with Operation 4 (multiply), the one form
+        ' the project uses: the copied block, repeated over this one, multiplies each number here
+        ' (a blank counts as 0, text stays) and gives it its number format.
+        Public Sub PasteSpecial(Paste As Object, Operation As Object, SkipBlanks As Object, Transpose As Object)
+            If CInt(Paste) <> 12 OrElse CInt(Operation) <> 4 Then Throw New NotSupportedException("Only Paste:=12, Operation:=4 is served.")
+            Dim src = Sheet.Book.App.Copied
+            For r = R1 To R2
+                For c = C1 To C2
+                    Dim s = src.Sheet.Ws.Cell(src.R1 + (r - R1) Mod (src.R2 - src.R1 + 1), src.C1 + (c - C1) Mod (src.C2 - src.C1 + 1))
+                    Dim t = Sheet.Ws.Cell(r, c)
+                    If s.DataType = XLDataType.Number AndAlso (t.IsEmpty() OrElse t.DataType = XLDataType.Number) Then
+                        t.Value = If(t.IsEmpty(), 0, t.GetDouble()) * s.GetDouble()
+                    End If
+                    t.Style.NumberFormat.Format = s.Style.NumberFormat.Format
+                Next
+            Next
+        End Sub
+
+        Public WriteOnly Property NumberFormatLocal As String
+            Set(value As String)
+                Style().NumberFormat.Format = value
+            End Set
+        End Property
+
+        ' Only constants are written this way by the project ("1").
+        Public WriteOnly Property FormulaR1C1 As String
+            Set(value As String)
+                Me.Value = value
+            End Set
+        End Property
+
+        ' The rows of the block; for the whole sheet also the height of rows yet to come.
+        Public WriteOnly Property RowHeight As Double
+            Set(value As Double)
+                If WholeColumns Then
+                    Sheet.Ws.RowHeight = value
+                    Sheet.Ws.Rows().Height = value
+                Else
+                    Sheet.Ws.Rows(R1, R2).Height = value
+                End If
+            End Set
+        End Property
+
+        ' xlPageBreakManual (-4135), the only value the project sets: a page break above the block.
+        Public WriteOnly Property PageBreak As Integer
+            Set(value As Integer)
+                Sheet.Ws.PageSetup.AddHorizontalPageBreak(R1 - 1)
+            End Set
+        End Property
 
         Public Sub ClearContents()
             If WholeRows AndAlso WholeColumns Then

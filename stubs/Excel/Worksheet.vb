@@ -1,5 +1,5 @@
-' Stand-in for Excel's Worksheet and the objects it hands out (PageSetup, Shapes, Shape,
-' Hyperlinks, AutoFilter), part of the Excel.Application stand-in (Application.vb). Only the
+' Stand-in for Excel's Worksheet and the objects it hands out (PageSetup, Shapes, Pictures,
+' Shape, Hyperlinks, AutoFilter), part of the Excel.Application stand-in (Application.vb). Only the
 ' members the project calls; the work is done on a ClosedXML worksheet.
 Imports ClosedXML.Excel
 Imports ClosedXML.Excel.Drawings
@@ -70,8 +70,10 @@ Namespace Excel
             End Set
         End Property
 
+        ' Rows(n), or Rows("1:36").
         Public ReadOnly Property Rows(Optional Index As Object = Nothing) As Range
             Get
+                If TypeOf Index Is String AndAlso CStr(Index).Contains(":") Then Return Excel.Range.Parse(Me, CStr(Index))
                 Return Cells.Rows(Index)
             End Get
         End Property
@@ -103,6 +105,42 @@ Namespace Excel
                 Return New Shapes(Me)
             End Get
         End Property
+
+        ' Pictures.Insert(file), or Pictures(n): the sheet's n-th picture.
+        Public ReadOnly Property Pictures(Optional Index As Object = Nothing) As Object
+            Get
+                If Index Is Nothing Then Return New Pictures(Me)
+                Return New Shape(Ws.Pictures.ElementAt(CInt(Index) - 1), Book.App)
+            End Get
+        End Property
+
+        ' Pastes what Range.Copy took, values and formats (whole rows also their heights), with its
+        ' top left at Destination, in place of what was there (blanks too).
+        Public Sub Paste(Destination As Object)
+            Dim src = Book.App.Copied, dest As Range = Destination
+            Ws.Range(dest.R1, dest.C1, dest.R1 + src.R2 - src.R1, dest.C1 + src.C2 - src.C1).Clear()
+            Dim lastCol = src.Sheet.Ws.LastColumnUsed(XLCellsUsedOptions.All)
+            If lastCol IsNot Nothing Then
+                src.Sheet.Ws.Range(src.R1, src.C1, src.R2, Math.Min(src.C2, lastCol.ColumnNumber())).CopyTo(Ws.Cell(dest.R1, dest.C1))
+            End If
+            If src.C1 = 1 AndAlso src.C2 = MaxCol Then
+                For r = src.R1 To src.R2
+                    Ws.Row(dest.R1 + r - src.R1).Height = src.Sheet.Ws.Row(r).Height
+                Next
+            End If
+        End Sub
+
+        ' A printer is a device: the preview is the sheet in a window of its own, modal as Excel's,
+        ' until the user closes it.
+        Public Sub PrintPreview()
+            Using w As New SheetWindow()
+                w.Preview("印刷プレビュー - " & Book.Name, Ws)
+            End Using
+        End Sub
+
+        ' No printer is driven; the sheet is not printed.
+        Public Sub PrintOut()
+        End Sub
 
         Public ReadOnly Property Hyperlinks As Hyperlinks
             Get
@@ -155,12 +193,16 @@ Namespace Excel
             End Set
         End Property
 
-        ' "$A$1:$N$26", or "" when the sheet has no print area.
-        Public ReadOnly Property PrintArea As String
+        ' "$A$1:$N$26", or "" when the sheet has no print area; setting "" removes it.
+        Public Property PrintArea As String
             Get
                 Dim area = Ws.PageSetup.PrintAreas.FirstOrDefault()
                 Return If(area Is Nothing, "", area.RangeAddress.ToStringFixed())
             End Get
+            Set(value As String)
+                Ws.PageSetup.PrintAreas.Clear()
+                If value <> "" Then Ws.PageSetup.PrintAreas.Add(value)
+            End Set
         End Property
     End Class
 
@@ -174,7 +216,7 @@ Namespace Excel
         ' Positions and sizes are in points; a size of 0 keeps the picture's own size.
         Public Function AddPicture(Filename As Object, LinkToFile As Object, SaveWithDocument As Object,
                                    Left As Object, Top As Object, Width As Object, Height As Object) As Shape
-            Dim pic As New Shape(Sheet.Ws.AddPicture(IO.Path.GetFullPath(CStr(Filename))))
+            Dim pic As New Shape(Sheet.Ws.AddPicture(IO.Path.GetFullPath(CStr(Filename))), Sheet.Book.App)
             pic.Left = CDbl(Left)
             pic.Top = CDbl(Top)
             If CDbl(Width) > 0 Then pic.Width = CDbl(Width)
@@ -183,13 +225,44 @@ Namespace Excel
         End Function
     End Class
 
-    ' A picture. Excel measures in points; ClosedXML in pixels at 96 dpi.
+    Public Class Pictures
+        Private ReadOnly Sheet As Worksheet
+
+        Friend Sub New(sheet As Worksheet)
+            Me.Sheet = sheet
+        End Sub
+
+        ' At its own size, with its top left at the selected cell (A1 when the selection is elsewhere).
+        Public Function Insert(Filename As Object) As Shape
+            Dim pic = Sheet.Ws.AddPicture(IO.Path.GetFullPath(CStr(Filename)))
+            Dim at = TryCast(Sheet.Book.App.Selected, Range)
+            If at IsNot Nothing AndAlso at.Sheet.Ws Is Sheet.Ws Then pic.MoveTo(Sheet.Ws.Cell(at.R1, at.C1))
+            Return New Shape(pic, Sheet.Book.App) With {.LockAspectRatio = True}
+        End Function
+    End Class
+
+    ' A picture (also its own ShapeRange). Excel measures in points; ClosedXML in pixels at 96 dpi.
     Public Class Shape
         Private Const PxPerPt As Double = 96 / 72
         Private ReadOnly Pic As IXLPicture
+        Private ReadOnly App As Application
 
-        Friend Sub New(pic As IXLPicture)
+        Friend Sub New(pic As IXLPicture, app As Application)
             Me.Pic = pic
+            Me.App = app
+        End Sub
+
+        ' True: setting the height or width scales the other too.
+        Public Property LockAspectRatio As Boolean
+
+        Public ReadOnly Property ShapeRange As Shape
+            Get
+                Return Me
+            End Get
+        End Property
+
+        Public Sub [Select]()
+            App.Selected = Me
         End Sub
 
         Public Sub ScaleHeight(Factor As Object, RelativeToOriginalSize As Object)
@@ -205,6 +278,7 @@ Namespace Excel
                 Return Pic.Width / PxPerPt
             End Get
             Set(value As Double)
+                If LockAspectRatio Then Pic.Height = CInt(Pic.Height * value * PxPerPt / Pic.Width)
                 Pic.Width = CInt(value * PxPerPt)
             End Set
         End Property
@@ -214,6 +288,7 @@ Namespace Excel
                 Return Pic.Height / PxPerPt
             End Get
             Set(value As Double)
+                If LockAspectRatio Then Pic.Width = CInt(Pic.Width * value * PxPerPt / Pic.Height)
                 Pic.Height = CInt(value * PxPerPt)
             End Set
         End Property
