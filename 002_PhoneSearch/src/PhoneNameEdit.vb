@@ -653,7 +653,6 @@ Public Class PhoneNameEdit
         If e.RowIndex <> wGridView.NewRowIndex Then
             'newCellがDirty状態の時だけ、検証を行う
             If wGridView.IsCurrentRowDirty OrElse RowEdited Then
-                RowEdited = False
                 Dim wRowIndex = CInt(Me.MeisaiGridView.Rows(e.RowIndex).Cells(0).Value) - 1 ' No
                 Dim newValue As String
                 Dim textError As String = ""
@@ -671,13 +670,13 @@ Public Class PhoneNameEdit
                 End If
                 If Not e.Cancel Then Call Me.DataSave(Me.TargetRows)
                 If Not e.Cancel Then MainProc.cPhoneNamePreview?.NotifyProcess(Me.Name, "ValueChange", Me.RadioButton_List, "")
-                Me.MeisaiGridView.BeginEdit(True)
+                If Not RowEdited Then Me.MeisaiGridView.BeginEdit(True)
             End If
         End If
     End Sub
 
     ' Mono raises no RowValidating and its IsCurrentRowDirty misses committed edits, so a cell whose
-    ' edit ended changed is validated and saved here.
+    ' edit ended changed is validated and saved here (the grid is moving on, so no edit is restarted).
     Private EditStartValue As String = ""
     Private RowEdited As Boolean = False
     Private Sub MeisaiGridView_CellBeginEdit(sender As Object, e As DataGridViewCellCancelEventArgs) Handles MeisaiGridView.CellBeginEdit
@@ -686,6 +685,7 @@ Public Class PhoneNameEdit
     Private Sub MeisaiGridView_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs) Handles MeisaiGridView.CellEndEdit
         RowEdited = CStr(MeisaiGridView(e.ColumnIndex, e.RowIndex).Value) <> EditStartValue
         If RowEdited Then MeisaiGridView_RowValidating(sender, New DataGridViewCellCancelEventArgs(e.ColumnIndex, e.RowIndex))
+        RowEdited = False
     End Sub
 
     Private Sub MeisaiGridView_SortCompare(sender As Object, e As DataGridViewSortCompareEventArgs) Handles MeisaiGridView.SortCompare

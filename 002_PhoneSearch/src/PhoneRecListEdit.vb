@@ -324,7 +324,9 @@ Public Class PhoneRecListEdit
         '行数設定（ヘッダー設定後の行数設定で一瞬列データが操作できなくなる不具合回避のため行数設定前に列設定を行う）
         Try
             ' Setting the count to zero first drops all existing rows, so no values or styles
-            ' carry over from the previous list.
+            ' carry over from the previous list. Mono keeps the current cell of removed rows, so it
+            ' is cleared first.
+            MeisaiGridView.CurrentCell = Nothing
             MeisaiGridView.RowCount = 0
             MeisaiGridView.RowCount = PhoneRec_Cnt
             Application.DoEvents()
