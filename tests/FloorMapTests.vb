@@ -179,10 +179,14 @@ Public Class FloorMapTests
         Raise(f.PicFloor, "OnDoubleClick", EventArgs.Empty)
         Dim grid = PhoneSearch.MainProc.cPhoneIconSearch.GridView1
         Raise(grid, "OnCellMouseDown", New DataGridViewCellMouseEventArgs(1, 0, 5, 5, Mouse(MouseButtons.Left, 5, 5)))
+        ' The icon's object name comes from its file name, even where the folder has a "-" in it.
+        Dim icon = Path.Combine(site, "Data", "Icon", Path.GetFileName(PhoneSearch.MainProc.iconPath.Replace("\", "/")))
+        PhoneSearch.MainProc.iconPath = icon
         Cursor.Position = f.PicFloor.PointToScreen(New Drawing.Point(450, 300))
         Raise(f.PicFloor, "OnMouseMove", Mouse(MouseButtons.None, 450, 300))
         Assert.Equal("291 264", Spot("00000011"))
         Assert.Equal("本館1F.jpg", Db("SELECT yobi3 FROM M01_DevArrange WHERE arrangecode = '00000011'"))
+        Assert.Equal("フロア", Db("SELECT remarks FROM M90_Config WHERE configname = 'DevIcon' AND yobi20 = '" & icon & "'"))
         f.BtnRoot.PerformClick()
         Assert.Equal(8, Codes().Length)
     End Sub
@@ -274,7 +278,7 @@ Public Class FloorMapTests
 
     <Fact>
     Public Sub PrintPutsTheFloorIntoTheA4Template()
-        f.BtnPrint.PerformClick()
+        Ui.Answering("OK", Sub() f.BtnPrint.PerformClick())
         Assert.True(File.Exists(Path.Combine(site, "Data", "DevArrangeJpegOutput", "FloorImageTmp.png")))
         Using wb As New ClosedXML.Excel.XLWorkbook(Path.Combine(site, "Data", "DevArrangeJpegOutput", "FloorImageTmp.xlsx"))
             Assert.Equal(1, wb.Worksheet("フロア図面").Pictures.Count)

@@ -105,9 +105,9 @@ Partial Public Class PhoneKeySearch
         Else
 
             Dim wObjName As String = ""
-            ' The object name is the text after the first "-" up to "(": "x-Desk(2).png" gives
-            ' "Desk". Without a "-", Str(1) throws and the name stays empty.
-            Dim Str() As String = iconPath.Split("-"c)
+            ' The object name is the text of the file name after its first "-" up to "(":
+            ' "x-Desk(2).png" gives "Desk". Without a "-", Str(1) throws and the name stays empty.
+            Dim Str() As String = iconPath.Substring(iconPath.LastIndexOfAny({"\"c, "/"c}) + 1).Split("-"c)
             Try
                 wObjName = Str(1).Split("(")(0)
             Catch ex As Exception
