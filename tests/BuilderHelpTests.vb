@@ -88,7 +88,8 @@ Public Class BuilderHelpTests
         Ui.Answering("OK", Sub() sb.Pf_OK.PerformClick())
         Assert.Equal({"Lbl101:新ラベル", "Lbl102:氏名"}, Query(site, "SELECT yobi3||':'||yobi4 FROM M90_Config WHERE configname='PhoneDetail1' AND yobi3 IN ('Lbl101','Lbl102','LblPost') ORDER BY yobi3"))
         Dim d = Shown(New PhoneDetail("Add", "U001", "", ""))
-        Assert.Equal(New Drawing.Rectangle(220, 50, 150, 25), Find(Of Control)(d, "TxtSerialNo").Bounds)
+        Dim box = Find(Of Control)(d, "TxtSerialNo")                        ' a text box's height follows its font
+        Assert.Equal({220, 50, 150}, {box.Left, box.Top, box.Width})
         Assert.Equal("新ラベル", Find(Of Control)(d, "Lbl101").Text)
         Assert.Empty(d.Controls.Find("LblPost", True))
     End Sub
