@@ -33,6 +33,14 @@ Public Class DataLayerTests
         Assert.Equal({"外科"}, Query(site, "SELECT depart FROM M01_Phone WHERE recordkey = 'P00000100'"))
     End Sub
 
+    ' The SQL Server path connected through a Connection it never created.
+    <Fact>
+    Public Sub SqlServerSettingsConnectToTheNamedCatalog()
+        File.WriteAllLines(Path.Combine(site, "DEFAULT_P.ini"), {"DBNAME=SQLSV", "ConnecProvider=SQLOLEDB;", "ConnecDataTypeCompatibility=80;", "ConnecDataSource=localhost;", "ConnecInitialCatalog=..\..\..\..\Data\PhoneSearch.db;", "ConnecUserID=sa;", "ConnecPassword=;"})
+        Assert.Equal("OK", New DevClassLib.ClassCommon().Get_Defalut_Read("..\..\..\..\DEFAULT_P.ini"))
+        ScreenConfigIsRead()
+    End Sub
+
     <Fact>
     Public Sub UserIsFoundByCodeAndDivision()
         Dim names As New DevClassLib.ClassName

@@ -134,6 +134,7 @@ Public Class ClassDB
         cnn_ac = cnn_ac & "User ID=" & ConnectUSID & "Password=" & ConnectPASS
         ' The return value is always 0. A failed open throws from Open instead.
         Ado_Connect = 0
+        _cnn = New ADODB.Connection
         _cnn.ConnectionString = cnn_ac
         _cnn.Open()
     End Function
