@@ -37,11 +37,6 @@ Public Class BuilderHelpTests
     Private Shared Sub Drag(c As Control, dx As Integer, dy As Integer)
         Mouse(c, "MouseDown", 2, 2) : Mouse(c, "MouseMove", 2 + dx, 2 + dy) : Mouse(c, "MouseUp", 2 + dx, 2 + dy)
     End Sub
-    Private Shared Sub Choose(menu As ContextMenuStrip, text As String)
-        Dim item = menu.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = text)
-        GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(menu, {New ToolStripItemClickedEventArgs(item)})
-        Application.DoEvents()
-    End Sub
     ' Types value into a property grid row and ends the edit, as the grid does.
     Private Shared Sub EditCell(g As DataGridView, row As Integer, value As String)
         g.Item(1, row).Value = value

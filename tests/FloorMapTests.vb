@@ -16,11 +16,6 @@ Public Class FloorMapTests
         Ui.Answering("No", Sub() Application.OpenForms.Cast(Of Form)().Reverse().ToList().ForEach(Sub(x) x.Close()))
     End Sub
 
-    Private Shared Sub Raise(c As Object, name As String, e As EventArgs)
-        c.GetType().GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(c, {e})
-        Application.DoEvents()
-    End Sub
-
     Private Shared Function Mouse(button As MouseButtons, x As Integer, y As Integer) As MouseEventArgs
         Return New MouseEventArgs(button, 1, x, y, 0)
     End Function
@@ -39,7 +34,7 @@ Public Class FloorMapTests
     End Sub
 
     Private Sub Choose(text As String)
-        Raise(f.MenuPhone, "OnItemClicked", New ToolStripItemClickedEventArgs(f.MenuPhone.Items.Cast(Of ToolStripItem)().First(Function(i) i.Text.StartsWith(text))))
+        Ui.Choose(f.MenuPhone, text)
     End Sub
 
     Private Function Menu() As String()

@@ -48,11 +48,6 @@ Public Class MainWindowTests
     End Sub
 
     ' Raises a control's protected On<event> as the window system does on a click.
-    Private Shared Sub Raise(target As Object, onEvent As String, e As EventArgs)
-        target.GetType().GetMethod(onEvent, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(target, {e})
-        Application.DoEvents()
-    End Sub
-
     ' A right click on a grid cell (row -1: the column header).
     Private Sub RightClick(col As Integer, row As Integer)
         Dim r = main.GridPhone.GetCellDisplayRectangle(col, row, False)
@@ -60,7 +55,7 @@ Public Class MainWindowTests
     End Sub
 
     Private Sub Choose(text As String)
-        Raise(main.MenuPhone, "OnItemClicked", New ToolStripItemClickedEventArgs(main.MenuPhone.Items.Cast(Of ToolStripItem).First(Function(i) i.Text.StartsWith(text))))
+        Ui.Choose(main.MenuPhone, text)
     End Sub
 
     Private Sub Tab(name As String)

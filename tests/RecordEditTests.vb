@@ -29,17 +29,10 @@ Public Class RecordEditTests
                             End Sub
         tm.Start()
     End Sub
-    Private Shared Sub Raise(target As Object, name As String, args As EventArgs)
-        target.GetType().GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(target, {args})
-        Application.DoEvents()
-    End Sub
     ' A mouse click on the grid at the cell (-1: a header).
     Private Shared Sub Click(g As DataGridView, col As Integer, row As Integer, Optional button As MouseButtons = MouseButtons.Right)
         Dim r = g.GetCellDisplayRectangle(col, row, False)
         Raise(g, "OnMouseClick", New MouseEventArgs(button, 1, r.X + 3, r.Y + 3, 0))
-    End Sub
-    Private Shared Sub Choose(menu As ContextMenuStrip, item As String)
-        Raise(menu, "OnItemClicked", New ToolStripItemClickedEventArgs(menu.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = item)))
     End Sub
     Private Shared Function RowOf(g As DataGridView, name As String) As Integer
         Return g.Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells.Cast(Of DataGridViewCell).Any(Function(c) CStr(c.Value) = name)).Index

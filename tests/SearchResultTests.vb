@@ -259,13 +259,6 @@ Friend Module ListWindow
         Click(g, r.X + 3, r.Y + 3)
     End Sub
 
-    ''' <summary>Clicks the item of the open context menu.</summary>
-    Sub Choose(menu As ContextMenuStrip, text As String)
-        Dim item = menu.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = text)
-        GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(menu, {New ToolStripItemClickedEventArgs(item)})
-        Application.DoEvents()
-    End Sub
-
     ''' <summary>Runs act once on the first shown form of type T (that match accepts), such as a dialog opened meanwhile.</summary>
     Sub WhenOpen(Of T As Form)(act As Action(Of T), Optional match As Func(Of T, Boolean) = Nothing)
         Dim tm As New Timer With {.Interval = 100}

@@ -27,6 +27,18 @@ Public Module Ui
         Next
     End Sub
 
+    ''' <summary>Calls the target's protected On... method, as a real event does, and lets it run.</summary>
+    Public Sub Raise(target As Object, onEvent As String, e As EventArgs)
+        target.GetType().GetMethod(onEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(target, {e})
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Clicks the menu item with that text, or else the first one starting with it (Mono's PerformClick raises no ItemClicked).</summary>
+    Public Sub Choose(menu As ToolStrip, text As String)
+        Dim items = menu.Items.Cast(Of ToolStripItem)()
+        Raise(menu, "OnItemClicked", New ToolStripItemClickedEventArgs(If(items.FirstOrDefault(Function(i) i.Text = text), items.First(Function(i) i.Text.StartsWith(text)))))
+    End Sub
+
     ''' <summary>Shows the form and lets it finish loading.</summary>
     Public Function Shown(Of T As Form)(form As T) As T
         form.Show()
