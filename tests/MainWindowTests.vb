@@ -211,6 +211,29 @@ Public Class MainWindowTests
         Assert.Equal(3, Rows().Length)
     End Sub
 
+    ' With the database watch on, admin mode watches the database file (MdbPath is written with
+    ' backslashes); a write from elsewhere reopens the inquiry list, once.
+    <Fact>
+    Public Sub DatabaseWatchReopensTheInquiryListOnAWrite()
+        TestSite.Query(site, "UPDATE M90_Config SET yobi45 = '1' WHERE configname = 'PhoneKeySearch' AND number = 0")
+        Dim watching = Shown(New PhoneKeySearch())
+        Replying({"admin"}, Sub() watching.BtnSysMenu.PerformClick())
+        Dim opened = cPhoneContactList
+        TestSite.Query(site, "UPDATE M01_Phone SET post = '主任' WHERE recordkey = 'P00000001'")
+        Dim wait = Sub(count As Integer)
+                       For i = 1 To count
+                           Threading.Thread.Sleep(50)
+                           Application.DoEvents()
+                       Next
+                   End Sub
+        wait(40)
+        Dim reopened = cPhoneContactList
+        Assert.NotSame(opened, reopened)
+        ' Its own reading of the database must not reopen it again.
+        wait(20)
+        Assert.Same(reopened, cPhoneContactList)
+    End Sub
+
     <Fact>
     Public Sub DepartmentPasswordOpensItsListAndPersonalPasswordEntersAdminMode()
         EnterAdminMode("U001|naika")

@@ -369,11 +369,10 @@ Partial Public Class PhoneKeySearch
                 Dim mdbPath As String = classCmn.GetDefault("MdbPath")
                 Dim mdbFileName As String = classCmn.GetDefault("MdbName")
 
-                watcher.Path = mdbPath
-                ' With LastAccess in the filter, an access-time update on the database file also
-                ' raises Changed.
+                watcher.Path = mdbPath.Replace("\", IO.Path.DirectorySeparatorChar)
+                ' Only writes count: a read of the database (as the reopened contact list does) raises no Changed.
                 watcher.NotifyFilter =
-                        (System.IO.NotifyFilters.LastAccess Or System.IO.NotifyFilters.LastWrite Or
+                        (System.IO.NotifyFilters.LastWrite Or
                          System.IO.NotifyFilters.FileName Or System.IO.NotifyFilters.DirectoryName)
                 watcher.Filter = mdbFileName
                 '変更があったらwatcher_Changedが実行されるようにする
