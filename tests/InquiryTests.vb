@@ -42,6 +42,15 @@ Public Class InquiryTests
         Return PhoneSearch.MainProc.cPhoneContactList
     End Function
 
+    ' Under the project's fonts.conf a button in the default font (as a message box's) and the form's 参照
+    ' button show their captions: inside the border, not only the face colour.
+    <Fact>
+    Public Sub ButtonsShowTheirCaptions()
+        For Each b In {New Button With {.Text = "OK"}, Ui.Find(Of Button)(Contact(""), "BtnFile")}
+            Assert.True(Ui.InkIn(b, Drawing.Rectangle.Inflate(b.ClientRectangle, -3, -3)), b.Text)
+        Next
+    End Sub
+
     <Fact>
     Public Sub ContactPreviewAndSendSavesMailsAndCopiesTheAttachment()
         Dim doc = Path.Combine(site, "図面.txt")

@@ -46,6 +46,14 @@ Public Module Ui
         Return form
     End Function
 
+    ''' <summary>Whether the control, painted into a bitmap, shows ink (a dark pixel) inside area, 2 pixels in from its edges.</summary>
+    Public Function InkIn(control As Control, area As Drawing.Rectangle) As Boolean
+        Using bmp As New Drawing.Bitmap(control.Width, control.Height)
+            control.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, control.Width, control.Height))
+            Return Enumerable.Range(area.Left + 2, area.Width - 4).Any(Function(x) Enumerable.Range(area.Top + 2, area.Height - 4).Any(Function(y) bmp.GetPixel(x, y).GetBrightness() < 0.5))
+        End Using
+    End Function
+
     ''' <summary>The control of that name anywhere on the form.</summary>
     Public Function Find(Of T As Control)(form As Control, name As String) As T
         Return CType(form.Controls.Find(name, True).First(), T)
