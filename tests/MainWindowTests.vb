@@ -54,6 +54,12 @@ Public Class MainWindowTests
         Raise(main.GridPhone, "OnMouseClick", New MouseEventArgs(MouseButtons.Right, 1, r.X + 3, r.Y + 3, 0))
     End Sub
 
+    ' A left press on a grid row, which makes it the current row.
+    Private Sub Press(row As Integer)
+        Dim r = main.GridPhone.GetCellDisplayRectangle(0, row, False)
+        Raise(main.GridPhone, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 3, r.Y + 3, 0))
+    End Sub
+
     Private Sub Choose(text As String)
         Ui.Choose(main.MenuPhone, text)
     End Sub
@@ -91,6 +97,19 @@ Public Class MainWindowTests
         Assert.Equal({"Smith John/アナログ"}, Rows())
         Tab("全表示")
         Assert.Equal(13, Rows().Length)
+    End Sub
+
+    ' Mono's grid threw when the list was emptied for a reload while the filter hid rows above the current row.
+    <Fact>
+    Public Sub TabChangeAfterAClickOnAFilteredListShowsTheTab()
+        For Each admin In {False, True}
+            If admin Then EnterAdminMode("admin")
+            Tab("全表示")
+            main.ChkNurse.Checked = True
+            Press(RowOf("井上 花子"))
+            Tab("ア行")
+            Assert.Equal({"井上 花子/PHS"}, Rows())
+        Next
     End Sub
 
     <Fact>

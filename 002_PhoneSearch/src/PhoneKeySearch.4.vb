@@ -123,6 +123,7 @@ Partial Public Class PhoneKeySearch
 
     Private Sub MeisaiGrid_Disp()
 
+        GridPhone.CurrentCell = Nothing
         GridPhone.RowCount = 0
         GridPhone.RowCount = PhoneRec_Cnt
 
@@ -194,6 +195,7 @@ Partial Public Class PhoneKeySearch
 
 
         Dim cPhone As New DevClassLib.ClassPhone
+        GridPhone.CurrentCell = Nothing
         GridPhone.RowCount = 0
 
         PhoneRecMulti = Nothing
