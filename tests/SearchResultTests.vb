@@ -163,6 +163,18 @@ Public Class SearchResultTests
         AssertNames(d, "青木 太郎", "山田 誠", "井上 花子")
     End Sub
 
+    ' Mono's grid threw when the list was emptied for a reload while the filter hid rows above the current row.
+    <Fact>
+    Public Sub ReloadAfterAClickOnAFilteredListShowsTheList()
+        Dim d = Search("#floor * 1F")
+        d.ChkOfficework.Checked = True
+        Dim r = d.GridPhone.GetCellDisplayRectangle(0, RowOf(d.GridPhone, "Smith John"), False)
+        Raise(d.GridPhone, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 3, r.Y + 3, 0))
+        RightClick(d.GridPhone, 0, RowOf(d.GridPhone, "Smith John"))
+        Choose(d.MenuPhone, "一覧再表示")
+        AssertNames(d, "Smith John")
+    End Sub
+
     <Fact>
     Public Sub ExcelOutputWritesTheShownRows()
         Dim d = Search("内科")

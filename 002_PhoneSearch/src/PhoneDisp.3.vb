@@ -77,6 +77,7 @@ Partial Public Class PhoneDisp
         If arySyurui.Length <> 5 Then ReDim Preserve arySyurui(4)
         Dim Cls_Phone As New DevClassLib.ClassPhone
 
+        GridPhone.CurrentCell = Nothing
         GridPhone.RowCount = 0
 
         PhoneRecMulti = Nothing
