@@ -155,4 +155,19 @@ Public Class ChangeHistoryTests
         Assert.Equal({"00000002", "00000003"}, Query(site, "SELECT jnlrecordkey FROM M20_MainJournal WHERE delflg = '9' ORDER BY 1"))
         Assert.Equal(2, h.MeisaiGridView.RowCount)
     End Sub
+
+    ' Mono's grid threw when the list was emptied for a reload while the filter hid rows above the current row.
+    <Fact>
+    Public Sub JournalDeleteInAFilteredListShowsTheListAgain()
+        Dim h = OpenJournal()
+        RightClick(h.MeisaiGridView, 6, -1)
+        For Each n As TreeNode In h.FilterTreeView.Nodes
+            n.Checked = n.Text = "高橋 学"
+        Next
+        h.BtnFilterDisp.PerformClick()
+        RightClick(h.MeisaiGridView, -1, RowOf(h.MeisaiGridView, "14"))
+        Answering("OK", Sub() Choose(h.MenuPhone, "削除"))
+        Assert.Equal({"00000004"}, Query(site, "SELECT jnlrecordkey FROM M20_MainJournal WHERE delflg = '9'"))
+        Assert.Equal(3, h.MeisaiGridView.RowCount)
+    End Sub
 End Class

@@ -376,6 +376,7 @@ Public Class PhoneHisListEdit
         Try
             ' Resetting to 0 first drops all old rows and their cell styles, so the fill below
             ' starts from empty rows.
+            MeisaiGridView.CurrentCell = Nothing
             MeisaiGridView.RowCount = 0
             MeisaiGridView.RowCount = JournalRec_Cnt
             Application.DoEvents()
