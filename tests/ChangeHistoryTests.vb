@@ -58,14 +58,19 @@ Public Class ChangeHistoryTests
         Assert.Equal(165, c.GridPhone.Columns(2).Width)
     End Sub
 
+    ' Mono's grid threw on the reload when the filter hid rows above the clicked row.
     <Fact>
-    Public Sub HeaderFilterShowsTheCheckedValues()
+    Public Sub HeaderFilterShowsTheCheckedValuesAlsoAfterAReload()
         Dim c = OpenChanges()
         RightClick(c.GridPhone, 0, -1)
         For Each n As TreeNode In c.FilterTreeView.Nodes
             n.Checked = n.Text = "木村 さくら"
         Next
         c.BtnFilterDisp.PerformClick()
+        Assert.Equal({"木村 さくら|修正:PHS|5003|5004"}, Changes(c))
+        Dim r = c.GridPhone.GetCellDisplayRectangle(0, RowOf(c.GridPhone, "木村 さくら"), False)
+        Raise(c.GridPhone, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 3, r.Y + 3, 0))
+        c.BtnRedisp.PerformClick()
         Assert.Equal({"木村 さくら|修正:PHS|5003|5004"}, Changes(c))
     End Sub
 

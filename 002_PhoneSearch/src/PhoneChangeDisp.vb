@@ -529,6 +529,7 @@ Public Class PhoneChangeDisp
         Dim ChangeRec As New ClassMainJournal.Type_PhoneMainJournal
 
         '明細行数設定
+        GridPhone.CurrentCell = Nothing
         GridPhone.RowCount = 0
 
         'マスター一覧データをコピー
