@@ -58,14 +58,19 @@ Public Class ChangeHistoryTests
         Assert.Equal(165, c.GridPhone.Columns(2).Width)
     End Sub
 
+    ' Mono's grid threw on the reload when the filter hid rows above the clicked row.
     <Fact>
-    Public Sub HeaderFilterShowsTheCheckedValues()
+    Public Sub HeaderFilterShowsTheCheckedValuesAlsoAfterAReload()
         Dim c = OpenChanges()
         RightClick(c.GridPhone, 0, -1)
         For Each n As TreeNode In c.FilterTreeView.Nodes
             n.Checked = n.Text = "木村 さくら"
         Next
         c.BtnFilterDisp.PerformClick()
+        Assert.Equal({"木村 さくら|修正:PHS|5003|5004"}, Changes(c))
+        Dim r = c.GridPhone.GetCellDisplayRectangle(0, RowOf(c.GridPhone, "木村 さくら"), False)
+        Raise(c.GridPhone, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 3, r.Y + 3, 0))
+        c.BtnRedisp.PerformClick()
         Assert.Equal({"木村 さくら|修正:PHS|5003|5004"}, Changes(c))
     End Sub
 
@@ -154,5 +159,20 @@ Public Class ChangeHistoryTests
         Answering("OK", Sub() Choose(h.MenuPhone, "削除"))
         Assert.Equal({"00000002", "00000003"}, Query(site, "SELECT jnlrecordkey FROM M20_MainJournal WHERE delflg = '9' ORDER BY 1"))
         Assert.Equal(2, h.MeisaiGridView.RowCount)
+    End Sub
+
+    ' Mono's grid threw when the list was emptied for a reload while the filter hid rows above the current row.
+    <Fact>
+    Public Sub JournalDeleteInAFilteredListShowsTheListAgain()
+        Dim h = OpenJournal()
+        RightClick(h.MeisaiGridView, 6, -1)
+        For Each n As TreeNode In h.FilterTreeView.Nodes
+            n.Checked = n.Text = "高橋 学"
+        Next
+        h.BtnFilterDisp.PerformClick()
+        RightClick(h.MeisaiGridView, -1, RowOf(h.MeisaiGridView, "14"))
+        Answering("OK", Sub() Choose(h.MenuPhone, "削除"))
+        Assert.Equal({"00000004"}, Query(site, "SELECT jnlrecordkey FROM M20_MainJournal WHERE delflg = '9'"))
+        Assert.Equal(3, h.MeisaiGridView.RowCount)
     End Sub
 End Class
