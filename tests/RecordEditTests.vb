@@ -177,6 +177,8 @@ Public Class RecordEditTests
         Assert.Equal("名前", cPhoneNamePreview.MeisaiGridView.Columns(0).HeaderText)
         Answering("OK", Sub() EditCell(ne.MeisaiGridView, 2, 6, "0"))
         Assert.Contains(Answered, Function(a) a.Contains("1から65535までの数字"))
+        ' A later edit in the same row saves the row again; the refused width must not go with it.
+        EditCell(ne.MeisaiGridView, 1, 6, "氏名")
         Assert.Equal("110", ne.PhoneNameConfig(6).M90_yobi2)
     End Sub
 

@@ -666,6 +666,7 @@ Public Class PhoneNameEdit
                         wCell.Selected = True
                         '(2)エラーの時はキャンセル
                         e.Cancel = True
+                        If RowEdited Then wCell.Value = EditStartValue
                     End If
                 End If
                 If Not e.Cancel Then Call Me.DataSave(Me.TargetRows)
@@ -676,7 +677,8 @@ Public Class PhoneNameEdit
     End Sub
 
     ' Mono raises no RowValidating and its IsCurrentRowDirty misses committed edits, so a cell whose
-    ' edit ended changed is validated and saved here (the grid is moving on, so no edit is restarted).
+    ' edit ended changed is validated and saved here (the grid is moving on, so no edit is restarted and
+    ' a refused value is put back to the value from before the edit).
     Private EditStartValue As String = ""
     Private RowEdited As Boolean = False
     Private Sub MeisaiGridView_CellBeginEdit(sender As Object, e As DataGridViewCellCancelEventArgs) Handles MeisaiGridView.CellBeginEdit
