@@ -238,6 +238,13 @@ Public Class RecordEditTests
     End Sub
 
     <Fact>
+    Public Sub ListEditShowsTheFirstRowsSerialNumber()
+        Dim m = Main()
+        m.BtnRecListEdit.PerformClick()
+        Assert.Equal("13", CStr(cPhoneRecListEdit.MeisaiGridView(0, 0).Value))
+    End Sub
+
+    <Fact>
     Public Sub ReplaceAllWorksOnTheNamedColumnAndHonoursExactMatch()
         ' 建物 hidden from the list leaves an empty grid column before フロア.
         Query(site, "UPDATE M90_Config SET yobi18='999' WHERE line=102")

@@ -368,7 +368,10 @@ Public Class PhoneRecListEdit
         If mode = "Init" AndAlso PhoneCols = 0 Then
             MeisaiGridView.RowHeadersVisible = False
         End If
-        ' No cell is current after drawing, so CellEnter does not start an edit on the first cell.
+        ' Mono makes the first cell current when the rows are made, and CellEnter starts an edit on it while
+        ' it is still empty; that edit is cancelled so its empty text is not written over the value, and no
+        ' cell is current after drawing.
+        MeisaiGridView.CancelEdit()
         MeisaiGridView.CurrentCell = Nothing
 
         MeisaiGridView.Show()
