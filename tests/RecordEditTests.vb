@@ -177,6 +177,8 @@ Public Class RecordEditTests
         Assert.Equal("名前", cPhoneNamePreview.MeisaiGridView.Columns(0).HeaderText)
         Answering("OK", Sub() EditCell(ne.MeisaiGridView, 2, 6, "0"))
         Assert.Contains(Answered, Function(a) a.Contains("1から65535までの数字"))
+        ' A later edit in the same row saves the row again; the refused width must not go with it.
+        EditCell(ne.MeisaiGridView, 1, 6, "氏名")
         Assert.Equal("110", ne.PhoneNameConfig(6).M90_yobi2)
     End Sub
 
@@ -233,6 +235,13 @@ Public Class RecordEditTests
         Answering("OK", Sub() EditCell(g, 0, RowOf(g, "井上 花子"), "x"))
         Assert.Contains(Answered, Function(a) a.Contains("数値で入力してください"))
         Assert.Equal({"1|院長|U001", "2|師長|"}, Query(site, "SELECT serialno||'|'||post||'|'||coalesce(updateid,'') FROM M01_Phone WHERE recordkey IN ('P00000001','P00000002') ORDER BY 1"))
+    End Sub
+
+    <Fact>
+    Public Sub ListEditShowsTheFirstRowsSerialNumber()
+        Dim m = Main()
+        m.BtnRecListEdit.PerformClick()
+        Assert.Equal("13", CStr(cPhoneRecListEdit.MeisaiGridView(0, 0).Value))
     End Sub
 
     <Fact>
