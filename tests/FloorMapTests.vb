@@ -123,6 +123,21 @@ Public Class FloorMapTests
     End Sub
 
     <Fact>
+    Public Sub AFloorPhotoIsPaintedOnScreenAtOneHundredPercent()
+        ' The sample floors are blank, so a photo with content is made here.
+        Using photo As New Drawing.Bitmap(640, 400), g = Drawing.Graphics.FromImage(photo)
+            g.Clear(Drawing.Color.Black)
+            photo.Save(Path.Combine(site, "Data", "DevArrangeJpegInput", "本館1F.jpg"), Drawing.Imaging.ImageFormat.Jpeg)
+        End Using
+        Click("00000003")
+        f.PicFloor.Refresh()
+        Using screen As New Drawing.Bitmap(1, 1), g = Drawing.Graphics.FromImage(screen)
+            g.CopyFromScreen(f.PicFloor.PointToScreen(New Drawing.Point(100, 300)), Drawing.Point.Empty, screen.Size)
+            Assert.Equal(Drawing.Color.Black.ToArgb(), screen.GetPixel(0, 0).ToArgb())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub IconClickSearchesOrChangesTheFloorAndRootReturns()
         Click("00000007")
         Assert.Equal("外科", f.TxtSearch.Text)

@@ -370,7 +370,8 @@ Partial Public Class PhoneKeySearch
                 PicFloor.Image = CType(w_Image.Clone, Image)
             Else
                 PicFloor.SizeMode = PictureBoxSizeMode.Normal
-                PicFloor.Image = CType(w_Image.Clone, Image)
+                ' A Bitmap copy: Mono's PictureBox paints nothing unscaled for a clone of a 24 bpp JPEG.
+                PicFloor.Image = New Bitmap(w_Image)
 
                 PicFloor.Width = R_SplitWidth
                 PicFloor.Height = R_SplitHeight
@@ -398,7 +399,7 @@ Partial Public Class PhoneKeySearch
             ' FloorIcon_Disp passes to DeviceSelect.
             R_SplitName = w_jpg_Path(w_jpg_Path.Length - 1)
 
-            ' PicFloor holds a clone, so the loaded image can be disposed here.
+            ' PicFloor holds a copy, so the loaded image can be disposed here.
             w_Image.Dispose()
 
             Me.PnlBase.Controls.Add(PicFloor)
