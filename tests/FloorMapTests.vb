@@ -289,7 +289,10 @@ Public Class FloorMapTests
     <Fact>
     Public Sub PrintPutsTheFloorIntoTheA4Template()
         Ui.Answering("OK", Sub() f.BtnPrint.PerformClick())
-        Assert.True(File.Exists(Path.Combine(site, "Data", "DevArrangeJpegOutput", "FloorImageTmp.png")))
+        ' The icons are printed too: 00000004's grey image at its place.
+        Using png As New Drawing.Bitmap(Path.Combine(site, "Data", "DevArrangeJpegOutput", "FloorImageTmp.png"))
+            Assert.Equal(Drawing.Color.FromArgb(208, 208, 208).ToArgb(), png.GetPixel(Icon("00000004").Left + 5, Icon("00000004").Top + 5).ToArgb())
+        End Using
         Using wb As New ClosedXML.Excel.XLWorkbook(Path.Combine(site, "Data", "DevArrangeJpegOutput", "FloorImageTmp.xlsx"))
             Assert.Equal(1, wb.Worksheet("フロア図面").Pictures.Count)
         End Using

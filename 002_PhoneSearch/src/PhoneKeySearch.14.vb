@@ -674,7 +674,7 @@ Partial Public Class PhoneKeySearch '電話キーマスター検索
     End Sub
 
     ''' <summary>
-    ''' Renders PicFloor as displayed, including its child icons and outline labels, to a fixed PNG
+    ''' Renders PicFloor as displayed, including its visible child icons, to a fixed PNG
     ''' name under the output path. Each call overwrites that file. On failure it shows the path and
     ''' error and returns False, with retImagePath left as "".
     ''' </summary>
@@ -694,6 +694,10 @@ Partial Public Class PhoneKeySearch '電話キーマスター検索
             Dim wBitmap As New Bitmap(imgWidth, imgHeight)
 
             Me.PicFloor.DrawToBitmap(wBitmap, New Rectangle(0, 0, imgWidth, imgHeight))
+            ' Mono paints only PicFloor itself, so its visible icons are drawn in at their bounds.
+            For Each wIcon As Control In Me.PicFloor.Controls
+                If wIcon.Visible Then wIcon.DrawToBitmap(wBitmap, wIcon.Bounds)
+            Next
 
             ' GDI+ on Mono writes the name as given, so the "\" of the settings become separators here.
             wBitmap.Save(wTempImageFile.Replace("\", IO.Path.DirectorySeparatorChar), Imaging.ImageFormat.Png)
