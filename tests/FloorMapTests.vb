@@ -202,6 +202,21 @@ Public Class FloorMapTests
     End Sub
 
     <Fact>
+    Public Sub APlacedIconShowsInTheSetShownOrInSetOneUnderAllIcons()
+        EnterAdmin()
+        For Each item In {1, 4}
+            f.Cmb_DeviceChange.SelectedIndex = item
+            Raise(f.PicFloor, "OnDoubleClick", EventArgs.Empty)
+            Raise(PhoneSearch.MainProc.cPhoneIconSearch.GridView1, "OnCellMouseDown", New DataGridViewCellMouseEventArgs(1, 0, 5, 5, Mouse(MouseButtons.Left, 5, 5)))
+            Raise(f.PicFloor, "OnMouseMove", Mouse(MouseButtons.None, 450, 300))
+        Next
+        f.Cmb_DeviceChange.SelectedIndex = 1
+        Assert.Equal({"00000009", "00000011"}, Codes())
+        f.Cmb_DeviceChange.SelectedIndex = 0
+        Assert.Contains("00000012", Codes())
+    End Sub
+
+    <Fact>
     Public Sub IconMovesByDragAndByArrowKeysAtAnyZoom()
         EnterAdmin()
         Click("00000007")

@@ -227,7 +227,7 @@ Partial Public Class PhoneKeySearch
 
             ' With explicit coordinates the stored box is left..left+width and top..top+height.
             ' The zero offsets make the split coordinates equal to those values.
-            Call Update_Device2(w_DepartCode, "R99", w_DeviceCode, w_Config.M90_value, w_Config.M90_remarks, w_Data, w_Config.M90_yobi3, w_Config.M90_remarks, w_Config.M90_devicechange, 0, 0, R_SplitName, w_left, w_left + R_IconWidth, w_top, w_top + R_IconHigth, Icon_Count + 1)
+            Call Update_Device2(w_DepartCode, "R99", w_DeviceCode, w_Config.M90_value, w_Config.M90_remarks, w_Data, w_Config.M90_yobi3, w_Config.M90_remarks, If(R_DeviceChange = "", "1", R_DeviceChange), 0, 0, R_SplitName, w_left, w_left + R_IconWidth, w_top, w_top + R_IconHigth, Icon_Count + 1)
 
             '最後に表示
             Dim w_iconArrangement As String = ""
