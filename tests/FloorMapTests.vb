@@ -123,6 +123,21 @@ Public Class FloorMapTests
     End Sub
 
     <Fact>
+    Public Sub AFloorPhotoIsPaintedOnScreenAtOneHundredPercent()
+        ' The sample floors are blank, so a photo with content is made here.
+        Using photo As New Drawing.Bitmap(640, 400), g = Drawing.Graphics.FromImage(photo)
+            g.Clear(Drawing.Color.Black)
+            photo.Save(Path.Combine(site, "Data", "DevArrangeJpegInput", "本館1F.jpg"), Drawing.Imaging.ImageFormat.Jpeg)
+        End Using
+        Click("00000003")
+        f.PicFloor.Refresh()
+        Using screen As New Drawing.Bitmap(1, 1), g = Drawing.Graphics.FromImage(screen)
+            g.CopyFromScreen(f.PicFloor.PointToScreen(New Drawing.Point(100, 300)), Drawing.Point.Empty, screen.Size)
+            Assert.Equal(Drawing.Color.Black.ToArgb(), screen.GetPixel(0, 0).ToArgb())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub IconClickSearchesOrChangesTheFloorAndRootReturns()
         Click("00000007")
         Assert.Equal("外科", f.TxtSearch.Text)
@@ -184,6 +199,21 @@ Public Class FloorMapTests
         Assert.Equal("フロア", Db("SELECT remarks FROM M90_Config WHERE configname = 'DevIcon' AND yobi20 = '" & icon & "'"))
         f.BtnRoot.PerformClick()
         Assert.Equal(8, Codes().Length)
+    End Sub
+
+    <Fact>
+    Public Sub APlacedIconShowsInTheSetShownOrInSetOneUnderAllIcons()
+        EnterAdmin()
+        For Each item In {1, 4}
+            f.Cmb_DeviceChange.SelectedIndex = item
+            Raise(f.PicFloor, "OnDoubleClick", EventArgs.Empty)
+            Raise(PhoneSearch.MainProc.cPhoneIconSearch.GridView1, "OnCellMouseDown", New DataGridViewCellMouseEventArgs(1, 0, 5, 5, Mouse(MouseButtons.Left, 5, 5)))
+            Raise(f.PicFloor, "OnMouseMove", Mouse(MouseButtons.None, 450, 300))
+        Next
+        f.Cmb_DeviceChange.SelectedIndex = 1
+        Assert.Equal({"00000009", "00000011"}, Codes())
+        f.Cmb_DeviceChange.SelectedIndex = 0
+        Assert.Contains("00000012", Codes())
     End Sub
 
     <Fact>
@@ -274,7 +304,10 @@ Public Class FloorMapTests
     <Fact>
     Public Sub PrintPutsTheFloorIntoTheA4Template()
         Ui.Answering("OK", Sub() f.BtnPrint.PerformClick())
-        Assert.True(File.Exists(Path.Combine(site, "Data", "DevArrangeJpegOutput", "FloorImageTmp.png")))
+        ' The icons are printed too: 00000004's grey image at its place.
+        Using png As New Drawing.Bitmap(Path.Combine(site, "Data", "DevArrangeJpegOutput", "FloorImageTmp.png"))
+            Assert.Equal(Drawing.Color.FromArgb(208, 208, 208).ToArgb(), png.GetPixel(Icon("00000004").Left + 5, Icon("00000004").Top + 5).ToArgb())
+        End Using
         Using wb As New ClosedXML.Excel.XLWorkbook(Path.Combine(site, "Data", "DevArrangeJpegOutput", "FloorImageTmp.xlsx"))
             Assert.Equal(1, wb.Worksheet("フロア図面").Pictures.Count)
         End Using
