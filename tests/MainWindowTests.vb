@@ -93,6 +93,17 @@ Public Class MainWindowTests
         Assert.Equal(13, Rows().Length)
     End Sub
 
+    ' A reading that starts with a voiced or semi-voiced kana belongs to its letter's row and sub-letter tab.
+    <Fact>
+    Public Sub VoicedReadingsAreListedUnderTheirLetter()
+        TestSite.Query(site, "INSERT INTO M01_Phone (recordkey, delflg, serialno, phonebook, kananame, syurui, extnumber, status) VALUES ('P00000014', '0', 14, '後藤 学', 'ゴトウ マナブ', 'PHS', '2004', '使用中'), ('P00000015', '0', 15, 'Porter Anne', 'ポーター アン', 'PHS', '2005', '使用中')")
+        Tab("カ行")
+        main.TabNameSub.SelectedIndex = 4
+        Assert.Equal({"後藤 学/PHS"}, Rows())
+        Tab("ハ行")
+        Assert.Equal({"林 由美/IP", "Porter Anne/PHS"}, Rows())
+    End Sub
+
     <Fact>
     Public Sub OccupationButtonsAndChecksFilterTheList()
         Tab("全表示")

@@ -359,8 +359,10 @@ Namespace ADODB
                             Dim neg = body.StartsWith("!")
                             If neg Then body = body.Substring(1)
                             sb.Append(If(neg, "[^", "["))
-                            For Each c In body
-                                sb.Append(If(c = "-"c, "-", Regex.Escape(c.ToString()).Replace("]", "\]")))
+                            For j = 0 To body.Length - 1
+                                sb.Append(If(body(j) = "-"c, "-", Regex.Escape(body(j).ToString()).Replace("]", "\]")))
+                                ' A kana falls in a range as its letter without the voicing mark: [カ-コ] takes ゴ too.
+                                If j >= 2 AndAlso body(j - 1) = "-"c Then sb.Append(Voiced(body(j - 2), body(j)))
                             Next
                             sb.Append("]")
                             i = close
@@ -370,6 +372,18 @@ Namespace ADODB
                 i += 1
             End While
             Return sb.Append("$").ToString()
+        End Function
+
+        ''' <summary>The voiced and semi-voiced kana of the letters lo to hi (ガ for カ, パ for ハ).</summary>
+        Private Shared Function Voiced(lo As Char, hi As Char) As String
+            Dim sb As New StringBuilder
+            For k = Math.Max(AscW(lo), &H3041) To Math.Min(AscW(hi), &H30FF)
+                For Each mark In {ChrW(&H3099), ChrW(&H309A)}
+                    Dim v = (ChrW(k) & mark).Normalize()
+                    If v.Length = 1 Then sb.Append(v)
+                Next
+            Next
+            Return sb.ToString()
         End Function
     End Class
 
