@@ -272,6 +272,15 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub KanaTabSavedOnCloseIsShownAtStart()
+        Tab("サ行")
+        main.Close()
+        Dim again = Shown(New PhoneKeySearch())
+        Assert.Equal("サ行", again.TabName.SelectedTab?.Text)
+        Assert.Equal("2 件", again.LblRecCnt.Text)
+    End Sub
+
+    <Fact>
     Public Sub ClosingAfterAdminUseBacksUpTheDatabase()
         EnterAdminMode("admin")
         Answering("Yes", Sub() main.Close())

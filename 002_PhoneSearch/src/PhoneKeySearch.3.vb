@@ -261,6 +261,8 @@ Partial Public Class PhoneKeySearch
 		If CurrentTabPage <> "" AndAlso IsNumeric(CurrentTabPage) Then
 			Dim Pos As Integer = Val(CurrentTabPage)
 			If Pos > 0 And Pos < TabName.TabCount Then
+				TabName.SelectedIndex = Pos
+				TabName_DispTab(Pos)
 			End If
 		End If
 
@@ -299,7 +301,7 @@ Partial Public Class PhoneKeySearch
 		' selections are cleared.
 		PhoneTabName = TabName.TabPages(0).Text
 		Me.TabNameSub.Tag = ""
-		' An index of -1 leaves no tab selected at start.
+		' An index of -1 leaves no tab selected until Load_IniSetting selects the saved one.
 		Me.TabNameSub.SelectedIndex = -1
 		Me.TabName.SelectedIndex = -1
 		Me.TabNameSub.Hide()
