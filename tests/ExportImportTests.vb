@@ -135,6 +135,7 @@ Public Class ExportImportTests
         Dim p = cPhoneExpPreview
         Dim rows = {"青木 太郎 PHS 5001", "青木 太郎 社給 7100", "井上 花子 PHS 5002"}
         Assert.Equal(rows, p.MeisaiGridView.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Value & " " & r.Cells(5).Value & " " & r.Cells(6).Value))
+        Assert.True(RowNumberDrawn(p.MeisaiGridView))
         Answering(Sub() p.BtnExcelOutput.PerformClick())
         Using wb As New ClosedXML.Excel.XLWorkbook(Path.Combine(site, "Data", "ExcelOut", "電話帳50音_ア行.xlsx"))
             Assert.Equal(rows, {3, 4, 5}.Select(Function(r) String.Join(" ", {2, 7, 8}.Select(Function(c) wb.Worksheet("ア行").Cell(r, c).GetString()))))
@@ -182,6 +183,7 @@ Public Class ExportImportTests
         Picker().BtnClear.PerformClick()
         Dim headers = cPhoneImpPreview.MeisaiGridView.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.HeaderCell.Style.BackColor.Name)
         Assert.Equal({"Gold", "LightCyan", "Control"}, {headers(0), headers(1), headers(3)})
+        Assert.True(RowNumberDrawn(cPhoneImpPreview.MeisaiGridView))
         Answering(Sub() im.BtnStart.PerformClick())
         Assert.Equal("取込が完了しました。" & vbCrLf & "取込対象件数：　4 件" & vbCrLf & "追加件数：　1 件" & vbCrLf & "更新件数：　1 件" & vbCrLf & "対象外件数：　2 件", infos.Last())
         Assert.Equal({"P00000001 内科 青木 太郎 1999", "10000001  新人 一郎 "}, Query(site, "SELECT recordkey||' '||depart||' '||phonebook||' '||extnumber FROM M01_Phone WHERE serialno IN (1,100,101) ORDER BY serialno"))

@@ -104,6 +104,13 @@ Public Class MainWindowTests
         Assert.Equal({"林 由美/IP", "Porter Anne/PHS"}, Rows())
     End Sub
 
+    ' Under Mono a row's InheritedRowStyle has no colour of its own (Color.Empty), and numbers drawn in it were invisible.
+    <Fact>
+    Public Sub GridDrawsRowNumbers()
+        Tab("ア行")
+        Assert.True(RowNumberDrawn(main.GridPhone))
+    End Sub
+
     <Fact>
     Public Sub OccupationButtonsAndChecksFilterTheList()
         Tab("全表示")

@@ -46,6 +46,14 @@ Public Module Ui
         Return form
     End Function
 
+    ''' <summary>Whether the grid, painted into a bitmap, shows ink in the header of its second row (its number).</summary>
+    Public Function RowNumberDrawn(grid As DataGridView) As Boolean
+        Dim bmp As New Drawing.Bitmap(grid.Width, grid.Height)
+        grid.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, grid.Width, grid.Height))
+        Dim r = grid.GetCellDisplayRectangle(-1, 1, False)
+        Return Enumerable.Range(r.Left + 2, r.Width - 4).Any(Function(x) Enumerable.Range(r.Top + 2, r.Height - 4).Any(Function(y) bmp.GetPixel(x, y).GetBrightness() < 0.5))
+    End Function
+
     ''' <summary>The control of that name anywhere on the form.</summary>
     Public Function Find(Of T As Control)(form As Control, name As String) As T
         Return CType(form.Controls.Find(name, True).First(), T)

@@ -927,7 +927,7 @@ Public Class PhoneContactList
                                            e.RowBounds.Location.Y,
                                            GridView1.RowHeadersWidth - 4,
                                            e.RowBounds.Height)
-        System.Windows.Forms.TextRenderer.DrawText(e.Graphics, (e.RowIndex + 1).ToString(), If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font), R, e.InheritedRowStyle.ForeColor, SF)
+        System.Windows.Forms.TextRenderer.DrawText(e.Graphics, (e.RowIndex + 1).ToString(), If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font), R, If(e.InheritedRowStyle.ForeColor.IsEmpty, CType(sender, DataGridView).ForeColor, e.InheritedRowStyle.ForeColor), SF)
 
     End Sub
 

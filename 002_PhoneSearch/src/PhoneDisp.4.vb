@@ -264,7 +264,7 @@ Partial Public Class PhoneDisp
 
         '行番号を描画する
         TextRenderer.DrawText(e.Graphics, (e.RowIndex + 1).ToString(),
-        If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font), headerBounds, e.InheritedRowStyle.ForeColor,
+        If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font), headerBounds, If(e.InheritedRowStyle.ForeColor.IsEmpty, CType(sender, DataGridView).ForeColor, e.InheritedRowStyle.ForeColor),
         PaintFlg)
     End Sub
 #End Region

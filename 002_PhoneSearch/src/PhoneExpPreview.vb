@@ -853,7 +853,7 @@ Public Class PhoneExpPreview
             (e.RowIndex + 1).ToString(),
             If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font),
             rect,
-            e.InheritedRowStyle.ForeColor,
+            If(e.InheritedRowStyle.ForeColor.IsEmpty, CType(sender, DataGridView).ForeColor, e.InheritedRowStyle.ForeColor),
             flgs)
     End Sub
 

@@ -520,7 +520,7 @@ Public Class PhoneHisListEdit
                                                    (e.RowIndex + 1).ToString(),
                                                    If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font),
                                                    rc,
-                                                   e.InheritedRowStyle.ForeColor,
+                                                   If(e.InheritedRowStyle.ForeColor.IsEmpty, CType(sender, DataGridView).ForeColor, e.InheritedRowStyle.ForeColor),
                                                    flags)
     End Sub
 

@@ -301,7 +301,7 @@ Public Class PhoneImpPreview
             e.Graphics, (e.RowIndex + 1).ToString(),
             If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font),
             rect,
-            e.InheritedRowStyle.ForeColor,
+            If(e.InheritedRowStyle.ForeColor.IsEmpty, CType(sender, DataGridView).ForeColor, e.InheritedRowStyle.ForeColor),
             flags)
     End Sub
 

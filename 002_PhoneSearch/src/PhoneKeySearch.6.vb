@@ -11,7 +11,7 @@ Partial Public Class PhoneKeySearch
         Dim r As Rectangle = New Rectangle(e.RowBounds.Location.X, e.RowBounds.Location.Y, GridPhone.RowHeadersWidth - 4, e.RowBounds.Height)
         ' Numbers start at 1, and the 4-pixel reduction in the rectangle keeps them off the
         ' header's right edge.
-        TextRenderer.DrawText(e.Graphics, (e.RowIndex + 1).ToString(), If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font), r, e.InheritedRowStyle.ForeColor, sf)
+        TextRenderer.DrawText(e.Graphics, (e.RowIndex + 1).ToString(), If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font), r, If(e.InheritedRowStyle.ForeColor.IsEmpty, CType(sender, DataGridView).ForeColor, e.InheritedRowStyle.ForeColor), sf)
     End Sub
 
     Private Sub TabName_Click(sender As Object, e As EventArgs) Handles TabName.Click

@@ -404,7 +404,7 @@ Public Class PhoneMigration
                                   e.RowBounds.Location.Y, _
                                   GridPhone.RowHeadersWidth - 4, _
                                   e.RowBounds.Height)
-        TextRenderer.DrawText(e.Graphics, (e.RowIndex + 1).ToString(), If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font), rect, e.InheritedRowStyle.ForeColor, textFormat)
+        TextRenderer.DrawText(e.Graphics, (e.RowIndex + 1).ToString(), If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font), rect, If(e.InheritedRowStyle.ForeColor.IsEmpty, CType(sender, DataGridView).ForeColor, e.InheritedRowStyle.ForeColor), textFormat)
     End Sub
 
     Private Sub GetConfig()

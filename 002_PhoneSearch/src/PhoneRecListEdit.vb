@@ -449,7 +449,7 @@ Public Class PhoneRecListEdit
         '行番号用の矩形を作成
         Dim rect As Rectangle = New Rectangle(e.RowBounds.Location.X, e.RowBounds.Location.Y, MeisaiGridView.RowHeadersWidth - 4, e.RowBounds.Height)
 
-        System.Windows.Forms.TextRenderer.DrawText(e.Graphics, (e.RowIndex + 1).ToString(), If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font), rect, e.InheritedRowStyle.ForeColor, rtLeftBottom)
+        System.Windows.Forms.TextRenderer.DrawText(e.Graphics, (e.RowIndex + 1).ToString(), If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font), rect, If(e.InheritedRowStyle.ForeColor.IsEmpty, CType(sender, DataGridView).ForeColor, e.InheritedRowStyle.ForeColor), rtLeftBottom)
     End Sub
     Private Sub MeisaiGridView_RowValidating(ByVal sender As Object, ByVal e As DataGridViewCellCancelEventArgs) Handles MeisaiGridView.RowValidating
         Try
