@@ -112,6 +112,24 @@ Public Class MainWindowTests
         Next
     End Sub
 
+    ' A reading that starts with a voiced or semi-voiced kana belongs to its letter's row and sub-letter tab.
+    <Fact>
+    Public Sub VoicedReadingsAreListedUnderTheirLetter()
+        TestSite.Query(site, "INSERT INTO M01_Phone (recordkey, delflg, serialno, phonebook, kananame, syurui, extnumber, status) VALUES ('P00000014', '0', 14, '後藤 学', 'ゴトウ マナブ', 'PHS', '2004', '使用中'), ('P00000015', '0', 15, 'Porter Anne', 'ポーター アン', 'PHS', '2005', '使用中')")
+        Tab("カ行")
+        main.TabNameSub.SelectedIndex = 4
+        Assert.Equal({"後藤 学/PHS"}, Rows())
+        Tab("ハ行")
+        Assert.Equal({"林 由美/IP", "Porter Anne/PHS"}, Rows())
+    End Sub
+
+    ' Under Mono a row's InheritedRowStyle has no colour of its own (Color.Empty), and numbers drawn in it were invisible.
+    <Fact>
+    Public Sub GridDrawsRowNumbers()
+        Tab("ア行")
+        Assert.True(InkIn(main.GridPhone, main.GridPhone.GetCellDisplayRectangle(-1, 1, False)))
+    End Sub
+
     <Fact>
     Public Sub OccupationButtonsAndChecksFilterTheList()
         Tab("全表示")
@@ -300,6 +318,15 @@ Public Class MainWindowTests
         Assert.Contains("ChangeDispShow|1", File.ReadAllText(Path.Combine(site, "Data", "Config", Net.Dns.GetHostName() & "-PhoneKeySearch.INI")))
         Shown(New PhoneKeySearch())
         Assert.True(cPhoneChangeDisp.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub KanaTabSavedOnCloseIsShownAtStart()
+        Tab("サ行")
+        main.Close()
+        Dim again = Shown(New PhoneKeySearch())
+        Assert.Equal("サ行", again.TabName.SelectedTab?.Text)
+        Assert.Equal("2 件", again.LblRecCnt.Text)
     End Sub
 
     <Fact>
