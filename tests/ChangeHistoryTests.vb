@@ -136,6 +136,16 @@ Public Class ChangeHistoryTests
         Assert.Equal("【氏名】検索結果「木村」：2件", h.StatusMessage.Text)
     End Sub
 
+    ' Mono's grid threw when its columns were cleared for a new zoom while a cell was current.
+    <Fact>
+    Public Sub JournalZoomAfterAClickShowsTheListAgain()
+        Dim g = OpenJournal().MeisaiGridView
+        Dim r = g.GetCellDisplayRectangle(8, 3, False)
+        Raise(g, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 3, r.Y + 3, 0))
+        cPhoneHisListEdit.Cmb_DispScaling.Text = "150%"
+        Assert.Equal("4 木村 さくら", g(0, 1).Value & " " & g(6, 1).Value)
+    End Sub
+
     <Fact>
     Public Sub JournalReplaceAllChangesOnlyTheFilteredRowsAndStampsThem()
         Dim h = OpenJournal()

@@ -244,6 +244,17 @@ Public Class RecordEditTests
         Assert.Equal("13", CStr(cPhoneRecListEdit.MeisaiGridView(0, 0).Value))
     End Sub
 
+    ' Mono's grid threw when its columns were cleared for a new zoom while a cell was current.
+    <Fact>
+    Public Sub ListEditZoomAfterAClickShowsTheListAgain()
+        Main().BtnRecListEdit.PerformClick()
+        Dim g = cPhoneRecListEdit.MeisaiGridView
+        Dim r = g.GetCellDisplayRectangle(5, 1, False)
+        Raise(g, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 3, r.Y + 3, 0))
+        cPhoneRecListEdit.Cmb_DispScaling.Text = "150%"
+        Assert.Equal("13", CStr(g(0, 0).Value))
+    End Sub
+
     <Fact>
     Public Sub ReplaceAllWorksOnTheNamedColumnAndHonoursExactMatch()
         ' 建物 hidden from the list leaves an empty grid column before フロア.

@@ -292,6 +292,8 @@ Public Class PhoneHisListEdit
         If mode = "Init" Then
 
             MeisaiGridView.AllowUserToDeleteRows = False
+            ' Mono's grid moves a current cell while its columns are cleared and throws, so none is current.
+            MeisaiGridView.CurrentCell = Nothing
             MeisaiGridView.Columns.Clear()
             MeisaiGridView.Rows.Clear()
 

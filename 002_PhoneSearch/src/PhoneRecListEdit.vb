@@ -265,6 +265,8 @@ Public Class PhoneRecListEdit
 
         If mode = "Init" Then
             MeisaiGridView.AllowUserToDeleteRows = False
+            ' Mono's grid moves a current cell while its columns are cleared and throws, so none is current.
+            MeisaiGridView.CurrentCell = Nothing
             MeisaiGridView.Columns.Clear()
             MeisaiGridView.Rows.Clear()
             MeisaiGridView.ColumnHeadersDefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter ' 列ヘッダーセルのコンテンツ配置
