@@ -48,10 +48,12 @@ Public Class MainWindowTests
     End Sub
 
     ' Raises a control's protected On<event> as the window system does on a click.
-    ' A right click on a grid cell (row -1: the column header).
+    ' A right click on a grid cell (row -1: the column header): press, release and click, as Mono delivers it.
     Private Sub RightClick(col As Integer, row As Integer)
         Dim r = main.GridPhone.GetCellDisplayRectangle(col, row, False)
-        Raise(main.GridPhone, "OnMouseClick", New MouseEventArgs(MouseButtons.Right, 1, r.X + 3, r.Y + 3, 0))
+        For Each ev In {"OnMouseDown", "OnMouseUp", "OnMouseClick"}
+            Raise(main.GridPhone, ev, New MouseEventArgs(MouseButtons.Right, 1, r.X + 3, r.Y + 3, 0))
+        Next
     End Sub
 
     Private Sub Choose(text As String)
@@ -179,15 +181,18 @@ Public Class MainWindowTests
     End Sub
 
     ' PersonalList_DbWrite once closed a connection it had not opened, and reported a failure after the write.
+    ' Under Mono the right button once left only the clicked row of a selection selected, so only it was added.
     <Fact>
-    Public Sub AddToPersonalListWritesTheEntry()
+    Public Sub AddToPersonalListWritesEverySelectedRow()
         main.R_UserCode = "U001"
         Tab("全表示")
         Answered.Clear()
+        main.GridPhone.Rows(RowOf("木村 さくら")).Selected = True
+        main.GridPhone.Rows(RowOf("佐藤 健")).Selected = True
         RightClick(0, RowOf("佐藤 健"))
         Answering("OK", Sub() Choose("パーソナルに追加 1"))
         Assert.Empty(Answered)
-        Assert.Equal("P00000005|3", TestSite.Query(site, "SELECT yobi4 FROM M09_Name WHERE namedivision = 'P01' AND namecode = 'U001'").Single())
+        Assert.Equal("P00000004|1 P00000005|3", TestSite.Query(site, "SELECT yobi4 || ' ' || yobi5 FROM M09_Name WHERE namedivision = 'P01' AND namecode = 'U001'").Single())
     End Sub
 
     <Fact>

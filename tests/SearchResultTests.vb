@@ -101,13 +101,16 @@ Public Class SearchResultTests
         Assert.Equal(13, VisibleNames(d).Length)
     End Sub
 
+    ' Under Mono the right button once left only the clicked row of a selection selected, so only it was added.
     <Fact>
-    Public Sub PersonalAddWritesTheTabAndTheOpenPersonalListShowsIt()
+    Public Sub PersonalAddWritesTheSelectedRowsAndTheOpenPersonalListShowsThem()
         Dim d = Search("内科")
         cPhoneKeySearch.BtnPersonal.PerformClick()
+        d.GridPhone.Rows(RowOf(d.GridPhone, "青木 太郎")).Selected = True
+        d.GridPhone.Rows(RowOf(d.GridPhone, "井上 花子")).Selected = True
         RightClick(d.GridPhone, 0, RowOf(d.GridPhone, "井上 花子"))
         Choose(d.MenuPhone, "パーソナルに追加 2:外来")
-        Assert.Equal({"P00000002|1 U001"}, Query(site, "SELECT yobi3 || ' ' || updateid FROM M09_Name WHERE namedivision = 'P01' AND namecode = 'U001:2'"))
+        Assert.Equal({"P00000001|1 P00000002|1 U001"}, Query(site, "SELECT yobi3 || ' ' || yobi4 || ' ' || updateid FROM M09_Name WHERE namedivision = 'P01' AND namecode = 'U001:2'"))
         Assert.Equal(1, cPhonePersonal.TabMain.SelectedIndex)
         Assert.Equal("井上 花子", cPhonePersonal.GridPhone.SelectedRows(0).Cells(0).Value)
     End Sub
@@ -253,9 +256,11 @@ Friend Module ListWindow
         Application.DoEvents()
     End Sub
 
-    ''' <summary>A right click on the cell (row -1: the column header, column -1: the row header).</summary>
+    ''' <summary>A right click on the cell (row -1: the column header, column -1: the row header): press, release and click, as Mono delivers it.</summary>
     Sub RightClick(g As DataGridView, col As Integer, row As Integer)
         Dim r = g.GetCellDisplayRectangle(col, row, False)
+        Raise(g, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, r.X + 3, r.Y + 3, 0))
+        Raise(g, "OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, r.X + 3, r.Y + 3, 0))
         Click(g, r.X + 3, r.Y + 3)
     End Sub
 

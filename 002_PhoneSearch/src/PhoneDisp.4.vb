@@ -205,6 +205,7 @@ Partial Public Class PhoneDisp
 #End Region
 
 #Region "MeisaiGridView_MouseDown(マウスボタン押下)時"
+    Private RowsAtPress() As DataGridViewRow                                            ' 選択行を押下した時の選択行（右クリックはMouseUpで選択し直す）
     '**********************************************************************************
     '処理概要：MeisaiGridView_MouseDown(マウスボタン押下)時
     '            
@@ -220,6 +221,7 @@ Partial Public Class PhoneDisp
             ' reset on every press so MouseUp never acts on an old row.
             If sender.Rows(hitInfo.RowIndex).Selected Then
                 sender.Tag = hitInfo.RowIndex
+                RowsAtPress = GridPhone.SelectedRows.Cast(Of DataGridViewRow).ToArray()
             End If
 
         End If
@@ -234,10 +236,11 @@ Partial Public Class PhoneDisp
     '**********************************************************************************
     Private Sub MeisaiGridView_MouseUp(sender As Object, e As MouseEventArgs) Handles GridPhone.MouseUp
         If TypeOf (sender.Tag) Is Integer Then
-            ' A right click keeps the selection so the context menu acts on it. Any other click on
-            ' an already selected row deselects it, so clicking a selected row toggles it off.
+            ' A right click keeps the selection so the context menu acts on it (under Mono the press
+            ' selected only its row, so the rows selected at the press are selected again). Any other
+            ' click on an already selected row deselects it, so clicking a selected row toggles it off.
             If e.Button = MouseButtons.Right Then
-
+                Array.ForEach(RowsAtPress, Sub(r) r.Selected = True)
             Else
                 sender.Rows(CInt(sender.Tag)).Selected = False
                 GridPhone.CurrentCell = Nothing

@@ -2,6 +2,13 @@ Partial Public Class PhoneKeySearch
     Inherits System.Windows.Forms.Form
 
 
+    ' Under Mono the right button selects only the pressed row before CellMouseClick (Windows keeps the
+    ' selection); the rows selected at a right press on a selected row are selected again there.
+    Private GridPhone_RightRows() As DataGridViewRow = {}
+    Private Sub GridPhone_CellMouseDown(sender As Object, e As DataGridViewCellMouseEventArgs) Handles GridPhone.CellMouseDown
+        GridPhone_RightRows = If(e.Button = MouseButtons.Right AndAlso e.RowIndex >= 0 AndAlso GridPhone.Rows(e.RowIndex).Selected, GridPhone.SelectedRows.Cast(Of DataGridViewRow).ToArray(), {})
+    End Sub
+
     ' Mono raises CellMouseClick for data cells only; a click on a column header comes as ColumnHeaderMouseClick.
     Private Sub GridPhone_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles GridPhone.CellMouseClick, GridPhone.ColumnHeaderMouseClick
 
@@ -13,6 +20,7 @@ Partial Public Class PhoneKeySearch
         If e.Button = Windows.Forms.MouseButtons.Right Then
             If e.RowIndex >= 0 Then
                 lobjGrid.Rows(e.RowIndex).Selected = True
+                Array.ForEach(GridPhone_RightRows, Sub(r) r.Selected = True)
 
                 MenuPhone.Items.Clear()
 
