@@ -195,6 +195,20 @@ Public Class MainWindowTests
         Assert.Equal("P00000004|1 P00000005|3", TestSite.Query(site, "SELECT yobi4 || ' ' || yobi5 FROM M09_Name WHERE namedivision = 'P01' AND namecode = 'U001'").Single())
     End Sub
 
+    ' A full list told the user to remove entries, but the personal list had no way to remove one.
+    <Fact>
+    Public Sub PersonalListDeleteRemovesTheSelectedEntriesOfItsTab()
+        Replying({"U001"}, Sub() Raise(main.LblUser, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)))
+        main.BtnPersonal.PerformClick()
+        Dim grid = cPhonePersonal.GridPhone
+        For Each r As DataGridViewRow In grid.Rows
+            r.Selected = {"青木 太郎", "鈴木 次郎"}.Contains(CStr(r.Cells(0).Value))
+        Next
+        Answering("Yes", Sub() cPhonePersonal.BtnDelete.PerformClick())
+        Assert.Equal("よく使う P00000007|1  U001", TestSite.Query(site, "SELECT shortname1 || ' ' || yobi1 || ' ' || yobi2 || ' ' || updateid FROM M09_Name WHERE namedivision = 'P01' AND namecode = 'U001'").Single())
+        Assert.Equal({"田中 美咲"}, grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)))
+    End Sub
+
     <Fact>
     Public Sub AdminPasswordEntersAdminModeStartsTheTrialAndReturns()
         TestSite.Query(site, "UPDATE M01_Phone SET ipInPhone = '6001' WHERE recordkey = 'P00000001'")

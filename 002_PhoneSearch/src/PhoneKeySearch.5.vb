@@ -509,4 +509,17 @@ Partial Public Class PhoneKeySearch
 
     End Sub
 
+    ' PhonePersonal's 削除: drops the entries ("RecordKey|OptData") from the tab's list and writes it.
+    Friend Sub PersonalList_Remove(tabIdx As Integer, mode As String, entries() As String)
+        PersonalList_Load(tabIdx, mode)
+        If mode = "スペシャル" Then
+            SpecialList = SpecialList.Take(SpecialList_Cnt).Where(Function(p) Not entries.Contains(p.RecordKey & "|" & p.OptData)).ToArray()
+            SpecialList_Cnt = SpecialList.Length
+        Else
+            PersonalList = PersonalList.Take(PersonalList_Cnt).Where(Function(p) Not entries.Contains(p.RecordKey & "|" & p.OptData)).ToArray()
+            PersonalList_Cnt = PersonalList.Length
+        End If
+        PersonalList_DbWrite(tabIdx, mode)
+    End Sub
+
 End Class

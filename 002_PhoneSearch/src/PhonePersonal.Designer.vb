@@ -26,6 +26,7 @@ Partial Class PhonePersonal
         Me.GridPhone = New System.Windows.Forms.DataGridView()
         Me.LblCount = New System.Windows.Forms.Label()
         Me.BtnExcelOutput = New System.Windows.Forms.Button()
+        Me.BtnDelete = New System.Windows.Forms.Button()
         CType(Me.GridPhone, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
@@ -37,7 +38,7 @@ Partial Class PhonePersonal
         Me.TabMain.Location = New System.Drawing.Point(1, 30)
         Me.TabMain.Name = "TabMain"
         Me.TabMain.SelectedIndex = 0
-        Me.TabMain.Size = New System.Drawing.Size(692, 24)
+        Me.TabMain.Size = New System.Drawing.Size(614, 24)
         Me.TabMain.TabIndex = 1019
         '
         'GridPhone
@@ -77,6 +78,19 @@ Partial Class PhonePersonal
         Me.BtnExcelOutput.Text = "Excel出力"
         Me.BtnExcelOutput.UseVisualStyleBackColor = False
         '
+        'BtnDelete
+        '
+        Me.BtnDelete.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.BtnDelete.BackColor = System.Drawing.Color.FromArgb(CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer))
+        Me.BtnDelete.Font = New System.Drawing.Font("Meiryo UI", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
+        Me.BtnDelete.ForeColor = System.Drawing.Color.Blue
+        Me.BtnDelete.Location = New System.Drawing.Point(622, 0)
+        Me.BtnDelete.Name = "BtnDelete"
+        Me.BtnDelete.Size = New System.Drawing.Size(72, 50)
+        Me.BtnDelete.TabIndex = 1052
+        Me.BtnDelete.Text = "削除"
+        Me.BtnDelete.UseVisualStyleBackColor = False
+        '
         'PhonePersonal
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
@@ -84,6 +98,7 @@ Partial Class PhonePersonal
         Me.ClientSize = New System.Drawing.Size(784, 528)
         Me.Controls.Add(Me.GridPhone)
         Me.Controls.Add(Me.BtnExcelOutput)
+        Me.Controls.Add(Me.BtnDelete)
         Me.Controls.Add(Me.LblCount)
         Me.Controls.Add(Me.TabMain)
         Me.Name = "PhonePersonal"
@@ -97,4 +112,5 @@ Partial Class PhonePersonal
     Friend WithEvents GridPhone As System.Windows.Forms.DataGridView
     Friend WithEvents LblCount As System.Windows.Forms.Label
     Friend WithEvents BtnExcelOutput As System.Windows.Forms.Button
+    Friend WithEvents BtnDelete As System.Windows.Forms.Button
 End Class

@@ -343,6 +343,8 @@ Partial Public Class PhonePersonal
         Next
         LblCount.Text = PhoneRec_Cnt & "件"
         GridPhone.CurrentCell = Nothing
+        ' 削除はメイン画面の一覧に書き込む: パーソナルはその利用者の一覧、スペシャルは追加と同じく管理者モードのみ
+        BtnDelete.Enabled = If(R_Mode = "スペシャル", IsAdminMode, PersonalID = cPhoneKeySearch?.R_UserCode)
     End Sub
 
     Private Sub MeisaiGrid_AddRow(ByRef rec As DevClassLib.ClassPhone.Type_Phone, recIdx As Integer)
@@ -399,6 +401,17 @@ Partial Public Class PhonePersonal
         MainProc.cPhoneExport?.Close()
         MainProc.cPhoneExport = New PhoneExport(R_Mode, PersonalID, If(IsAdminMode, "NormalDisp:ON", ""), "")
         MainProc.cPhoneExport.Show()
+    End Sub
+
+    ''' <summary>
+    ''' Removes the entries of the selected rows from the shown tab's list; the main window writes the
+    ''' tab's P01 row as its adds do (PersonalList_DbWrite).
+    ''' </summary>
+    Private Sub BtnDelete_Click(sender As Object, e As EventArgs) Handles BtnDelete.Click
+        Dim entries() As String = GridPhone.SelectedRows.Cast(Of DataGridViewRow).Select(Function(r) PhoneRec(CInt(r.Cells(0 + PhoneCols + 0).Value))).Select(Function(p) p.M01_RecordKey & "|" & p.OptData).Distinct().ToArray()
+        If entries.Length = 0 OrElse MessageBox.Show("選択した項目を一覧から削除します。よろしいですか？", "削除", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = DialogResult.No Then Exit Sub
+        cPhoneKeySearch.PersonalList_Remove(TabMain.SelectedIndex, If(R_Mode = "スペシャル", R_Mode, ""), entries)
+        PhoneRec_Disp()
     End Sub
 
     ''' <summary>
