@@ -48,10 +48,12 @@ Public Class MainWindowTests
     End Sub
 
     ' Raises a control's protected On<event> as the window system does on a click.
-    ' A right click on a grid cell (row -1: the column header).
+    ' A right click on a grid cell (row -1: the column header): press, release and click, as Mono delivers it.
     Private Sub RightClick(col As Integer, row As Integer)
         Dim r = main.GridPhone.GetCellDisplayRectangle(col, row, False)
-        Raise(main.GridPhone, "OnMouseClick", New MouseEventArgs(MouseButtons.Right, 1, r.X + 3, r.Y + 3, 0))
+        For Each ev In {"OnMouseDown", "OnMouseUp", "OnMouseClick"}
+            Raise(main.GridPhone, ev, New MouseEventArgs(MouseButtons.Right, 1, r.X + 3, r.Y + 3, 0))
+        Next
     End Sub
 
     ' A left press on a grid row, which makes it the current row.
@@ -216,15 +218,32 @@ Public Class MainWindowTests
     End Sub
 
     ' PersonalList_DbWrite once closed a connection it had not opened, and reported a failure after the write.
+    ' Under Mono the right button once left only the clicked row of a selection selected, so only it was added.
     <Fact>
-    Public Sub AddToPersonalListWritesTheEntry()
+    Public Sub AddToPersonalListWritesEverySelectedRow()
         main.R_UserCode = "U001"
         Tab("全表示")
         Answered.Clear()
+        main.GridPhone.Rows(RowOf("木村 さくら")).Selected = True
+        main.GridPhone.Rows(RowOf("佐藤 健")).Selected = True
         RightClick(0, RowOf("佐藤 健"))
         Answering("OK", Sub() Choose("パーソナルに追加 1"))
         Assert.Empty(Answered)
-        Assert.Equal("P00000005|3", TestSite.Query(site, "SELECT yobi4 FROM M09_Name WHERE namedivision = 'P01' AND namecode = 'U001'").Single())
+        Assert.Equal("P00000004|1 P00000005|3", TestSite.Query(site, "SELECT yobi4 || ' ' || yobi5 FROM M09_Name WHERE namedivision = 'P01' AND namecode = 'U001'").Single())
+    End Sub
+
+    ' A full list told the user to remove entries, but the personal list had no way to remove one.
+    <Fact>
+    Public Sub PersonalListDeleteRemovesTheSelectedEntriesOfItsTab()
+        Replying({"U001"}, Sub() Raise(main.LblUser, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)))
+        main.BtnPersonal.PerformClick()
+        Dim grid = cPhonePersonal.GridPhone
+        For Each r As DataGridViewRow In grid.Rows
+            r.Selected = {"青木 太郎", "鈴木 次郎"}.Contains(CStr(r.Cells(0).Value))
+        Next
+        Answering("Yes", Sub() cPhonePersonal.BtnDelete.PerformClick())
+        Assert.Equal("よく使う P00000007|1  U001", TestSite.Query(site, "SELECT shortname1 || ' ' || yobi1 || ' ' || yobi2 || ' ' || updateid FROM M09_Name WHERE namedivision = 'P01' AND namecode = 'U001'").Single())
+        Assert.Equal({"田中 美咲"}, grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)))
     End Sub
 
     <Fact>
