@@ -68,8 +68,7 @@ Public Class ChangeHistoryTests
         Next
         c.BtnFilterDisp.PerformClick()
         Assert.Equal({"木村 さくら|修正:PHS|5003|5004"}, Changes(c))
-        Dim r = c.GridPhone.GetCellDisplayRectangle(0, RowOf(c.GridPhone, "木村 さくら"), False)
-        Raise(c.GridPhone, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 3, r.Y + 3, 0))
+        Press(c.GridPhone, 0, RowOf(c.GridPhone, "木村 さくら"))
         c.BtnRedisp.PerformClick()
         Assert.Equal({"木村 さくら|修正:PHS|5003|5004"}, Changes(c))
     End Sub
@@ -140,8 +139,7 @@ Public Class ChangeHistoryTests
     <Fact>
     Public Sub JournalZoomAfterAClickShowsTheListAgain()
         Dim g = OpenJournal().MeisaiGridView
-        Dim r = g.GetCellDisplayRectangle(8, 3, False)
-        Raise(g, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 3, r.Y + 3, 0))
+        Press(g, 8, 3)
         cPhoneHisListEdit.Cmb_DispScaling.Text = "150%"
         Assert.Equal("4 木村 さくら", g(0, 1).Value & " " & g(6, 1).Value)
     End Sub

@@ -56,12 +56,6 @@ Public Class MainWindowTests
         Next
     End Sub
 
-    ' A left press on a grid row, which makes it the current row.
-    Private Sub Press(row As Integer)
-        Dim r = main.GridPhone.GetCellDisplayRectangle(0, row, False)
-        Raise(main.GridPhone, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 3, r.Y + 3, 0))
-    End Sub
-
     Private Sub Choose(text As String)
         Ui.Choose(main.MenuPhone, text)
     End Sub
@@ -108,7 +102,7 @@ Public Class MainWindowTests
             If admin Then EnterAdminMode("admin")
             Tab("全表示")
             main.ChkNurse.Checked = True
-            Press(RowOf("井上 花子"))
+            Press(main.GridPhone, 0, RowOf("井上 花子"))
             Tab("ア行")
             Assert.Equal({"井上 花子/PHS"}, Rows())
         Next

@@ -249,8 +249,7 @@ Public Class RecordEditTests
     Public Sub ListEditZoomAfterAClickShowsTheListAgain()
         Main().BtnRecListEdit.PerformClick()
         Dim g = cPhoneRecListEdit.MeisaiGridView
-        Dim r = g.GetCellDisplayRectangle(5, 1, False)
-        Raise(g, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 3, r.Y + 3, 0))
+        Press(g, 5, 1)
         cPhoneRecListEdit.Cmb_DispScaling.Text = "150%"
         Assert.Equal("13", CStr(g(0, 0).Value))
     End Sub

@@ -171,8 +171,7 @@ Public Class SearchResultTests
     Public Sub ReloadAfterAClickOnAFilteredListShowsTheList()
         Dim d = Search("#floor * 1F")
         d.ChkOfficework.Checked = True
-        Dim r = d.GridPhone.GetCellDisplayRectangle(0, RowOf(d.GridPhone, "Smith John"), False)
-        Raise(d.GridPhone, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 3, r.Y + 3, 0))
+        Press(d.GridPhone, 0, RowOf(d.GridPhone, "Smith John"))
         RightClick(d.GridPhone, 0, RowOf(d.GridPhone, "Smith John"))
         Choose(d.MenuPhone, "一覧再表示")
         AssertNames(d, "Smith John")

@@ -39,6 +39,12 @@ Public Module Ui
         Raise(menu, "OnItemClicked", New ToolStripItemClickedEventArgs(If(items.FirstOrDefault(Function(i) i.Text = text), items.First(Function(i) i.Text.StartsWith(text)))))
     End Sub
 
+    ''' <summary>A left press on the grid's cell, which makes it the current cell.</summary>
+    Public Sub Press(grid As DataGridView, col As Integer, row As Integer)
+        Dim r = grid.GetCellDisplayRectangle(col, row, False)
+        Raise(grid, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 3, r.Y + 3, 0))
+    End Sub
+
     ''' <summary>Shows the form and lets it finish loading.</summary>
     Public Function Shown(Of T As Form)(form As T) As T
         form.Show()
