@@ -10,17 +10,6 @@ Public Class ExcelTests
         Next
     End Sub
 
-    Private Shared Function Grid(headers As String(), ParamArray rows As String()()) As DataGridView
-        Dim g As New DataGridView With {.AllowUserToAddRows = False}
-        For Each h In headers
-            g.Columns.Add(h, h)
-        Next
-        For Each r In rows
-            g.Rows.Add(r)
-        Next
-        Return g
-    End Function
-
     ' Runs action, clicking OK (or Cancel) in each dialog it opens: the save dialog, or a message box.
     Private Shared Function SavingAs(Of T)(ok As Boolean, action As Func(Of T)) As T
         Dim timer As New Timer With {.Interval = 100}

@@ -36,17 +36,6 @@ Public Class LibraryTests
         End Try
     End Function
 
-    Private Shared Function Grid(headers As String(), ParamArray rows As String()()) As DataGridView
-        Dim g As New DataGridView With {.AllowUserToAddRows = False}
-        For Each h In headers
-            g.Columns.Add(h, h)
-        Next
-        For Each r In rows
-            g.Rows.Add(r)
-        Next
-        Return g
-    End Function
-
     Private Function Saved(name As String) As ClosedXML.Excel.XLWorkbook
         Return New ClosedXML.Excel.XLWorkbook(Path.Combine(site, "Data", "ExcelOut", name))
     End Function

@@ -60,6 +60,18 @@ Public Module Ui
         End Using
     End Function
 
+    ''' <summary>A grid with these column headers and rows, as the Excel outputs are handed one.</summary>
+    Public Function Grid(headers As String(), ParamArray rows As String()()) As DataGridView
+        Dim g As New DataGridView With {.AllowUserToAddRows = False}
+        For Each h In headers
+            g.Columns.Add(h, h)
+        Next
+        For Each r In rows
+            g.Rows.Add(r)
+        Next
+        Return g
+    End Function
+
     ''' <summary>The control of that name anywhere on the form.</summary>
     Public Function Find(Of T As Control)(form As Control, name As String) As T
         Return CType(form.Controls.Find(name, True).First(), T)
