@@ -268,16 +268,18 @@ Public Class MainWindowTests
         TestSite.Query(site, "UPDATE M90_Config SET yobi45 = '1' WHERE configname = 'PhoneKeySearch' AND number = 0")
         Dim watching = Shown(New PhoneKeySearch())
         Replying({"admin"}, Sub() watching.BtnSysMenu.PerformClick())
-        Dim opened = cPhoneContactList
-        TestSite.Query(site, "UPDATE M01_Phone SET post = '主任' WHERE recordkey = 'P00000001'")
         Dim wait = Sub(count As Integer)
                        For i = 1 To count
                            Threading.Thread.Sleep(50)
                            Application.DoEvents()
                        Next
                    End Sub
+        ' The licence check writes the database while its box is up: one list is left open all the same.
+        wait(20)
+        Dim opened = Assert.Single(Application.OpenForms.OfType(Of PhoneContactList)())
+        TestSite.Query(site, "UPDATE M01_Phone SET post = '主任' WHERE recordkey = 'P00000001'")
         wait(40)
-        Dim reopened = cPhoneContactList
+        Dim reopened = Assert.Single(Application.OpenForms.OfType(Of PhoneContactList)())
         Assert.NotSame(opened, reopened)
         ' Its own reading of the database must not reopen it again.
         wait(20)

@@ -218,6 +218,8 @@ Partial Public Class PhoneKeySearch
         Select Case e.ChangeType
             Case WatcherChangeTypes.Changed
                 Console.WriteLine("ファイル 「" & e.FullPath & "」が変更されました。")
+                ' A message box may be up (the licence check writes the database): Mono leaves a disabled form open on Close.
+                If MainProc.cPhoneContactList IsNot Nothing Then MainProc.cPhoneContactList.Enabled = True
                 MainProc.cPhoneContactList?.Close()
                 MainProc.cPhoneContactList = New PhoneContactList(R_UserCode)
                 MainProc.cPhoneContactList.Show()
