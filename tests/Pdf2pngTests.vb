@@ -74,10 +74,21 @@ Public Class Pdf2pngTests
     End Sub
 
     <Fact>
-    Public Sub RatioTwoDoublesSize()
+    Public Sub RatioScalesSize()
         RunMain("-r", "2", MakePdf("plan.pdf", 1))
         Using img = System.Drawing.Image.FromFile(Path.Combine(dir, "plan.png"))
             Assert.Equal(New System.Drawing.Size(400, 200), img.Size)
+        End Using
+        ' The ratio is written with a dot (as the usage says) also where the machine's locale uses a comma.
+        Dim oldCulture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            RunMain("-r", "0.5", MakePdf("half.pdf", 1))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = oldCulture
+        End Try
+        Using img = System.Drawing.Image.FromFile(Path.Combine(dir, "half.png"))
+            Assert.Equal(New System.Drawing.Size(100, 50), img.Size)
         End Using
     End Sub
 End Class

@@ -3,6 +3,7 @@ using System.Drawing;
 using System.Drawing.Imaging;
 using PdfiumViewer;
 using System.IO;
+using System.Globalization;
 
 namespace pdf2png
 {
@@ -43,7 +44,7 @@ namespace pdf2png
 				}
 				else if (args[i] == "-r" && i + 1 < args.Length)
 				{
-					imageRatio = Double.Parse(args[i + 1]);
+					imageRatio = Double.Parse(args[i + 1], CultureInfo.InvariantCulture);
 				}
 			}
 			PdfDocument pdfDoc = PdfDocument.Load(args[args.Length - 1]);
