@@ -36,8 +36,7 @@ Public Class ClassConfig
     '設定
     Private Const ps_設定名 As Integer = 0
     ''' <summary>
-    ''' These constants are positions in 設定Field and the first index of 設定Array. They also serve as
-    ''' the R_Mode codes of ConfigSelect.
+    ''' These constants are positions in 設定Field and the first index of 設定Array.
     ''' </summary>
     Private Const ps_連番 As Integer = 1
     Private Const ps_値 As Integer = 2
@@ -234,33 +233,30 @@ Public Class ClassConfig
 
         'レコードの検索
         lstrSQL = "select * from M90_Config "
-        ' R_Mode is a String but is compared with the Integer ps_ constants, so the mode codes are
-        ' those constants' numbers. "10" selects ps_Yobi7, "11" selects ps_Yobi8, and so on up to
-        ' "31" for ps_Yobi28, besides the literal codes 141, 142, 151 and 161. Renumbering a ps_
-        ' constant therefore renumbers its mode. A non-numeric R_Mode cannot be compared and
-        ' raises an exception. A code that matches no Case runs the bare select, which returns
-        ' every row in no set order.
+        ' R_Mode is a String but is compared with Integer codes. A non-numeric R_Mode cannot be
+        ' compared and raises an exception. A code that matches no Case runs the bare select, which
+        ' returns every row in no set order.
         Select Case R_Mode
             ' If several rows match there is no ORDER BY, so the database decides their order.
-            Case ps_Yobi7   '設定名 & 連番でレコードを読み込む
+            Case 10   '設定名 & 連番でレコードを読み込む
                 '条件設定
                 lstrSQL = lstrSQL & " Where configname = '" & SqlStr(KeyD_Config.M90_configname) & "'"
                 lstrSQL = lstrSQL & " AND   number = " & KeyD_Config.M90_number
             ' The >= condition takes every name sorting at or after the key. Ordering is by line,
             ' not name, so rows of different names can interleave.
-            Case ps_Yobi8   '設定一覧表示項目  当dllは参照している
+            Case 11   '設定一覧表示項目  当dllは参照している
                 '条件設定
                 lstrSQL = lstrSQL & " Where configname >= '" & SqlStr(KeyD_Config.M90_configname) & "'"
                 lstrSQL = lstrSQL + " Order by  line"
-            Case ps_Yobi9  '国コード一覧を取り出す際に使用 03/07/02   出荷連携対応で再利用 2007/11/15
+            Case 12  '国コード一覧を取り出す際に使用 03/07/02   出荷連携対応で再利用 2007/11/15
                 lstrSQL = lstrSQL + " Where line >= 0 "
                 lstrSQL = lstrSQL + " Order by  line "
             ' Same query as mode 11.
-            Case ps_Yobi10   '設定一覧を展開する際に指定値と一致する行から表示用 2004/06/15追加
+            Case 13   '設定一覧を展開する際に指定値と一致する行から表示用 2004/06/15追加
                 '条件設定
                 lstrSQL = lstrSQL & " Where configname >= '" & SqlStr(KeyD_Config.M90_configname) & "'"
                 lstrSQL = lstrSQL + " Order by  line "
-            Case ps_Yobi11 '利用者マージ用
+            Case 14 '利用者マージ用
                 lstrSQL = lstrSQL & " Where configname = '" & SqlStr(KeyD_Config.M90_configname) & "'"
                 lstrSQL = lstrSQL + " Order by  number"
             Case 141 '文字列編集用
@@ -271,7 +267,7 @@ Public Class ClassConfig
             Case 142 'Noごと.Yobi1ごとに設定
                 lstrSQL = lstrSQL & " Where configname = '" & SqlStr(KeyD_Config.M90_configname) & "'"
                 lstrSQL = lstrSQL + " Order by  number"
-            Case ps_Yobi12 '出荷連携部品表設定
+            Case 15 '出荷連携部品表設定
                 lstrSQL = lstrSQL & " Where configname = '" & SqlStr(KeyD_Config.M90_configname) & "'"
                 ' Any non-empty w_deviceChange filters here, even one made of spaces. Mode 161
                 ' trims first.
@@ -284,7 +280,7 @@ Public Class ClassConfig
                 ' There is no ORDER BY, so row order is set by the database.
                 lstrSQL = lstrSQL & " WHERE configname = '" & SqlStr(KeyD_Config.M90_configname) & "'"
                 lstrSQL = lstrSQL & " AND yobi3 = '" & SqlStr(KeyD_Config.M90_yobi3) & "'"
-            Case ps_Yobi13
+            Case 16
                 ' The name is used as a prefix. SqlStr only doubles quotes, so % or _ inside the
                 ' name still act as wildcards.
                 lstrSQL = lstrSQL + " Where configname LIKE '" & SqlStr(KeyD_Config.M90_configname) & "%'"
@@ -296,32 +292,32 @@ Public Class ClassConfig
                     lstrSQL = lstrSQL + " and   devicechange = '" + SqlStr(w_deviceChange) + "'"
                 End If
                 lstrSQL = lstrSQL + " Order by  number ,line"
-            Case ps_Yobi14 '
+            Case 17 '
                 lstrSQL = lstrSQL + " Where configname = '" & SqlStr(KeyD_Config.M90_configname) & "'"
                 lstrSQL = lstrSQL + " Order by  line "
-            Case ps_Yobi15 '設定番号ごとのdataを汲む場合
+            Case 18 '設定番号ごとのdataを汲む場合
                 lstrSQL = lstrSQL + " Where configname LIKE '" & SqlStr(KeyD_Config.M90_configname) & "%'"
                 lstrSQL = lstrSQL + " Order by  line"
-            Case ps_Yobi16 'リスト表示設定1
+            Case 19 'リスト表示設定1
                 lstrSQL = lstrSQL + " Where configname  = '" & SqlStr(KeyD_Config.M90_configname) & "'"
                 ' Picks the header row, with devicechange '0' and number 0.
                 lstrSQL = lstrSQL + " and   devicechange = '0' "
                 lstrSQL = lstrSQL + " AND   number = 0"
-            Case ps_Yobi18 '値をもとにデータを取り出す
+            Case 21 '値をもとにデータを取り出す
                 lstrSQL = lstrSQL + " Where configname  = '" & SqlStr(KeyD_Config.M90_configname) & "'"
                 lstrSQL = lstrSQL + " and   value = '" & SqlStr(KeyD_Config.M90_value) & "'"
-            Case ps_Yobi19
+            Case 22
                 ' line is numeric and goes in unquoted.
                 lstrSQL = lstrSQL + " Where line  = " & KeyD_Config.M90_line
-            Case ps_Yobi20
+            Case 23
                 lstrSQL = lstrSQL + " Where configname LIKE '" & SqlStr(KeyD_Config.M90_configname) & "%'"
                 lstrSQL = lstrSQL + " Order by  value ,number"
-            Case ps_Yobi21
+            Case 24
                 lstrSQL = lstrSQL + " Where configname LIKE '" & SqlStr(KeyD_Config.M90_configname) & "%'"
                 ' Takes header rows (number 0) and any negative numbers.
                 lstrSQL = lstrSQL + " AND   number <= 0"
                 lstrSQL = lstrSQL + " Order by  number ,line"
-            Case ps_Yobi28      '2019/08/09 ADD. W.FILE選択
+            Case 31      '2019/08/09 ADD. W.FILE選択
                 ' A blank yobi20 key matches only rows where yobi20 is NULL. Rows written by
                 ' ConfigInsert with a blank yobi20 hold an empty string, so they are found here
                 ' only on a database that stores empty strings as NULL.
