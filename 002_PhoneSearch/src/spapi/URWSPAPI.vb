@@ -21,18 +21,14 @@ Public Class URWSPAPI
         Dim Length As Byte 'As Byte
         Dim Truncate As Byte 'As Byte
         Dim Reserve As Byte 'As Byte
-        ''' <summary>
-        ''' The Mask size borrows ERR_NOT_RESPONSE, which is &amp;H20 = 32. Changing that error code
-        ''' would silently resize this structure.
-        ''' </summary>
-        <System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.ByValArray, SizeConst:=ERR_NOT_RESPONSE)> Dim Mask() As Byte
+        <System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.ByValArray, SizeConst:=32)> Dim Mask() As Byte
         ''' <summary>
         ''' A structure cannot declare a parameterless Sub New, so its arrays stay Nothing until
         ''' Constructor is called. Call it on every instance before passing the instance to the
         ''' library. ReDim Mask(31) gives 32 elements, matching SizeConst.
         ''' </summary>
         Public Sub Constructor()
-            ReDim Mask(ERR_NOT_RESPONSE - 1)
+            ReDim Mask(31)
         End Sub
     End Structure
     ''' <summary>
@@ -191,15 +187,11 @@ Public Class URWSPAPI
         Dim min As Byte 'As Byte
         Dim sec As Byte 'As Byte
         Dim msec As Byte 'As Byte
-        ''' <summary>
-        ''' year(0) is set to &amp;H20, the value of ERR_NOT_RESPONSE. Changing that constant
-        ''' changes this default as well.
-        ''' </summary>
         Public Sub Constructor()
             ReDim year(1)
             ' Every SO header built through Constructor starts with SYMBOL (&H53).
             symbol = URWSPAPI.SYMBOL
-            year(0) = ERR_NOT_RESPONSE
+            year(0) = &H20
         End Sub
     End Structure
     Public Structure SoMessage_T
@@ -502,10 +494,6 @@ Public Class URWSPAPI
     Public Const ERR_READ_TAG As Integer = &H15                        ' Failure of TAG reading
     Public Const ERR_ACCESS_TAG As Integer = &H16                      ' Failure to access TAG
     Public Const ERR_NOT_SUPPORTED_COMMAND As Integer = &H17           ' Unsupported command
-    ''' <summary>
-    ''' This value also sizes SelectParameters_T.Mask and sets the default SoHeader_T.year(0).
-    ''' Editing it changes that layout and that default.
-    ''' </summary>
     Public Const ERR_NOT_RESPONSE As Integer = &H20                      ' Serial port response nothing (address conflict / command format error / preamble or terminator error)
     Public Const ERR_CHECK_CODE As Integer = &HE0                      ' Command generation error
     Public Const ERR_PARAMETER As Integer = &HFD                       ' Parameter error
