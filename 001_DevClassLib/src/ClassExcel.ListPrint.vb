@@ -196,7 +196,7 @@ Partial Public Class ClassExcel
                 End If
             End If
             objSheet.activate()
-            Dim wrkWardName As String = ""
+            Dim wrkDataRange As String = ""
             Sheet_Cnt = 1
             wrkYosin = ""
             Post_Colmn = 1
@@ -341,9 +341,9 @@ Partial Public Class ClassExcel
                 ' was added. For example, with header row 2 and 3 rows of 4 columns, the data goes
                 ' to A3:E5.
                 Lastcell_R = objSheet.Cells(DataGridView.Rows.Count + Midasi_Gyo, DataGridView.Columns.Count + 1).Address(RowAbsolute:=False, ColumnAbsolute:=False)
-                wrkWardName = HandouColumn & CType(Midasi_Gyo + 1, String) & ":" & Lastcell_R
+                wrkDataRange = HandouColumn & CType(Midasi_Gyo + 1, String) & ":" & Lastcell_R
                 ' The whole array is written in one COM call instead of one call per cell.
-                objSheet.Range(wrkWardName) = table
+                objSheet.Range(wrkDataRange) = table
                 ' The summary outputs go on to slow cell formatting, so the per-row counters are
                 ' hidden and only the wait message stays.
                 If Proc = "Cnt" OrElse Proc = "CntTotal" OrElse Proc = "FacilityAssetsCnt" Then

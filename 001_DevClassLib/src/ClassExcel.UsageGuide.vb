@@ -215,25 +215,25 @@ Partial Public Class ClassExcel
 
         objCon = Nothing
 
-        Dim excel As New ClassCommon
+        Dim common As New ClassCommon
         Dim 書式ファイル As String = "アイコン凡例.xlsx"
         ' Cancel returns "NG" before Excel is started, so nothing needs releasing.
         If MessageBox.Show("この処理「凡例Output」を行うと、" & vbCrLf &
             "Excelを起動して【" & 書式ファイル & "】にデータを出力します。" & vbCrLf & vbCrLf & "" _
             , "処理確認", MessageBoxButtons.OKCancel _
             , MessageBoxIcon.Exclamation) <> System.Windows.Forms.DialogResult.OK Then
-            excel = Nothing
+            common = Nothing
             Return rc
         End If
         Dim rc1 As String = "OK"
         Dim retValue As String = ""
-        Dim srcFilePath As String = excel.Get_Defalut("資料先Path") _
-            & excel.Get_Defalut("XslPath")
+        Dim srcFilePath As String = common.Get_Defalut("資料先Path") _
+            & common.Get_Defalut("XslPath")
         Dim objFile As New IO.FileInfo(srcFilePath & "\" & 書式ファイル)
         Dim fname As String = System.IO.Path.Combine(objFile.DirectoryName, objFile.Name)
         If objFile.Exists = False Then
             MsgBox("【" & 書式ファイル & "】がありません。" & vbCrLf & "処理を中止します。", , "処理結果")
-            excel = Nothing
+            common = Nothing
             Return rc
         End If
         Cursor.Current = Cursors.WaitCursor
@@ -444,7 +444,7 @@ Partial Public Class ClassExcel
         If rc1 = "OK" Then
             rc = "OK"
         End If
-        excel = Nothing
+        common = Nothing
         Return rc
     End Function
     ''' <summary>

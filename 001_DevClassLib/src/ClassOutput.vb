@@ -162,7 +162,7 @@ Public Class ClassOutput
         Dim wRet As String = "OK"
         Try
             Dim wRow As Integer = 1
-            Dim wStRow As Integer = 1
+            Dim wStCol As Integer = 1
             Dim wColmun As Integer = 1
             Dim wAddress As String
             If wExeclChkflg = True Then
@@ -258,9 +258,8 @@ Public Class ClassOutput
                 Next
 
                 If wColmun = 1 Then
-                    ' wStRow serves as the start column here and is always 1.
-                    objSheet.Cells(titleRow, wStRow).Value = "№"                                'タイトル名称
-                    wAddress = objSheet.Cells(titleRow, wStRow).Address(RowAbsolute:=False, ColumnAbsolute:=False)
+                    objSheet.Cells(titleRow, wStCol).Value = "№"                                'タイトル名称
+                    wAddress = objSheet.Cells(titleRow, wStCol).Address(RowAbsolute:=False, ColumnAbsolute:=False)
                     objSheet.Range(wAddress).columnwidth = 6.13                                  'セルの幅
                 End If
 
@@ -269,8 +268,8 @@ Public Class ClassOutput
                 '列幅設定＆タイトル名称
                 For intCol As Integer = 0 To dataGridView.Columns.Count - 1
                     Dim column As DataGridViewColumn = dataGridView.Columns(intCol)
-                    objSheet.Cells(titleRow, intCol + wStRow + wColmun).Value = column.HeaderText
-                    wAddress = objSheet.Cells(titleRow, intCol + wStRow + wColmun).Address(RowAbsolute:=False, ColumnAbsolute:=False)
+                    objSheet.Cells(titleRow, intCol + wStCol + wColmun).Value = column.HeaderText
+                    wAddress = objSheet.Cells(titleRow, intCol + wStCol + wColmun).Address(RowAbsolute:=False, ColumnAbsolute:=False)
                     ' Converts grid pixel width to Excel character units: 100 px gives 11.8.
                     objSheet.Range(wAddress).columnwidth = column.Width * 0.118               'セルの幅
                 Next
