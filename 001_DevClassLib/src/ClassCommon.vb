@@ -242,7 +242,7 @@ Public Class ClassCommon
                 If ((LineCodes.Length >= 2) AndAlso ((LineCodes(0).ToUpper.Trim = KeyName.ToUpper.Trim))) Then
                     ' Value up to the next "=" only, untrimmed; All_load instead keeps
                     ' everything after the first "=".
-                    Get_IniItem = LineCodes(CByte(1))
+                    Get_IniItem = LineCodes(1)
                     Exit Do
 
                 End If
@@ -330,9 +330,9 @@ Public Class ClassCommon
                         Case Is = "WIDTH"
                             w_ini_ScrnWidth = CInt(Val(w_value))
                         Case Is = "SCALE"
-                            w_ini_ScrnScale = CType(w_value, String)
+                            w_ini_ScrnScale = w_value
                         Case Is = "IMGFOLDER"
-                            w_ini_ImgFolder = CType(w_value, String)
+                            w_ini_ImgFolder = w_value
 
                         Case Is = "PANELHEIGHT" '// Added 2021/08/03
                             ' These ByRef values are set while reading, so they reach the
@@ -349,7 +349,7 @@ Public Class ClassCommon
                         Case Is = "REMARKSWIDTH" '// Added 2021/08/03
                             RemarksWidth = CInt(Val(w_value))
                         Case Is = "OTHERDATA" '// Added 2022/02/02
-                            otherData = CType(w_value, String)
+                            otherData = w_value
                     End Select
                 End If
             End While
@@ -404,7 +404,7 @@ Public Class ClassCommon
             FormId.Height = w_ini_ScrnHeight
             FormId.Left = w_ini_ScrnLeft
             FormId.Width = w_ini_ScrnWidth
-            Gl_scale = CType(w_ini_ScrnScale, String)
+            Gl_scale = w_ini_ScrnScale
             Gl_FrmResize = "On"
             If TxtDir IsNot Nothing Then TxtDir.Text = w_ini_ImgFolder
 
@@ -458,8 +458,8 @@ Public Class ClassCommon
             Print(CType(w_fileNo, Integer), "Width=" & Trim(CType(FormId.Width, String)) & vbCrLf)
             ' Key case does not matter on read: both readers upper-case the key before
             ' comparing.
-            Print(CType(w_fileNo, Integer), "scale=" & Trim(CType(Parameita, String)) & vbCrLf)
-            Print(CType(w_fileNo, Integer), "ImgFolder=" & Trim(CType(ImgFolder, String)) & vbCrLf)
+            Print(CType(w_fileNo, Integer), "scale=" & Trim(Parameita) & vbCrLf)
+            Print(CType(w_fileNo, Integer), "ImgFolder=" & Trim(ImgFolder) & vbCrLf)
 
             Print(CType(w_fileNo, Integer), "PanelHeight=" & Trim(CType(PanelHeight, String)) & vbCrLf) '// Added 2021/08/03
             Print(CType(w_fileNo, Integer), "PanelWidth=" & Trim(CType(PanelWidth, String)) & vbCrLf) '// Added 2021/08/03
@@ -469,7 +469,7 @@ Public Class ClassCommon
             Print(CType(w_fileNo, Integer), "RemarksWidth=" & Trim(CType(RemarksWidth, String)) & vbCrLf) '// Added 2021/08/03
             ' Trim drops outer spaces from the value, and a value containing a line break
             ' would split into separate lines that readers misparse.
-            Print(CType(w_fileNo, Integer), "otherData=" & Trim(CType(otherData, String)) & vbCrLf) '// Added 2022/02/02
+            Print(CType(w_fileNo, Integer), "otherData=" & Trim(otherData) & vbCrLf) '// Added 2022/02/02
             Print(CType(w_fileNo, Integer), "")
 
             FileClose(CType(w_fileNo, Integer))
