@@ -195,7 +195,7 @@ Public Class ClassPhone
                 If KeyMaskStatus <> "" Then
                     SqlCmd += " AND status IN(" & StatusSQL & ")"
                 End If
-                SqlCmd += " ORDER BY " & CStr(If(KeyOrderBy <> "", KeyOrderBy, "kananame, floor, depart")) & " "
+                SqlCmd += " ORDER BY " & If(KeyOrderBy <> "", KeyOrderBy, "kananame, floor, depart") & " "
 
             Case 104
                 SqlCmd += " WHERE delflg = '0'"
@@ -205,7 +205,7 @@ Public Class ClassPhone
                 If KeyD_Phone.M01_Depart <> "" Then
                     SqlCmd += " AND depart LIKE '%" & SqlEscape(KeyD_Phone.M01_Depart) & "%'"
                 End If
-                SqlCmd += " ORDER BY " & CStr(If(KeyOrderBy <> "", KeyOrderBy, "serialno")) & " "
+                SqlCmd += " ORDER BY " & If(KeyOrderBy <> "", KeyOrderBy, "serialno") & " "
 
             Case 11    '部署指定による読込み
                 SqlCmd += " WHERE delflg = '0'"
@@ -312,7 +312,7 @@ Public Class ClassPhone
                     SqlCmd += " AND status IN(" & StatusSQL & ")"
                 End If
                 SqlCmd += " AND   occupation LIKE '%" & SqlEscape(KeyD_Phone.M01_Occupation.Trim) & "%'"
-                SqlCmd += " ORDER BY " & CStr(If(KeyOrderBy <> "", KeyOrderBy, "floor, depart, kananame")) & " "
+                SqlCmd += " ORDER BY " & If(KeyOrderBy <> "", KeyOrderBy, "floor, depart, kananame") & " "
 
             Case 141
                 SqlCmd += " WHERE delflg = '0'"
@@ -339,7 +339,7 @@ Public Class ClassPhone
                     SqlCmd += " AND depart LIKE '%" & SqlEscape(KeyD_Phone.M01_Depart) & "%'"
                 End If
                 SqlCmd += " AND   occupation LIKE '%" & SqlEscape(KeyD_Phone.M01_Occupation.Trim) & "%'"
-                SqlCmd += " ORDER BY " & CStr(If(KeyOrderBy <> "", KeyOrderBy, "serialno")) & " "
+                SqlCmd += " ORDER BY " & If(KeyOrderBy <> "", KeyOrderBy, "serialno") & " "
 
             Case 15    'フリガナ先頭一致検索による読込み
                 SqlCmd += " WHERE delflg = '0'"
@@ -347,7 +347,7 @@ Public Class ClassPhone
                     SqlCmd += " AND status IN(" & StatusSQL & ")"
                 End If
                 SqlCmd += " AND   kananame LIKE '" & SqlEscape(KeyD_Phone.M01_KanaName.Trim) & "%'"
-                SqlCmd += " ORDER BY " & CStr(If(KeyOrderBy <> "", KeyOrderBy, "kananame, floor, depart")) & " "
+                SqlCmd += " ORDER BY " & If(KeyOrderBy <> "", KeyOrderBy, "kananame, floor, depart") & " "
 
             Case 151    'フリガナ先頭「以外に一致」検索による読込み
                 SqlCmd += " WHERE delflg = '0'"
@@ -355,7 +355,7 @@ Public Class ClassPhone
                     SqlCmd += " AND status IN(" & StatusSQL & ")"
                 End If
                 SqlCmd += " AND  (kananame IS NULL OR kananame NOT LIKE '" & SqlEscape(KeyD_Phone.M01_KanaName.Trim) & "%')"
-                SqlCmd += " ORDER BY " & CStr(If(KeyOrderBy <> "", KeyOrderBy, "kananame, floor, depart")) & " "
+                SqlCmd += " ORDER BY " & If(KeyOrderBy <> "", KeyOrderBy, "kananame, floor, depart") & " "
 
             Case 16    'IN句指定による読込み
                 SqlCmd += " WHERE delflg = '0'"
@@ -426,7 +426,7 @@ Public Class ClassPhone
                     Next i
                     SqlCmd += ")"
                 End If
-                SqlCmd += " ORDER BY " & CStr(If(KeyOrderBy <> "", KeyOrderBy, "depart, occupation, post DESC, kananame")) & " "
+                SqlCmd += " ORDER BY " & If(KeyOrderBy <> "", KeyOrderBy, "depart, occupation, post DESC, kananame") & " "
 
             Case 171
                 SqlCmd += " WHERE delflg = '0'"
@@ -501,7 +501,7 @@ Public Class ClassPhone
                     Next i
                     SqlCmd += ")"
                 End If
-                SqlCmd += " ORDER BY " & CStr(If(KeyOrderBy <> "", KeyOrderBy, "depart, occupation, post DESC, kananame")) & " "
+                SqlCmd += " ORDER BY " & If(KeyOrderBy <> "", KeyOrderBy, "depart, occupation, post DESC, kananame") & " "
 
             Case 21
                 SqlCmd += " WHERE delflg = '0'"
@@ -509,7 +509,7 @@ Public Class ClassPhone
                     SqlCmd += " AND status IN(" & StatusSQL & ")"
                 End If
                 SqlCmd += " AND   floor = '" & SqlEscape(KeyD_Phone.M01_Floor) & "'"
-                SqlCmd += " ORDER BY " & CStr(If(KeyOrderBy <> "", KeyOrderBy, "depart, occupation, post DESC, kananame")) & " "
+                SqlCmd += " ORDER BY " & If(KeyOrderBy <> "", KeyOrderBy, "depart, occupation, post DESC, kananame") & " "
 
             Case 211
                 SqlCmd += " WHERE delflg = '0'"
@@ -561,7 +561,7 @@ Public Class ClassPhone
                     SqlCmd += ")"
                 End If
 
-                SqlCmd += " ORDER BY " & CStr(If(KeyOrderBy <> "", KeyOrderBy, "depart, occupation, post DESC, kananame")) & " "
+                SqlCmd += " ORDER BY " & If(KeyOrderBy <> "", KeyOrderBy, "depart, occupation, post DESC, kananame") & " "
 
             Case 22
                 SqlCmd += " WHERE delflg = '0'"
@@ -600,7 +600,7 @@ Public Class ClassPhone
                 SqlCmd += " OR mobileInPhone LIKE '%" & SqlEscape(KeyTbl_Phone(0)) & "%'"
                 SqlCmd += " OR yobi32 LIKE '%" & SqlEscape(KeyTbl_Phone(0)) & "%'"
                 SqlCmd += ")"
-                SqlCmd += " ORDER BY " & CStr(If(KeyOrderBy <> "", KeyOrderBy, "floor, depart, kananame")) & " "
+                SqlCmd += " ORDER BY " & If(KeyOrderBy <> "", KeyOrderBy, "floor, depart, kananame") & " "
 
             Case 231
                 SqlCmd += " WHERE delflg = '0'"
@@ -635,7 +635,7 @@ Public Class ClassPhone
                     SqlCmd += ")"
                 End If
 
-                SqlCmd += " ORDER BY " & CStr(If(KeyOrderBy <> "", KeyOrderBy, "extnumber")) & " "
+                SqlCmd += " ORDER BY " & If(KeyOrderBy <> "", KeyOrderBy, "extnumber") & " "
 
             Case 24
                 SqlCmd += " WHERE delflg = '0'"
@@ -689,7 +689,7 @@ Public Class ClassPhone
                     Next i
                     SqlCmd += ")"
                 End If
-                SqlCmd += " ORDER BY " & CStr(If(KeyOrderBy <> "", KeyOrderBy, "depart, occupation, post DESC, kananame")) & " "
+                SqlCmd += " ORDER BY " & If(KeyOrderBy <> "", KeyOrderBy, "depart, occupation, post DESC, kananame") & " "
 
             Case 25                  '建物/階数/部署/種類指定による読込み
                 SqlCmd += " WHERE delflg = '0'"
@@ -746,7 +746,7 @@ Public Class ClassPhone
                     SqlCmd += ")"
                 End If
 
-                SqlCmd += " ORDER BY " & CStr(If(KeyOrderBy <> "", KeyOrderBy, "depart, occupation, post DESC, kananame")) & " "
+                SqlCmd += " ORDER BY " & If(KeyOrderBy <> "", KeyOrderBy, "depart, occupation, post DESC, kananame") & " "
 
             Case 26
                 SqlCmd += " WHERE delflg = '0'"
@@ -815,7 +815,7 @@ Public Class ClassPhone
                     SqlCmd += ")"
                 End If
 
-                SqlCmd += " ORDER BY " & CStr(If(KeyOrderBy <> "", KeyOrderBy, "depart, occupation, post DESC, kananame")) & " "
+                SqlCmd += " ORDER BY " & If(KeyOrderBy <> "", KeyOrderBy, "depart, occupation, post DESC, kananame") & " "
 
             Case 27
                 SqlCmd += " WHERE delflg = '0'"
@@ -878,7 +878,7 @@ Public Class ClassPhone
                     SqlCmd += ")"
                 End If
 
-                SqlCmd += " ORDER BY " & CStr(If(KeyOrderBy <> "", KeyOrderBy, "depart, occupation, post DESC, kananame")) & " "
+                SqlCmd += " ORDER BY " & If(KeyOrderBy <> "", KeyOrderBy, "depart, occupation, post DESC, kananame") & " "
 
             Case Else
                 MessageBox.Show(String.Format("読込モード {0} はサポートされていません。最新のライブラリを使用してください。", mode), "電話帳クラス", MessageBoxButtons.OK, MessageBoxIcon.Warning)
