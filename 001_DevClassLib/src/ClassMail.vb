@@ -1126,8 +1126,7 @@ EndOfPhoneGetRows:
         Try
             ClassDb.DB_Connect(Cnn, HiKg, HiKan)
 
-            Dim sql As String = "SELECT * FROM M01_Mail "
-            Dim rs As ADODB.Recordset = Cnn.Execute(sql)
+            Dim rs As ADODB.Recordset = Cnn.Execute("SELECT * FROM M01_Mail ")
             For Each field As Object In rs.Fields
                 If field.Name = fieldName Then
                     ExistField = True

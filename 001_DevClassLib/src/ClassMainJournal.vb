@@ -919,9 +919,8 @@ PhoneGetRows_Exit:
         Dim DB As New ClassDB
         Try
             Call DB.DB_Connect(Cnn, HiKg, HiKan)
-            Dim SqlCmd As String = "SELECT * FROM M20_MainJournal "
             Dim recSet As ADODB.Recordset
-            recSet = Cnn.Execute(SqlCmd)
+            recSet = Cnn.Execute("SELECT * FROM M20_MainJournal ")
             For Each fld In recSet.Fields
                 If fld.Name = fieldName Then ExistField = True : Exit For
             Next
@@ -942,8 +941,7 @@ PhoneGetRows_Exit:
         Dim DB As New ClassDB
         Try
             Call DB.DB_Connect(Cnn, HiKg, HiKan)
-            Dim SqlCmd As String = "SELECT MAX(jnlrecordkey) AS MaxRecordKey FROM M20_MainJournal"
-            RecSetPhone.Open(SqlCmd, Cnn, 0, 3)
+            RecSetPhone.Open("SELECT MAX(jnlrecordkey) AS MaxRecordKey FROM M20_MainJournal", Cnn, 0, 3)
             If RecSetPhone.EOF = False Then
                 Dim dbData = Type_Null(RecSetPhone.Fields("MaxRecordKey").Value)
                 Dim knr As String = dbData.ToString()

@@ -643,11 +643,8 @@ EndSec:
         Try
             Call clsDB.DB_Connect(Cnn, HiKg, HiKan)
 
-            'SQLコマンド設定
-            Dim strSQL As String = "SELECT * FROM M60_PhJournal "
-
             'Recordset オブジェクト取得
-            Dim RecSet As ADODB.Recordset = Cnn.Execute(strSQL)
+            Dim RecSet As ADODB.Recordset = Cnn.Execute("SELECT * FROM M60_PhJournal ")
 
             'フィールド一覧表示
             For Each Fld In RecSet.Fields
