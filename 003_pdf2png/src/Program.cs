@@ -58,7 +58,7 @@ namespace pdf2png
 			if (pdfDoc.PageCount == 1)
 			{
 				SizeF pageSize = pdfDoc.PageSizes[0];
-				Image image = pdfDoc.Render(0, (int)((double)pageSize.Width * imageRatio), (int)((double)pageSize.Height * imageRatio), 96.0f, 96.0f, true);
+				Image image = pdfDoc.Render(0, (int)(pageSize.Width * imageRatio), (int)(pageSize.Height * imageRatio), 96.0f, 96.0f, true);
 				saveImage(image, outputPrefix, imageFormat);
 				image.Dispose();
 			}
@@ -67,7 +67,7 @@ namespace pdf2png
 				for (int pageCount = 0; pageCount < pdfDoc.PageCount; pageCount++)
 				{
 					SizeF pageSize = pdfDoc.PageSizes[pageCount];
-					Image image = pdfDoc.Render(pageCount, (int)((double)pageSize.Width * imageRatio), (int)((double)pageSize.Height * imageRatio), 96.0f, 96.0f, true);
+					Image image = pdfDoc.Render(pageCount, (int)(pageSize.Width * imageRatio), (int)(pageSize.Height * imageRatio), 96.0f, 96.0f, true);
 					saveImage(image, string.Format("{0}_{1:d3}", outputPrefix, pageCount), imageFormat);
 					image.Dispose();
 					System.Console.WriteLine(string.Format("{0} / {1} ...", pageCount, pdfDoc.PageCount));
