@@ -480,8 +480,7 @@ EndSec:
     Public Sub ConfigFieldSet()
 
         Erase 設定Field
-        ' 61 is the index of ps_deviceChange, the highest constant.
-        ReDim 設定Field(61)
+        ReDim 設定Field(ps_deviceChange)
         設定Field(ps_設定名) = "configname"
         設定Field(ps_連番) = "number"
         設定Field(ps_値) = "value"

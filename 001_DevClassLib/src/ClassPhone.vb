@@ -111,7 +111,7 @@ Public Class ClassPhone
 
         PhoneFieldSet()
 
-        KeyD_Phone.M01_Yobi = New String(49) {}
+        KeyD_Phone.M01_Yobi = New String(Yobi_su) {}
 
         KeyIN_Phone = ""
         KeyAndOr = ""
@@ -916,7 +916,7 @@ Public Class ClassPhone
         For i = 0 To UBound(RowsArray, 2)
             Try
                 ReDim Preserve Back_Phone(i)
-                ReDim Back_Phone(i).M01_Yobi(49)
+                ReDim Back_Phone(i).M01_Yobi(Yobi_su)
 
                 '不具合修正 Ver7.3 '2010.03.16----------------------------------------------------------------------
                 'DBNULL vbNullString を返すためCStr変換が失敗する件の修正　Add START
@@ -993,7 +993,7 @@ END_PROC:
 
         Dim i As Integer
 
-        ReDim targetPhoneRec.M01_Yobi(49)
+        ReDim targetPhoneRec.M01_Yobi(Yobi_su)
 
         For i = 0 To Yobi_su
             targetPhoneRec.M01_Yobi(i) = ""
@@ -1050,7 +1050,7 @@ END_PROC:
         ParaB = ParaA
 
         '静的配列はコピーできないのでインデックス指定でコピー
-        ReDim ParaB.M01_Yobi(49)
+        ReDim ParaB.M01_Yobi(Yobi_su)
         For i = 0 To Yobi_su
             ParaB.M01_Yobi(i) = ParaA.M01_Yobi(i)
         Next
