@@ -322,9 +322,8 @@ Public Class ClassDevArrange
                 MessageBox.Show("読込モード " & R_Mode & " はサポートされていません。最新のライブラリを使用してください。", "DevArrangeクラス", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Select
 
-        ' Cursor type 0 and lock type 3 are forward-only and optimistic; the loop reads each row
-        ' once.
-        lobjDevice.Open(lstrSQL, cnn, 0, 3)
+        ' Forward-only is enough, as the loop reads each row once.
+        lobjDevice.Open(lstrSQL, cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
         I = 0
         Do While lobjDevice.EOF = False
             ' The buffer grows by one entry per row, and Preserve keeps the rows already read.
@@ -708,7 +707,7 @@ err_rtn:
 
         End Select
 
-        lobjDevice.Open(lstrSQL, cnn, 0, 3)
+        lobjDevice.Open(lstrSQL, cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
         I = 0
         Do While lobjDevice.EOF = False
             ReDim Preserve Back_DevArrange(I)
@@ -800,7 +799,7 @@ err_rtn:
         lstrSQL = lstrSQL & " )"
 
         ' The INSERT statement runs through Recordset.Open; no rows come back.
-        lobjDevice.Open(lstrSQL, cnn, 2, 3)
+        lobjDevice.Open(lstrSQL, cnn, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
 
         objDB.DB_Disconnect(cnn)
         ReDim Data_DevArrange.M01_yobi(Yobi_su)
@@ -825,9 +824,8 @@ err_rtn:
         ' The code is trimmed before matching, so surrounding spaces in Wk_配置Cd do not matter.
         lstrSQL = lstrSQL & " AND   ArrangeCode = '" & SqlText(Trim(Wk_配置Cd)) & "'"
 
-        ' Lock type 3 (optimistic) lets DeviceUpdate change fields and call Update on this
-        ' recordset.
-        lobjDevice.Open(lstrSQL, cnn, 0, 3)
+        ' The optimistic lock lets DeviceUpdate change fields and call Update on this recordset.
+        lobjDevice.Open(lstrSQL, cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
 
         If lobjDevice.EOF = True Then
             DeviceUpdate_Open = "NG"
@@ -867,7 +865,7 @@ err_rtn:
             lstrSQL = lstrSQL & " AND   yobi5     = '" & SqlText(Trim(Wk_Cd2)) & "'"
         End If
 
-        lobjDevice.Open(lstrSQL, cnn, 0, 3)
+        lobjDevice.Open(lstrSQL, cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
 
         If lobjDevice.EOF = True Then
             DeviceUpdate_Import_Open = "NG"
@@ -1566,7 +1564,7 @@ err_rtn:
         End If
         lstrSQL = lstrSQL & " Group by  Yobi3 "
 
-        lobjDevice.Open(lstrSQL, cnn, 0, 3)
+        lobjDevice.Open(lstrSQL, cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
         ' The loop keeps the last row's count; with the grouping above there is at most one row.
         Do While lobjDevice.EOF = False
             W_IconCount = lobjDevice.Fields("件数").Value

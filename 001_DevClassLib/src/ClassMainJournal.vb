@@ -354,7 +354,7 @@ PhoneGetRows_Exit:
         SqlCmd = "SELECT * FROM M20_MainJournal"
         SqlCmd += " WHERE delflg = '0'"
         SqlCmd += " AND   jnlrecordkey = '" & SqlEscape(recordKey.Trim) & "'"
-        recSet.Open(SqlCmd, Cnn, 0, 3)
+        recSet.Open(SqlCmd, Cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
         If recSet.EOF = True Then
             PhoneUpdate_Open = "NG"
             Call DB.DB_Disconnect(Cnn)
@@ -941,7 +941,7 @@ PhoneGetRows_Exit:
         Dim DB As New ClassDB
         Try
             Call DB.DB_Connect(Cnn, HiKg, HiKan)
-            RecSetPhone.Open("SELECT MAX(jnlrecordkey) AS MaxRecordKey FROM M20_MainJournal", Cnn, 0, 3)
+            RecSetPhone.Open("SELECT MAX(jnlrecordkey) AS MaxRecordKey FROM M20_MainJournal", Cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
             If RecSetPhone.EOF = False Then
                 Dim dbData = Type_Null(RecSetPhone.Fields("MaxRecordKey").Value)
                 Dim knr As String = dbData.ToString()
