@@ -33,7 +33,7 @@ Public Class DataLayerTests
         Assert.Equal({"外科"}, Query(site, "SELECT depart FROM M01_Phone WHERE recordkey = 'P00000100'"))
     End Sub
 
-    ' The SQL Server path connected through a Connection it never created.
+    ' With SQL Server settings in the ini file, the connection opens and the screen config can be read.
     <Fact>
     Public Sub SqlServerSettingsConnectToTheNamedCatalog()
         File.WriteAllLines(Path.Combine(site, "DEFAULT_P.ini"), {"DBNAME=SQLSV", "ConnecProvider=SQLOLEDB;", "ConnecDataTypeCompatibility=80;", "ConnecDataSource=localhost;", "ConnecInitialCatalog=..\..\..\..\Data\PhoneSearch.db;", "ConnecUserID=sa;", "ConnecPassword=;"})

@@ -47,7 +47,6 @@ Public Class MainWindowTests
         End Try
     End Sub
 
-    ' Raises a control's protected On<event> as the window system does on a click.
     ' A right click on a grid cell (row -1: the column header): press, release and click, as Mono delivers it.
     Private Sub RightClick(col As Integer, row As Integer)
         Dim r = main.GridPhone.GetCellDisplayRectangle(col, row, False)
@@ -211,8 +210,7 @@ Public Class MainWindowTests
         Assert.Equal(13, Rows().Length)
     End Sub
 
-    ' PersonalList_DbWrite once closed a connection it had not opened, and reported a failure after the write.
-    ' Under Mono the right button once left only the clicked row of a selection selected, so only it was added.
+    ' Adding to the personal list writes every selected row, not only the right-clicked one, and shows no message.
     <Fact>
     Public Sub AddToPersonalListWritesEverySelectedRow()
         main.R_UserCode = "U001"
@@ -226,7 +224,7 @@ Public Class MainWindowTests
         Assert.Equal("P00000004|1 P00000005|3", TestSite.Query(site, "SELECT yobi4 || ' ' || yobi5 FROM M09_Name WHERE namedivision = 'P01' AND namecode = 'U001'").Single())
     End Sub
 
-    ' A full list told the user to remove entries, but the personal list had no way to remove one.
+    ' The personal list's delete button removes the selected entries from its tab and from the saved list.
     <Fact>
     Public Sub PersonalListDeleteRemovesTheSelectedEntriesOfItsTab()
         Replying({"U001"}, Sub() Raise(main.LblUser, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)))
@@ -351,7 +349,7 @@ Public Class MainWindowTests
         Assert.Single(Directory.GetFiles(Path.Combine(site, "Data", "Backup"), "PhoneSearch" & Now.ToString("yyyyMMdd") & "*.mdb"))
     End Sub
 
-    ' After a column-name edit the search window reopened with the AND/OR option in place of the user code.
+    ' After a column-name edit the search window reopens with its AND/OR option and the user code.
     <Fact>
     Public Sub ColumnNameEditReopensTheSearchWithItsOptionAndUser()
         main.R_UserCode = "U001"
