@@ -80,11 +80,11 @@ Partial Public Class PhoneKeySearch
 
         ' Fields 4 and 11 are the same positions Use_IconInfo reads as the device sub type and the
         ' device type.
-        Dim tagValueSplit_ArrangeCode As String = GetSplitData(4, w_senderPicBox.Tag.ToString(), "|")
+        Dim tagValueSplit_IconType As String = GetSplitData(4, w_senderPicBox.Tag.ToString(), "|")
         Dim tagValueSplit_ParentIconId As String = GetSplitData(11, w_senderPicBox.Tag.ToString(), "|")
 
-        Dim iconLink As String = GetIconData(tagValueSplit_ArrangeCode, tagValueSplit_ParentIconId, "Yobi25", "Sub").Trim() ' リンク情報を取得
-        Dim iconLocation As String = GetIconData(tagValueSplit_ArrangeCode, tagValueSplit_ParentIconId, "Remarks", "Sub").Trim() ' 項目名を取得
+        Dim iconLink As String = GetIconData(tagValueSplit_IconType, tagValueSplit_ParentIconId, "Yobi25", "Sub").Trim() ' リンク情報を取得
+        Dim iconLocation As String = GetIconData(tagValueSplit_IconType, tagValueSplit_ParentIconId, "Remarks", "Sub").Trim() ' 項目名を取得
 
         Select Case e.Button
             Case MouseButtons.Left
@@ -646,11 +646,11 @@ Partial Public Class PhoneKeySearch
 
     ''' <summary>端末アイコンについたツールチップに表示する文字列を設定する</summary>
     Private Sub Icon_ToolTipDisp(ByVal iconIndex As Integer, ByVal iconTagInfo As String)
-        Dim tagValueSplit_ArrangeCode As String = GetSplitData(4, iconTagInfo, "|")
+        Dim tagValueSplit_IconType As String = GetSplitData(4, iconTagInfo, "|")
         Dim tagValueSplit_ParentIconId As String = GetSplitData(11, iconTagInfo, "|")
 
-        Dim strLink As String = GetIconData(tagValueSplit_ArrangeCode, tagValueSplit_ParentIconId, "Yobi25", "Sub").Trim()
-        Dim strLocation As String = GetIconData(tagValueSplit_ArrangeCode, tagValueSplit_ParentIconId, "Remarks", "Sub").Trim()
+        Dim strLink As String = GetIconData(tagValueSplit_IconType, tagValueSplit_ParentIconId, "Yobi25", "Sub").Trim()
+        Dim strLocation As String = GetIconData(tagValueSplit_IconType, tagValueSplit_ParentIconId, "Remarks", "Sub").Trim()
 
         If strLink = "" Then
             strLink = "検索 " & strLocation
@@ -676,9 +676,9 @@ Partial Public Class PhoneKeySearch
 
         Dim strInfomation As String = "Location：" & strLocation
         strInfomation &= vbNewLine & "Link：" & strLink
-        strInfomation &= vbNewLine & "IconType：" & tagValueSplit_ArrangeCode
+        strInfomation &= vbNewLine & "IconType：" & tagValueSplit_IconType
         ' The parent line appears only when the icon type differs from its parent.
-        If tagValueSplit_ArrangeCode <> tagValueSplit_ParentIconId Then
+        If tagValueSplit_IconType <> tagValueSplit_ParentIconId Then
             strInfomation &= vbNewLine & "Parent：" & tagValueSplit_ParentIconId
         End If
 

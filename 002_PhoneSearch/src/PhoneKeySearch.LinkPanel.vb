@@ -240,9 +240,9 @@ Partial Public Class PhoneKeySearch
             ' The icon is looked up first by field 4 of the pipe-separated PnlLinkSet.Tag in
             ' Icon_config2, and only when none matches by field 11 in Icon_config; the first
             ' matching entry wins.
-            Dim strLinkName As String = GetSplitData(4, PnlLinkSet.Tag.ToString, "|")
+            Dim strIconType As String = GetSplitData(4, PnlLinkSet.Tag.ToString, "|")
 
-            Dim strDevBuilding As String = GetSplitData(11, PnlLinkSet.Tag.ToString, "|")   'Dev用管理（登録時のデフォルト表示）
+            Dim strParentIconType As String = GetSplitData(11, PnlLinkSet.Tag.ToString, "|")   'Dev用管理（登録時のデフォルト表示）
 
             strTooltip = PnlLinkSet2.Tag.ToString
             Dim configIndex As Integer = -1
@@ -251,20 +251,20 @@ Partial Public Class PhoneKeySearch
 
             Dim targetConfig As Integer
             For targetConfig = 0 To Icon_config2.Length - 1
-                If Icon_config2(targetConfig).M90_yobi3 = strLinkName Then
+                If Icon_config2(targetConfig).M90_yobi3 = strIconType Then
                     configIndex = targetConfig
                     configName = "DevIcon2"
-                    configYobi3 = strLinkName
+                    configYobi3 = strIconType
                     Exit For
                 End If
             Next
 
             If configIndex = -1 Then
                 For targetConfig = 0 To Icon_config.Length - 1
-                    If Icon_config(targetConfig).M90_yobi3 = strDevBuilding Then
+                    If Icon_config(targetConfig).M90_yobi3 = strParentIconType Then
                         configIndex = targetConfig
                         configName = "DevIcon"
-                        configYobi3 = strDevBuilding
+                        configYobi3 = strParentIconType
                         Exit For
                     End If
                 Next

@@ -499,11 +499,11 @@ Partial Public Class PhoneKeySearch
 
         Dim IconCode = GetSplitData(4, iconInfo, "|")
 
-        Dim ArrangeCode = GetSplitData(11, iconInfo, "|")
+        Dim ParentIconType = GetSplitData(11, iconInfo, "|")
 
         'リンク先設定用
-        Dim LinkInfo = GetIconData(IconCode, ArrangeCode, "Yobi25", "Sub").Trim
-        Dim IconName = GetIconData(IconCode, ArrangeCode, "Remarks", "Sub").Trim
+        Dim LinkInfo = GetIconData(IconCode, ParentIconType, "Yobi25", "Sub").Trim
+        Dim IconName = GetIconData(IconCode, ParentIconType, "Remarks", "Sub").Trim
 
         'パネル内項目クリア
         PnlLinkSet.Tag = iconInfo
@@ -885,13 +885,13 @@ Partial Public Class PhoneKeySearch
         End If
 
         Dim IconCode = GetSplitData(0, iconInfo, "|")
-        Dim DepartCode = GetSplitData(4, iconInfo, "|")
+        Dim IconType = GetSplitData(4, iconInfo, "|")
 
-        Dim ArrangeCode = GetSplitData(11, iconInfo, "|")
+        Dim ParentIconType = GetSplitData(11, iconInfo, "|")
 
         'リンク先設定用
-        Dim LinkInfo = GetIconData(DepartCode, ArrangeCode, "Yobi25", "Sub").Trim
-        Dim IconName = GetIconData(DepartCode, ArrangeCode, "Remarks", "Sub").Trim
+        Dim LinkInfo = GetIconData(IconType, ParentIconType, "Yobi25", "Sub").Trim
+        Dim IconName = GetIconData(IconType, ParentIconType, "Remarks", "Sub").Trim
         Dim PicPath = GetSplitData(18, iconInfo, "|")
         Dim wk() As String = PicPath.Split("\")
         PicPath = wk(wk.Length - 1)
