@@ -328,16 +328,16 @@ Partial Public Class PhoneKeySearch
                 '管理者パスワードの入力以外の入力があった場合、終了
                 Dim arrRet() As String = retUser.Split("|")
                 Dim retKbn As String = arrRet(0)
-                ' A department manager's reply is "Depart|user|record|func" and needs at least
+                ' A department manager's reply is "Depart|password|name|configNo" and needs at least
                 ' four parts. It opens the list editor and stays in normal mode.
                 If retKbn = "Depart" AndAlso arrRet.Length >= 4 Then
                     '部署管理者の場合、利用者の修正処理へ
-                    Dim userInfo As String = arrRet(1)
-                    Dim showDPRecord As String = arrRet(2)
-                    Dim showDPFunc As String = arrRet(3)
+                    Dim departPass As String = arrRet(1)
+                    Dim departName As String = arrRet(2)
+                    Dim configNo As String = arrRet(3)
 
                     MainProc.cPhoneRecListEdit?.Close()
-                    MainProc.cPhoneRecListEdit = New PhoneRecListEdit("Depart", R_UserCode, userInfo, showDPRecord, showDPFunc, "", "")
+                    MainProc.cPhoneRecListEdit = New PhoneRecListEdit("Depart", R_UserCode, departPass, departName, configNo, "", "")
                     MainProc.cPhoneRecListEdit.Show()
                 End If
                 Exit Sub
