@@ -72,8 +72,8 @@ Partial Public Class PhoneKeySearch
             Dim sheetNo As Integer = 1
             objSheet = objWorkBook.Sheets(sheetNo)
 
-            Dim logoRange As String = objSheet.PageSetup.PrintArea
-            Dim LogoCol As Integer = objSheet.Range(logoRange).Rows.Count
+            Dim printArea As String = objSheet.PageSetup.PrintArea
+            Dim printAreaRows As Integer = objSheet.Range(printArea).Rows.Count
 
             'シート名
             Try
@@ -88,17 +88,17 @@ Partial Public Class PhoneKeySearch
                 imageFolder = Path.GetFullPath(imageFolder)
             End If
 
-            Dim sheetPointGrade As String = "A1"
+            Dim sheetTopLeft As String = "A1"
             '右端はA3位置まで
             '印刷範囲まで
-            Dim sheetPointReserve As String = "N26"
+            Dim sheetBottomRight As String = "N26"
 
             ' The picture is inserted at zero size and then sized from its original dimensions
             ' below.
             objShape = objSheet.Shapes.AddPicture(imagePath, True, True, 0, 0, 0, 0)
 
             '項目名クリア
-            objSheet.Range(sheetPointGrade).ClearContents()
+            objSheet.Range(sheetTopLeft).ClearContents()
 
             'オートシェイプを指定
             With objShape
@@ -110,11 +110,10 @@ Partial Public Class PhoneKeySearch
 
 
                 Dim margin As Integer = 0
-                Dim rangeWidth As Single = objSheet.Range(sheetPointGrade & ":" & sheetPointReserve).Width
-                Dim rangeHeight As Single = objSheet.Range(sheetPointGrade & ":" & sheetPointReserve).Height
-                ' This is the height-to-width ratio, not a height. For example, an 800x400 image
-                ' gives 0.5.
-                Dim picHeight As Single = .Height / .Width
+                Dim rangeWidth As Single = objSheet.Range(sheetTopLeft & ":" & sheetBottomRight).Width
+                Dim rangeHeight As Single = objSheet.Range(sheetTopLeft & ":" & sheetBottomRight).Height
+                ' Height over width. For example, an 800x400 image gives 0.5.
+                Dim picAspect As Single = .Height / .Width
 
                 Dim picImgWidth As Single
                 Dim picImgHeight As Single
@@ -125,39 +124,39 @@ Partial Public Class PhoneKeySearch
                 If rangeWidth > rangeHeight Then
                     'アスペクト比でサイズを測る
                     picImgHeight = rangeHeight
-                    picImgWidth = rangeHeight / picHeight
+                    picImgWidth = rangeHeight / picAspect
 
                     If picImgWidth > rangeWidth Then
                         picImgWidth = rangeWidth
-                        picImgHeight = rangeWidth * picHeight
+                        picImgHeight = rangeWidth * picAspect
                     End If
 
                 Else
                     'アスペクト比でサイズを測る
                     picImgWidth = rangeWidth
-                    picImgHeight = rangeWidth * picHeight
+                    picImgHeight = rangeWidth * picAspect
 
                     If picImgHeight > rangeHeight Then
                         picImgHeight = rangeHeight
-                        picImgWidth = rangeHeight / picHeight
+                        picImgWidth = rangeHeight / picAspect
                     End If
                 End If
 
 
-                .Left = objSheet.Range(sheetPointGrade).Left + margin
-                .Top = objSheet.Range(sheetPointGrade).Top + margin
+                .Left = objSheet.Range(sheetTopLeft).Left + margin
+                .Top = objSheet.Range(sheetTopLeft).Top + margin
 
                 .Height = picImgHeight - (margin * 2)
                 .Width = picImgWidth - (margin * 2)
 
             End With
 
-            Dim RankSheetBookFileName As String = "FloorImageTmp.xlsx"
-            Dim RankSheetBookSavePath As String = imageFolder & "\" & RankSheetBookFileName
+            Dim floorBookFileName As String = "FloorImageTmp.xlsx"
+            Dim floorBookSavePath As String = imageFolder & "\" & floorBookFileName
 
             ' The result is written as a copy next to the image. The template was opened read-only
             ' and stays unchanged.
-            objWorkBook.SaveCopyAs(RankSheetBookSavePath)
+            objWorkBook.SaveCopyAs(floorBookSavePath)
 
             If mode = "Print" Then
                 'オーバーライド印刷

@@ -322,11 +322,9 @@ Partial Public Class PhoneKeySearch '電話キーマスター検索
                 Dim ClsDevArrange As New DevClassLib.ClassDevArrange
                 Try
                     Dim tmpPictureBox As PictureBox
-                    ' 9999 acts as "above any coordinate" for the minimum search. In "UpDown" and
-                    ' "Left" this variable holds a top value, and BaseTopPosition always holds an
-                    ' icon index, not a position.
-                    Dim BaseLeftPosition As Integer = 9999
-                    Dim BaseTopPosition As Integer = 0
+                    ' 9999 acts as "above any coordinate" for the minimum search.
+                    Dim BaseMinPosition As Integer = 9999
+                    Dim BaseIconIndex As Integer = 0
                     Dim TopPosition() As Integer = Nothing
 
                     'ピクチャーボックスオブジェクト準備
@@ -368,17 +366,17 @@ Partial Public Class PhoneKeySearch '電話キーマスター検索
                     Select Case mode
                         Case "Up"
                             For Index As Integer = 0 To IconAlignInfo.Length - 1
-                                If IconAlignInfo(Index).StartPositionLeft < BaseLeftPosition Then
-                                    BaseLeftPosition = IconAlignInfo(Index).StartPositionLeft
+                                If IconAlignInfo(Index).StartPositionLeft < BaseMinPosition Then
+                                    BaseMinPosition = IconAlignInfo(Index).StartPositionLeft
                                     ' The comparison is strict, so on a tie the first icon found
                                     ' stays the base.
-                                    BaseTopPosition = IconAlignInfo(Index).IconIndex
+                                    BaseIconIndex = IconAlignInfo(Index).IconIndex
 
                                 End If
                             Next
 
                             '2023/08/05========================================================================== ADD START
-                            tmpPictureBox = PictureBox_DevArrange(BaseTopPosition)
+                            tmpPictureBox = PictureBox_DevArrange(BaseIconIndex)
 
                             For Index As Integer = 0 To IconAlignInfo.Length - 1
                                 IconAlignInfo(Index).NewPositionTop = tmpPictureBox.Top
@@ -390,9 +388,9 @@ Partial Public Class PhoneKeySearch '電話キーマスター検索
                             ReDim TopPosition(IconAlignInfo.Length - 1)
 
                             For Index As Integer = 0 To IconAlignInfo.Length - 1
-                                If IconAlignInfo(Index).StartPositionTop < BaseLeftPosition Then
-                                    BaseLeftPosition = IconAlignInfo(Index).StartPositionTop
-                                    BaseTopPosition = IconAlignInfo(Index).IconIndex
+                                If IconAlignInfo(Index).StartPositionTop < BaseMinPosition Then
+                                    BaseMinPosition = IconAlignInfo(Index).StartPositionTop
+                                    BaseIconIndex = IconAlignInfo(Index).IconIndex
                                 End If
 
                                 TopPosition(Index) = IconAlignInfo(Index).StartPositionTop
@@ -406,7 +404,7 @@ Partial Public Class PhoneKeySearch '電話キーマスター検索
                             Dim tmpNewPositionTop As Integer
 
                             '最上位置取得
-                            tmpNewPositionTop = PictureBox_DevArrange(BaseTopPosition).Top
+                            tmpNewPositionTop = PictureBox_DevArrange(BaseIconIndex).Top
                             Dim isPlaced(IconAlignInfo.Length - 1) As Boolean
 
                             For Index2 As Integer = 0 To IconAlignInfo.Length - 1
@@ -433,15 +431,15 @@ Partial Public Class PhoneKeySearch '電話キーマスター検索
 
                         Case "Left"
                             For Index As Integer = 0 To IconAlignInfo.Length - 1
-                                If IconAlignInfo(Index).StartPositionTop < BaseLeftPosition Then
-                                    BaseLeftPosition = IconAlignInfo(Index).StartPositionTop
-                                    BaseTopPosition = IconAlignInfo(Index).IconIndex
+                                If IconAlignInfo(Index).StartPositionTop < BaseMinPosition Then
+                                    BaseMinPosition = IconAlignInfo(Index).StartPositionTop
+                                    BaseIconIndex = IconAlignInfo(Index).IconIndex
 
                                 End If
                             Next
 
                             '2023/08/05========================================================================== ADD START
-                            tmpPictureBox = PictureBox_DevArrange(BaseTopPosition)
+                            tmpPictureBox = PictureBox_DevArrange(BaseIconIndex)
 
                             For Index As Integer = 0 To IconAlignInfo.Length - 1
                                 IconAlignInfo(Index).NewPositionLeft = tmpPictureBox.Left
