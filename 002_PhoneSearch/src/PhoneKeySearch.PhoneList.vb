@@ -6,7 +6,7 @@ Partial Public Class PhoneKeySearch
     Public Sub PhoneRec_Read()
         Dim cPhone As New DevClassLib.ClassPhone
         Dim Phone_ReadMode As Integer = 10
-        Dim kanaGte As String = ""
+        Dim kanaPattern As String = ""
         cPhone.KeyMaskStatus = If(IsAdminMode, "", MaskStatus)
         Select Case PhoneTabName
             Case "全表示"
@@ -21,29 +21,29 @@ Partial Public Class PhoneKeySearch
                     Dim kanaTop As String = PhoneTabName.Substring(0, 1)
                     Select Case kanaTop
                         Case "ア"
-                            kanaGte = "[ア-オァ-ォ]"
+                            kanaPattern = "[ア-オァ-ォ]"
                         Case "カ"
-                            kanaGte = "[カ-コ]"
+                            kanaPattern = "[カ-コ]"
                         Case "サ"
-                            kanaGte = "[サ-ソ]"
+                            kanaPattern = "[サ-ソ]"
                         Case "タ"
-                            kanaGte = "[タ-トッ]"
+                            kanaPattern = "[タ-トッ]"
                         Case "ナ"
-                            kanaGte = "[ナ-ノ]"
+                            kanaPattern = "[ナ-ノ]"
                         Case "ハ"
-                            kanaGte = "[ハ-ホ]"
+                            kanaPattern = "[ハ-ホ]"
                         Case "マ"
-                            kanaGte = "[マ-モ]"
+                            kanaPattern = "[マ-モ]"
                         Case "ヤ"
-                            kanaGte = "[ヤ-ヨャ-ョ]"
+                            kanaPattern = "[ヤ-ヨャ-ョ]"
                         Case "ラ"
-                            kanaGte = "[ラ-ロ]"
+                            kanaPattern = "[ラ-ロ]"
                         Case "ワ"
-                            kanaGte = "[ワヲンヰヱ]"
+                            kanaPattern = "[ワヲンヰヱ]"
                     End Select
                     Phone_ReadMode = 15
                     cPhone.KeyOrderBy = OrderByString(1)
-                    cPhone.KeyD_Phone.M01_KanaName = kanaGte
+                    cPhone.KeyD_Phone.M01_KanaName = kanaPattern
                 Else
                     Phone_ReadMode = 10
                 End If

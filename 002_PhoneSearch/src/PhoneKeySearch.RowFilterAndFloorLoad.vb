@@ -17,30 +17,29 @@ Partial Public Class PhoneKeySearch
         Dim sGenGrp As String = TabNameSub.Tag
         '選択された職種のリスト作成
         Dim selectList As String() = {}
-        ' storF is both the count of selected occupations and the used length of selectList.
-        Dim storF As Integer = 0
+        Dim selectCnt As Integer = 0
         If ChkDoctor.Checked = True Then
-            ReDim Preserve selectList(storF)
-            selectList(storF) = "医師"
-            storF += 1
+            ReDim Preserve selectList(selectCnt)
+            selectList(selectCnt) = "医師"
+            selectCnt += 1
         End If
         If ChkNurse.Checked = True Then
-            ReDim Preserve selectList(storF)
-            selectList(storF) = "看護師"
-            storF += 1
+            ReDim Preserve selectList(selectCnt)
+            selectList(selectCnt) = "看護師"
+            selectCnt += 1
         End If
         If ChkComedical.Checked = True Then
-            ReDim Preserve selectList(storF)
-            selectList(storF) = "コメデ"
-            storF += 1
+            ReDim Preserve selectList(selectCnt)
+            selectList(selectCnt) = "コメデ"
+            selectCnt += 1
         End If
         If ChkOfficework.Checked = True Then
-            ReDim Preserve selectList(storF)
-            selectList(storF) = "事務"
-            storF += 1
+            ReDim Preserve selectList(selectCnt)
+            selectList(selectCnt) = "事務"
+            selectCnt += 1
         End If
         'すべてするとループさせないためにフラグを寝かせ
-        If storF = 0 Then
+        If selectCnt = 0 Then
             ' Finding no occupation checked is treated as all occupations being selected.
             CheckedChangedEnabel = False
             ChkAllOccupation.Checked = True
@@ -48,7 +47,7 @@ Partial Public Class PhoneKeySearch
         End If
         ' With no kana group and no occupation selected, every row is shown without reading
         ' PhoneRec.
-        If storF = 0 AndAlso sGenGrp = "" Then
+        If selectCnt = 0 AndAlso sGenGrp = "" Then
             For indexF As Integer = 0 To GridPhone.RowCount - 1
                 GridPhone.Rows(indexF).Visible = True
             Next
@@ -174,14 +173,14 @@ Partial Public Class PhoneKeySearch
                     End If
                 End If
                 If validOccup = True Then
-                    If storF = 0 Then
+                    If selectCnt = 0 Then
                         validOccup = True
                     Else
                         Dim sOccup As String = PhoneRec(phoneRef).M01_Occupation
                         validOccup = False
                         ' The selected occupations are ORed. A row passes if its occupation text
                         ' contains any selected word as a substring.
-                        For indexD As Integer = 0 To storF - 1
+                        For indexD As Integer = 0 To selectCnt - 1
                             If sOccup.Contains(selectList(indexD)) = True Then
                                 validOccup = True
                                 Exit For
