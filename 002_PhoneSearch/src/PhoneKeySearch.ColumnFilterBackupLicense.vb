@@ -400,7 +400,7 @@ Partial Public Class PhoneKeySearch
             ' Any .mdb file in savepath whose name starts with srcBody is pruned, including files
             ' not created here. Age is taken from the last write time, not from the timestamp in
             ' the name.
-            Dim arrFiles As String() = Directory.GetFiles(savepath, srcBody & "*.mdb").ToArray()
+            Dim arrFiles As String() = Directory.GetFiles(savepath, srcBody & "*.mdb")
             Dim limitdate As DateTime = Now.AddDays(-180)
             For Each f In arrFiles
                 Dim mdate = File.GetLastWriteTime(f)

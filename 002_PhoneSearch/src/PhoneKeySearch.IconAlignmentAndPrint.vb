@@ -76,8 +76,7 @@ Partial Public Class PhoneKeySearch '電話キーマスター検索
                     lclsDB = Nothing
 
                     If TypeOf (targetCtrl) Is System.Windows.Forms.ComboBox Then
-                        Dim targetObj As Object = targetCtrl
-                        Dim targetSel As ComboBox = CType(targetObj, ComboBox)
+                        Dim targetSel As ComboBox = CType(targetCtrl, ComboBox)
 
                         targetSel.Items.Clear()
                         ' Type lists show "*", then the display names from SyuruiDispName split on
@@ -96,8 +95,7 @@ Partial Public Class PhoneKeySearch '電話キーマスター検索
                         End If
                         targetSel = Nothing
                     ElseIf TypeOf (targetCtrl) Is System.Windows.Forms.ListBox Then
-                        Dim targetObj As Object = targetCtrl
-                        Dim targetList As ListBox = CType(targetObj, ListBox)
+                        Dim targetList As ListBox = CType(targetCtrl, ListBox)
                         targetList.Items.Clear()
                         targetList.Items.AddRange(values)
                     End If
@@ -140,8 +138,7 @@ Partial Public Class PhoneKeySearch '電話キーマスター検索
                     End Try
 
                     '表示
-                    Dim targetObj As Object = targetCtrl
-                    Dim targetCmb As ComboBox = CType(targetObj, ComboBox)
+                    Dim targetCmb As ComboBox = CType(targetCtrl, ComboBox)
 
                     targetCmb.Items.Clear()
                     targetCmb.Items.AddRange(values)
@@ -179,8 +176,7 @@ Partial Public Class PhoneKeySearch '電話キーマスター検索
                     End Try
 
                     '表示
-                    Dim targetObj As Object = targetCtrl
-                    Dim targetCmb As ComboBox = CType(targetObj, ComboBox)
+                    Dim targetCmb As ComboBox = CType(targetCtrl, ComboBox)
 
                     targetCmb.Items.Clear()
                     targetCmb.Items.AddRange(values)

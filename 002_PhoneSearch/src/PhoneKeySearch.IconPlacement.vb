@@ -199,10 +199,9 @@ Partial Public Class PhoneKeySearch
             End If
 
             ' 該当コードをセットして書き込む
-            Dim w_iconInfo As String = UpdateDevArrangeCode()
             ' The arrange code must stay at the front of w_Data, because Update_Device2 takes its
             ' first eight characters as the key of the placement record.
-            Dim w_Data As String = w_iconInfo
+            Dim w_Data As String = UpdateDevArrangeCode()
             w_Data = w_Data &
                                         "|" & w_Config.M90_yobi12 &
                                         "|" & w_Config.M90_yobi13 &
