@@ -335,7 +335,7 @@ Partial Public Class PhoneKeySearch
                 If GridPhone.Rows(recno).Visible = True Then
                     ' The column at PhoneCols holds the PhoneRec index. A non-numeric value gives
                     ' 0 from Val.
-                    realphonerecno = Val(GridPhone(0 + PhoneCols + 0, recno).Value)
+                    realphonerecno = Val(GridPhone(COL_HeadCnt + PhoneCols + COL_RecIdx, recno).Value)
                     ReDim Preserve aryResult(lngCnt)
                     aryResult(lngCnt) = PhoneRec(realphonerecno).M01_RecordKey  '内線番号を返す
                     lngCnt += 1

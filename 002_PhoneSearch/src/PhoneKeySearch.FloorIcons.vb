@@ -469,7 +469,7 @@ Partial Public Class PhoneKeySearch
                     '添付1
                     Icon_Disp(iDeviceIndex, .M01_other _
                               , CInt(.M01_SplitIconLeft + para_XPosZen), CInt(.M01_SplitIconTop + para_YPosZen) _
-                              , 6 _
+                              , R_SplitLeft_ScrollBarMoving _
                               , R_SplitTop_ScrollBarMoving _
                               , .M01_DepartCode, .M01_DeviceCode _
                               , strPicboxTag)

@@ -365,8 +365,8 @@ Partial Public Class PhoneKeySearch
         MenuPhone.Hide()
 
         Try
-            Dim rowCode As Integer = Val(GridPhone.Item(0 + PhoneCols + 0, rowIdx).Value)
-            Dim rowSyuruiCode As Integer = If(GridPhone.Item(0 + PhoneCols + 1, rowIdx).Value Is Nothing, -1, Val(GridPhone.Item(0 + PhoneCols + 1, rowIdx).Value))
+            Dim rowCode As Integer = Val(GridPhone.Item(COL_HeadCnt + PhoneCols + COL_RecIdx, rowIdx).Value)
+            Dim rowSyuruiCode As Integer = If(GridPhone.Item(COL_HeadCnt + PhoneCols + COL_MultiRecIdx, rowIdx).Value Is Nothing, -1, Val(GridPhone.Item(COL_HeadCnt + PhoneCols + COL_MultiRecIdx, rowIdx).Value))
 
             Dim RecordKey As String = PhoneRec(rowCode).M01_RecordKey
             Dim OptData As String = If(rowSyuruiCode < 0, "", CStr(GetSyuruiNo(PhoneRecMulti(rowSyuruiCode).M01_Syurui)))

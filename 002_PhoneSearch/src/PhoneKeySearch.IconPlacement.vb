@@ -130,7 +130,7 @@ Partial Public Class PhoneKeySearch
             ' The cursor point on the floor at 100% plus the offsets Icon_Disp subtracts, so the
             ' icon lands under the cursor whatever the panning and the display ratio.
             Dim w_point As Point = PicFloor.PointToClient(Cursor.Position)
-            w_point = New Point(w_point.X / R_SplitRatio + 6, w_point.Y / R_SplitRatio + R_SplitTop_ScrollBarMoving)
+            w_point = New Point(w_point.X / R_SplitRatio + R_SplitLeft_ScrollBarMoving, w_point.Y / R_SplitRatio + R_SplitTop_ScrollBarMoving)
             ' Top and left centre the icon on that point: (300,200) with a 40x30 icon gives top
             ' 185, left 280.
             Dim w_top As Integer = w_point.Y - (Fix(R_IconHigth / 2))
@@ -231,7 +231,7 @@ Partial Public Class PhoneKeySearch
             '最後に表示
             Dim w_iconArrangement As String = ""
             R_PicturePath = iconPath
-            Call Icon_Disp(Icon_Count, w_Data, w_left, w_top, 6, R_SplitTop_ScrollBarMoving, w_DepartCode, w_DeviceCode, w_iconArrangement)
+            Call Icon_Disp(Icon_Count, w_Data, w_left, w_top, R_SplitLeft_ScrollBarMoving, R_SplitTop_ScrollBarMoving, w_DepartCode, w_DeviceCode, w_iconArrangement)
             ' 背景に対してのみ自動スクロールさせる場合
             PicFloor.Refresh()
             wimage.Dispose()

@@ -11,10 +11,10 @@ Partial Public Class PhoneKeySearch
         Select Case PhoneTabName
             Case "全表示"
                 Phone_ReadMode = 103
-                cPhone.KeyOrderBy = OrderByString(3)
+                cPhone.KeyOrderBy = OrderByString(OrderByIdx.All)
             Case "その他"
                 Phone_ReadMode = 151
-                cPhone.KeyOrderBy = OrderByString(1)
+                cPhone.KeyOrderBy = OrderByString(OrderByIdx.Kana)
                 cPhone.KeyD_Phone.M01_KanaName = "[ア-ンァ-ォッャ-ョヲヰヱ]"
             Case Else
                 If PhoneTabName.EndsWith("行") Then
@@ -42,7 +42,7 @@ Partial Public Class PhoneKeySearch
                             kanaPattern = "[ワヲンヰヱ]"
                     End Select
                     Phone_ReadMode = 15
-                    cPhone.KeyOrderBy = OrderByString(1)
+                    cPhone.KeyOrderBy = OrderByString(OrderByIdx.Kana)
                     cPhone.KeyD_Phone.M01_KanaName = kanaPattern
                 Else
                     Phone_ReadMode = 10
@@ -79,19 +79,19 @@ Partial Public Class PhoneKeySearch
         GridPhone.AlternatingRowsDefaultCellStyle.BackColor = Color_Back2
         GridPhone.RowsDefaultCellStyle.ForeColor = Color.Blue
 
-        GridPhone.ColumnCount = 0 + PhoneCols + 2
+        GridPhone.ColumnCount = COL_HeadCnt + PhoneCols + 2
 
         For i As Integer = 0 To PhoneName_Cnt - 1
             If PhoneName(i).Use = 1 Then
-                GridPhone.Columns(0 + PhoneName(i).Pos - 1).Width = PhoneName(i).Width
-                GridPhone.Columns(0 + PhoneName(i).Pos - 1).HeaderText = PhoneName(i).Title
+                GridPhone.Columns(COL_HeadCnt + PhoneName(i).Pos - 1).Width = PhoneName(i).Width
+                GridPhone.Columns(COL_HeadCnt + PhoneName(i).Pos - 1).HeaderText = PhoneName(i).Title
                 Select Case PhoneName(i).Alignment
                     Case 16
-                        GridPhone.Columns(0 + PhoneName(i).Pos - 1).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
+                        GridPhone.Columns(COL_HeadCnt + PhoneName(i).Pos - 1).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
                     Case 32
-                        GridPhone.Columns(0 + PhoneName(i).Pos - 1).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+                        GridPhone.Columns(COL_HeadCnt + PhoneName(i).Pos - 1).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
                     Case 64
-                        GridPhone.Columns(0 + PhoneName(i).Pos - 1).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+                        GridPhone.Columns(COL_HeadCnt + PhoneName(i).Pos - 1).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
                 End Select
             End If
         Next i
@@ -107,11 +107,11 @@ Partial Public Class PhoneKeySearch
 
         GridPhone.RowCount = 0
 
-        GridPhone.Columns(0 + PhoneCols + 0).Visible = False
-        GridPhone.Columns(0 + PhoneCols + 0).ReadOnly = True
+        GridPhone.Columns(COL_HeadCnt + PhoneCols + COL_RecIdx).Visible = False
+        GridPhone.Columns(COL_HeadCnt + PhoneCols + COL_RecIdx).ReadOnly = True
 
-        GridPhone.Columns(0 + PhoneCols + 1).Visible = False
-        GridPhone.Columns(0 + PhoneCols + 1).ReadOnly = True
+        GridPhone.Columns(COL_HeadCnt + PhoneCols + COL_MultiRecIdx).Visible = False
+        GridPhone.Columns(COL_HeadCnt + PhoneCols + COL_MultiRecIdx).ReadOnly = True
 
         GridPhone.Visible = True
 
@@ -153,15 +153,15 @@ Partial Public Class PhoneKeySearch
                                  "ipinphone",
                                  "analoginphone",
                                  "mobileinphone"
-                                GridPhone.Item(0 + PhoneName(i).Pos - 1, GPcnt).Value = TelNumberFormat(cPhone.GetFieldData(PhoneName(i).Value, PhoneRec(PhRcnt)))
+                                GridPhone.Item(COL_HeadCnt + PhoneName(i).Pos - 1, GPcnt).Value = TelNumberFormat(cPhone.GetFieldData(PhoneName(i).Value, PhoneRec(PhRcnt)))
                             Case Else
-                                GridPhone.Item(0 + PhoneName(i).Pos - 1, GPcnt).Value = cPhone.GetFieldData(PhoneName(i).Value, PhoneRec(PhRcnt))
+                                GridPhone.Item(COL_HeadCnt + PhoneName(i).Pos - 1, GPcnt).Value = cPhone.GetFieldData(PhoneName(i).Value, PhoneRec(PhRcnt))
                         End Select
                     End If
 
                 Next i
-                GridPhone.Item(0 + PhoneCols + 0, GPcnt).Value = PhRcnt
-                GridPhone.Item(0 + PhoneCols + 1, GPcnt).Value = -1     'マルチフラグ
+                GridPhone.Item(COL_HeadCnt + PhoneCols + COL_RecIdx, GPcnt).Value = PhRcnt
+                GridPhone.Item(COL_HeadCnt + PhoneCols + COL_MultiRecIdx, GPcnt).Value = -1     'マルチフラグ
                 GPcnt += 1
             Next PhRcnt
         End If
@@ -243,11 +243,11 @@ Partial Public Class PhoneKeySearch
 
                 For i As Integer = 0 To PhoneName_Cnt - 1
                     If PhoneName(i).Use = 1 Then
-                        GridPhone.Item(0 + PhoneName(i).Pos - 1, GPcnt).Value = cPhone.GetFieldData(PhoneName(i).Value, PhoneRecMulti(PhRcnt))
+                        GridPhone.Item(COL_HeadCnt + PhoneName(i).Pos - 1, GPcnt).Value = cPhone.GetFieldData(PhoneName(i).Value, PhoneRecMulti(PhRcnt))
                     End If
                 Next i
-                GridPhone.Item(0 + PhoneCols + 0, GPcnt).Value = PhoneRecMulti(PhRcnt).OriginalIndex
-                GridPhone.Item(0 + PhoneCols + 1, GPcnt).Value = PhRcnt
+                GridPhone.Item(COL_HeadCnt + PhoneCols + COL_RecIdx, GPcnt).Value = PhoneRecMulti(PhRcnt).OriginalIndex
+                GridPhone.Item(COL_HeadCnt + PhoneCols + COL_MultiRecIdx, GPcnt).Value = PhRcnt
                 GPcnt += 1
             Next PhRcnt
         End If

@@ -55,7 +55,7 @@ Partial Public Class PhoneKeySearch
             For indexF As Integer = 0 To GridPhone.RowCount - 1
                 ' The cell in column PhoneCols holds the index into PhoneRec. Val turns a blank or
                 ' non-numeric cell into 0, which reads record 0.
-                Dim phoneRef As Integer = Val(GridPhone(0 + PhoneCols + 0, indexF).Value)
+                Dim phoneRef As Integer = Val(GridPhone(COL_HeadCnt + PhoneCols + COL_RecIdx, indexF).Value)
                 Dim validOccup As Boolean = False
                 If sGenGrp = "" Then
                     validOccup = True

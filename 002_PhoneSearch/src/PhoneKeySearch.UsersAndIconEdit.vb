@@ -416,7 +416,7 @@ Partial Public Class PhoneKeySearch
             ClassName.KeyD_Name.M09_namecode = inputUser
             ClassName.KeyD_Name.M09_namedivision = "K01"
 
-            If ClassName.NameSelect(13) = "NG" Then
+            If ClassName.NameSelect(GetUserInfo_PPKS) = "NG" Then
                 Return 1
             End If
 

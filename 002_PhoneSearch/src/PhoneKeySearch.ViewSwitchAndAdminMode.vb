@@ -582,7 +582,7 @@ Partial Public Class PhoneKeySearch
             Case Else
                 ' The PhoneRec index is stored in the grid column at PhoneCols. An empty cell
                 ' gives 0 and maps to PhoneRec(0).
-                recordIdx = Val(GridPhone.Item(0 + PhoneCols + 0, rowIndex).Value)
+                recordIdx = Val(GridPhone.Item(COL_HeadCnt + PhoneCols + COL_RecIdx, rowIndex).Value)
                 MainProc.cPhoneDetail.TargetPhone = PhoneRec(recordIdx).M01_RecordKey
         End Select
 
@@ -606,7 +606,7 @@ Partial Public Class PhoneKeySearch
 
         Dim strRecordKey As String = ""
         Dim recordIdx As Integer = 0
-        recordIdx = Val(GridPhone.Item(0 + PhoneCols + 0, rowIndex).Value)
+        recordIdx = Val(GridPhone.Item(COL_HeadCnt + PhoneCols + COL_RecIdx, rowIndex).Value)
         strRecordKey = PhoneRec(recordIdx).M01_RecordKey
 
         MainProc.cPhoneRecEdit?.Close()
@@ -674,7 +674,7 @@ Partial Public Class PhoneKeySearch
 
                             ' Indexes up to 98 are accepted. The array grows to fit, so a gap
                             ' (e.g. "K:7" with four defaults) leaves slots 4 and 5 as Nothing.
-                            If listNo >= 0 AndAlso listNo < 99 Then
+                            If listNo >= 0 AndAlso listNo < MAX_TabCount Then
                                 If listNo >= SpecialTabName.Length Then
                                     ReDim Preserve SpecialTabName(listNo)
                                 End If
@@ -707,7 +707,7 @@ Partial Public Class PhoneKeySearch
                                 listNo = Val(strGetData.Replace(R_UserCode & ":", "")) - 1
                             End If
 
-                            If listNo >= 0 AndAlso listNo < 99 Then
+                            If listNo >= 0 AndAlso listNo < MAX_TabCount Then
                                 If listNo >= PersonalTabName.Length Then
                                     ReDim Preserve PersonalTabName(listNo)
                                 End If

@@ -88,8 +88,8 @@ Partial Public Class PhoneKeySearch
 
     ''' <summary>
     ''' COL_HeadCnt and COL_RecIdx are both 0, so the record index is held in the first grid column
-    ''' and the expanded record index in the second; grid column order must stay in step with these
-    ''' values.
+    ''' after the PhoneCols display columns and the expanded record index in the second; grid column
+    ''' order must stay in step with these values.
     ''' </summary>
     Const COL_HeadCnt As Integer = 0    'ヘッダー列数
     Const COL_RecIdx As Integer = 0     'レコードindexの列index

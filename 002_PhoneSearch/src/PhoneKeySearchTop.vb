@@ -555,7 +555,7 @@ Partial Public Class PhoneKeySearch
             For ix As Integer = 0 To GridPhone.RowCount - 1
                 ' The cell at column index PhoneCols holds the row's index into PhoneRec. An empty
                 ' or non-numeric cell gives 0 through Val.
-                k = Val(GridPhone.Item(0 + PhoneCols + 0, ix).Value)
+                k = Val(GridPhone.Item(COL_HeadCnt + PhoneCols + COL_RecIdx, ix).Value)
 
                 If PhoneRec(k).M01_RecordKey = targetCode Then
                     GridPhone.Rows(ix).Selected = True
