@@ -6,17 +6,6 @@ Imports System.Reflection
 Partial Public Class PhoneKeySearch
     Inherits System.Windows.Forms.Form
 
-#Region "共通変数"
-
-    '管理モード
-
-    '対象項目初期化
-
-#End Region
-
-#Region "フィルタ用変数"
-#End Region
-
 #Region "フィルタ処理"
     Private Sub Filter_DispProc()
         Dim x As Integer, y As Integer

@@ -129,6 +129,4 @@ Partial Public Class PhoneKeySearch
         End Try
     End Sub
 
-    'Windows フォーム デザイナーで必要です。
-
 End Class

@@ -7,14 +7,6 @@ Partial Public Class PhoneKeySearch '電話キーマスター検索
     Inherits System.Windows.Forms.Form
 
 
-    '******************* INI 
-
-    '2023/08/03------------------------------------------------------------------------ 追加
-#Region "フロア図面レイアウト変更処理"
-#End Region
-    '--------------------------------------------------------------------------------------
-
-
     ''' <summary>
     ''' Fills a ComboBox or ListBox with the distinct values of one M01_Phone column, or a ComboBox
     ''' with image or Excel file paths from the configured folders. Any other field name returns

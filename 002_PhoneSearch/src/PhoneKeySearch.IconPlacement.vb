@@ -242,7 +242,6 @@ Partial Public Class PhoneKeySearch
             End If
         End If
 
-        ''この２行を追加して呼び出し元に戻る
         lclsCommon = Nothing
         lclsConfig = Nothing
 
@@ -572,7 +571,6 @@ Partial Public Class PhoneKeySearch
 
 
 
-        ''この２行を追加して呼び出し元に戻る
         Call lclsDB.DB_Disconnect(cnn)
         lclsDB = Nothing
     End Sub

@@ -583,7 +583,7 @@ Partial Public Class PhoneKeySearch
                 If sendValue <> -1 Then
                     If senderName = "PhoneSpecial" Then
                         SpecialTabName(sendValue) = sendOption
-                    ElseIf MainProc.cPhonePersonal IsNot Nothing AndAlso MainProc.cPhonePersonal.PersonalID = R_UserCode Then     ' #3 2026/01/09
+                    ElseIf MainProc.cPhonePersonal IsNot Nothing AndAlso MainProc.cPhonePersonal.PersonalID = R_UserCode Then     ' 2026/01/09
                         PersonalTabName(sendValue) = sendOption
                     End If
                 Else
