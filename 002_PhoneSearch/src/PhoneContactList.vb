@@ -1,6 +1,5 @@
 Imports ADODB
 Imports DevClassLib
-Imports DevClassLib.ClassCounter
 Imports DevClassLib.ClassDB
 
 

@@ -2,7 +2,6 @@ Option Explicit On
 
 Imports System.Runtime.InteropServices
 Imports DevClassLib.ClassCommon
-Imports DevClassLib.ClassOpenFile
 Imports DevClassLib.ClassPhone
 
 Partial Public Class PhoneDisp

@@ -2,9 +2,6 @@ Option Strict Off
 Option Explicit On
 
 Imports System.Drawing.Drawing2D
-Imports DevClassLib.ClassFileExport
-Imports DevClassLib.ClassFileImport
-Imports DevClassLib.ClassDataGridView
 
 Partial Public Class PhoneDisp
     Inherits System.Windows.Forms.Form
