@@ -544,7 +544,7 @@ Partial Public Class PhoneDisp
         Dim srcName As String = ""
         Dim srcOccupation() As String = {}
         Dim occupationCnt As Integer = 0
-        Dim srcYokyustudy As String = ""
+        Dim srcTabOccupation As String = ""
 
 
         With Me
@@ -587,12 +587,12 @@ Partial Public Class PhoneDisp
                 ' a TV_Space tab matches records whose occupation is blank.
                 Case "フロア_部門"
                     occupationCnt = 0
-                    If TabMain.SelectedIndex > 0 Then srcYokyustudy = TabMain.TabPages(TabMain.SelectedIndex).Text
+                    If TabMain.SelectedIndex > 0 Then srcTabOccupation = TabMain.TabPages(TabMain.SelectedIndex).Text
             End Select
 
             ' When there are no criteria, every row is shown again, including rows hidden by an
             ' earlier filter.
-            If occupationCnt = 0 AndAlso srcName = "" AndAlso srcYokyustudy = "" Then
+            If occupationCnt = 0 AndAlso srcName = "" AndAlso srcTabOccupation = "" Then
                 For i As Integer = 0 To GridPhone.RowCount - 1
                     GridPhone.Rows(i).Visible = True
                 Next
@@ -635,13 +635,13 @@ Partial Public Class PhoneDisp
                     End If
 
                     If c1 Then
-                        If srcYokyustudy = "" Then
+                        If srcTabOccupation = "" Then
                             c2 = True
                         Else
                             p1 = PhoneRec(seqNo).M01_Occupation.Trim
-                            If p1 = "" AndAlso srcYokyustudy = TV_Space Then
+                            If p1 = "" AndAlso srcTabOccupation = TV_Space Then
                                 c2 = True
-                            ElseIf p1 = srcYokyustudy Then
+                            ElseIf p1 = srcTabOccupation Then
                                 c2 = True
                             End If
                         End If
@@ -831,12 +831,12 @@ Partial Public Class PhoneDisp
     End Sub
 
     Private Sub ExcelOutput(Optional ByVal mode As String = "")
-        Dim excelSheetName As String = "電話帳"
-        Dim excelColumns As String = "DeleteEndCol,Title(2)"
-        Dim excelReadRowIndex As String = "2"
-        Dim excelReadColIndex As String = "電話帳検索結果 " & SearchTitle
+        Dim orderName As String = "電話帳"
+        Dim optMode As String = "DeleteEndCol,Title(2)"
+        Dim optData As String = "2"
+        Dim optData2 As String = "電話帳検索結果 " & SearchTitle
 
-        Dim optData As String
+        Dim hyperLinkWords As String
 
 
         ' This checks grid rows, not visible rows, so a filter that hides every row still passes.
@@ -845,7 +845,7 @@ Partial Public Class PhoneDisp
             Exit Sub
         End If
 
-        optData = ""
+        hyperLinkWords = ""
 
         Dim sheetTitle As String = TabMain.TabPages(TabMain.SelectedIndex).Text
 
@@ -856,11 +856,11 @@ Partial Public Class PhoneDisp
 
         Dim cExcel As New ClassOutput
 
-        Dim maxHyperLinkCol As Integer = 2
+        Dim titleRow As Integer = 2
 
-        Dim hyperLinkSheetName As String
+        Dim userCode As String
 
-        hyperLinkSheetName = ""
+        userCode = ""
 
         Dim sheetCopyCol As System.Windows.Forms.DataGridView
 
@@ -903,7 +903,7 @@ Partial Public Class PhoneDisp
         cExcel.Excel_Output(
                             "DataOutput", MeisaiGrid_FontName,
                              MeisaiGrid_FontSize, If(mode = "Filter", sheetCopyCol, GridPhone),
-                                     maxHyperLinkCol, excelSheetName, sheetTitle, optData, HyperLinkTargetCols, hyperLinkSheetName, excelColumns, excelReadRowIndex, excelReadColIndex)
+                                     titleRow, orderName, sheetTitle, hyperLinkWords, HyperLinkTargetCols, userCode, optMode, optData, optData2)
 
     End Sub
 

@@ -400,7 +400,7 @@ Partial Public Class PhoneDisp
         End If
     End Sub
 
-    Private Sub GridPhone1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles GridPhone.Click
+    Private Sub GridPhone_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles GridPhone.Click
         'スクロールバー表示のため再描画
         If GridPhone.Width > TabPage1.Width Then Form_Resize()
 

@@ -482,18 +482,18 @@ DataGridViewContentAlignment.MiddleRight Then
                         TabMain.TabPages.Add(tabnames(i))
                     Next
 
-                    Dim sirouto As Integer = -1
+                    Dim blankTabIndex As Integer = -1
                     ' The search starts at 1 so the all-occupation tab is never removed. Distinct
                     ' leaves at most one blank tab, and it is moved to the end under the TV_Space
                     ' label.
                     For i As Integer = 1 To TabMain.TabPages.Count - 1
                         If TabMain.TabPages(i).Text = "" Then
-                            sirouto = i
+                            blankTabIndex = i
                             Exit For
                         End If
                     Next
-                    If sirouto <> -1 Then
-                        TabMain.TabPages.RemoveAt(sirouto)
+                    If blankTabIndex <> -1 Then
+                        TabMain.TabPages.RemoveAt(blankTabIndex)
                         TabMain.TabPages.Add(TV_Space)
                     End If
 
