@@ -369,8 +369,7 @@ Partial Public Class PhoneDisp
         Dim src As Button
 
         ' When the key-search form exists, its button images are cloned instead of being read from
-        ' disk. For nurse and office work the local variable names are swapped, but the first
-        ' argument is still this form's button and the second the source's.
+        ' disk.
         If MainProc.cPhoneKeySearch IsNot Nothing Then
             With MainProc.cPhoneKeySearch
                 targetButton = BtnDoctor
@@ -379,11 +378,11 @@ Partial Public Class PhoneDisp
                 .BtnDoctor = src
                 BtnDoctor = targetButton
 
-                src = BtnNurse
-                targetButton = .BtnNurse
-                Button_SetParentImage(src, targetButton, "看護師")
-                .BtnNurse = targetButton
-                BtnNurse = src
+                targetButton = BtnNurse
+                src = .BtnNurse
+                Button_SetParentImage(targetButton, src, "看護師")
+                .BtnNurse = src
+                BtnNurse = targetButton
 
                 targetButton = BtnComedical
                 src = .BtnComedical
@@ -391,11 +390,11 @@ Partial Public Class PhoneDisp
                 .BtnComedical = src
                 BtnComedical = targetButton
 
-                src = BtnOfficework
-                targetButton = .BtnOfficework
-                Button_SetParentImage(src, targetButton, "事務")
-                .BtnOfficework = targetButton
-                BtnOfficework = src
+                targetButton = BtnOfficework
+                src = .BtnOfficework
+                Button_SetParentImage(targetButton, src, "事務")
+                .BtnOfficework = src
+                BtnOfficework = targetButton
 
                 targetButton = BtnExcelOutput
                 src = .BtnExcelOutput
