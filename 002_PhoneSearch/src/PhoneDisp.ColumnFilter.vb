@@ -418,7 +418,7 @@ Partial Public Class PhoneDisp
                 If GridPhone.Rows(Row).Visible Then
                     ' Column PhoneCols holds the row's index into PhoneRec. Val turns a
                     ' non-numeric value into 0.
-                    RecIndex = CInt(Val(GridPhone(0 + PhoneCols + 0, Row).Value))
+                    RecIndex = CInt(Val(GridPhone(COL_HeadCnt + PhoneCols + COL_RecIdx, Row).Value))
                     ReDim Preserve items(cntDisp)
                     items(cntDisp) = PhoneRec(RecIndex).M01_RecordKey
                     cntDisp = cntDisp + 1

@@ -193,7 +193,7 @@ Partial Public Class PhoneDisp
             Case Else
                 ' The PhoneCols column holds an index into PhoneRec, not the display row. "Add"
                 ' mode leaves TargetPhone unset.
-                i = Val(GridPhone(0 + PhoneCols, rowIndex).Value)
+                i = Val(GridPhone(COL_HeadCnt + PhoneCols, rowIndex).Value)
                 MainProc.cPhoneDetail.TargetPhone = PhoneRec(i).M01_RecordKey
         End Select
 
@@ -237,7 +237,7 @@ Partial Public Class PhoneDisp
         Dim targetRecNo As Integer
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-        targetRecNo = Val(GridPhone(0 + PhoneCols, rowIndex).Value)
+        targetRecNo = Val(GridPhone(COL_HeadCnt + PhoneCols, rowIndex).Value)
         Dim uniqueCode As String = PhoneRec(targetRecNo).M01_RecordKey
 
         If MainProc.cPhoneRecEdit IsNot Nothing Then MainProc.cPhoneRecEdit.Close()
@@ -600,7 +600,7 @@ Partial Public Class PhoneDisp
                 Dim c1, c2, c3 As Boolean
                 Dim p1 As String
                 For i As Integer = 0 To GridPhone.RowCount - 1
-                    seqNo = Val(GridPhone(0 + PhoneCols, i).Value)
+                    seqNo = Val(GridPhone(COL_HeadCnt + PhoneCols, i).Value)
                     c1 = False
                     c2 = False
 

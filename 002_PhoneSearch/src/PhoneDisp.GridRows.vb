@@ -34,17 +34,17 @@ Partial Public Class PhoneDisp
                             Case "smartphone", "outsidephone", "phsoutphone", "companyoutphone", "ipoutphone", "analogoutphone", "mobileoutphone", "extnumber", "phsinphone", "companyinphone", "ipinphone", "analoginphone", "mobileinphone"
                                 ' Only these number fields are reformatted into hyphen groups.
                                 ' Other fields are shown exactly as stored.
-                                GridPhone.Item(0 + PhoneName(phone_idx).Pos - 1, R_idx).Value = TelNumberFormat(Cls_Phone.GetFieldData(PhoneName(phone_idx).Value, PhoneRec(phoneR_idx)))
+                                GridPhone.Item(COL_HeadCnt + PhoneName(phone_idx).Pos - 1, R_idx).Value = TelNumberFormat(Cls_Phone.GetFieldData(PhoneName(phone_idx).Value, PhoneRec(phoneR_idx)))
                             Case Else
-                                GridPhone.Item(0 + PhoneName(phone_idx).Pos - 1, R_idx).Value = Cls_Phone.GetFieldData(PhoneName(phone_idx).Value, PhoneRec(phoneR_idx))
+                                GridPhone.Item(COL_HeadCnt + PhoneName(phone_idx).Pos - 1, R_idx).Value = Cls_Phone.GetFieldData(PhoneName(phone_idx).Value, PhoneRec(phoneR_idx))
                         End Select
 
                     End If
                 Next
                 ' The two columns after the visible ones hold the index into PhoneRec and the
                 ' PhoneRecMulti index. Here -1 means no split row.
-                GridPhone.Item(0 + PhoneCols + 0, R_idx).Value = phoneR_idx
-                GridPhone.Item(0 + PhoneCols + 1, R_idx).Value = -1
+                GridPhone.Item(COL_HeadCnt + PhoneCols + COL_RecIdx, R_idx).Value = phoneR_idx
+                GridPhone.Item(COL_HeadCnt + PhoneCols + COL_MultiRecIdx, R_idx).Value = -1
                 R_idx = R_idx + 1
             Next
         End If
@@ -222,13 +222,13 @@ Partial Public Class PhoneDisp
                 GridPhone.Rows(R_idx).Height = MeisaiGrid_RowHeight * (Val(R_scale) / 100)
                 For phone_idx As Integer = 0 To PhoneName_Cnt - 1
                     If PhoneName(phone_idx).Use = 1 Then
-                        GridPhone.Item(0 + PhoneName(phone_idx).Pos - 1, R_idx).Value = Cls_Phone.GetFieldData(PhoneName(phone_idx).Value, PhoneRecMulti(phoneR_idx))
+                        GridPhone.Item(COL_HeadCnt + PhoneName(phone_idx).Pos - 1, R_idx).Value = Cls_Phone.GetFieldData(PhoneName(phone_idx).Value, PhoneRecMulti(phoneR_idx))
                     End If
                 Next
                 ' OriginalIndex points back into PhoneRec, and the next column points into
                 ' PhoneRecMulti.
-                GridPhone.Item(0 + PhoneCols + 0, R_idx).Value = PhoneRecMulti(phoneR_idx).OriginalIndex
-                GridPhone.Item(0 + PhoneCols + 1, R_idx).Value = phoneR_idx
+                GridPhone.Item(COL_HeadCnt + PhoneCols + COL_RecIdx, R_idx).Value = PhoneRecMulti(phoneR_idx).OriginalIndex
+                GridPhone.Item(COL_HeadCnt + PhoneCols + COL_MultiRecIdx, R_idx).Value = phoneR_idx
                 R_idx = R_idx + 1
             Next
             Cls_Phone = Nothing
@@ -314,7 +314,7 @@ Partial Public Class PhoneDisp
                 GridPhone.Visible = False
                 For idx As Integer = 0 To PhoneName_Cnt - 1
                     If PhoneName(idx).Use = 1 Then
-                        GridPhone.Columns(0 + PhoneName(idx).Pos - 1).Width = PhoneName(idx).Width * (Val(R_scale) / 100)
+                        GridPhone.Columns(COL_HeadCnt + PhoneName(idx).Pos - 1).Width = PhoneName(idx).Width * (Val(R_scale) / 100)
                     End If
                 Next
                 ' The font is rebuilt from the stored base name and size, so repeated scale

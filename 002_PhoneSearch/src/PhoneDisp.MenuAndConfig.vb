@@ -513,7 +513,7 @@ DataGridViewContentAlignment.MiddleRight Then
             For i As Integer = 0 To GridPhone.RowCount - 1
                 ' The column at index PhoneCols holds the row's index into PhoneRec, so the record
                 ' is still found after the grid has been sorted.
-                pn = Val(GridPhone.Item(0 + PhoneCols + 0, i).Value)
+                pn = Val(GridPhone.Item(COL_HeadCnt + PhoneCols + COL_RecIdx, i).Value)
                 If PhoneRec(pn).M01_RecordKey = targetCode Then
                     GridPhone.Rows(i).Selected = True
                     ' Scrolls only when the row is visible but off screen. Only the first matching

@@ -293,14 +293,14 @@ Partial Public Class PhoneDisp
             ' holds an index into PhoneRec, and PhoneCols+1 holds an index into PhoneRecMulti
             ' or stays empty. Both indexes are valid only for the arrays filled by the last
             ' read.
-            Dim lintPhoneRecNo As Integer = Val(GridPhone.Item(0 + PhoneCols + 0, rowIdx).Value)
+            Dim lintPhoneRecNo As Integer = Val(GridPhone.Item(COL_HeadCnt + PhoneCols + COL_RecIdx, rowIdx).Value)
             Dim lintPhoneRecMultiNo As Integer
             ' An empty cell means the row has no phone-type detail, so the entry is stored
             ' without a type number.
-            If GridPhone.Item(0 + PhoneCols + 1, rowIdx).Value Is Nothing Then
+            If GridPhone.Item(COL_HeadCnt + PhoneCols + COL_MultiRecIdx, rowIdx).Value Is Nothing Then
                 lintPhoneRecMultiNo = -1
             Else
-                lintPhoneRecMultiNo = Val(GridPhone.Item(0 + PhoneCols + 1, rowIdx).Value)
+                lintPhoneRecMultiNo = Val(GridPhone.Item(COL_HeadCnt + PhoneCols + COL_MultiRecIdx, rowIdx).Value)
             End If
 
             Dim strKey As String = PhoneRec(lintPhoneRecNo).M01_RecordKey '個人レコードキー

@@ -450,7 +450,7 @@ Partial Public Class PhoneDisp
         ' The grid gets PhoneCols shown columns plus two hidden trailing ones, index and phone_id.
         ' PhoneName(inx).Pos is 1-based, so it must lie from 1 to PhoneCols+2 or the column lookup
         ' throws. A Pos above PhoneCols would restyle a hidden column.
-        GridPhone.ColumnCount = 0 + PhoneCols + 2
+        GridPhone.ColumnCount = COL_HeadCnt + PhoneCols + 2
         For inx As Integer = 0 To PhoneName_Cnt - 1
             ' Entries whose Use is not 1 leave their column at default width with no header. An
             ' alignment other than the three below keeps the default.
@@ -458,15 +458,15 @@ Partial Public Class PhoneDisp
                 ' R_scale is a percentage held as text; for example, Width 120 with R_scale "150"
                 ' gives 180. Val returns 0 for empty or non-numeric text, which makes every width
                 ' and the font size 0.
-                GridPhone.Columns(0 + PhoneName(inx).Pos - 1).Width = CInt(PhoneName(inx).Width * (Val(R_scale) / 100))
-                GridPhone.Columns(0 + PhoneName(inx).Pos - 1).HeaderText = PhoneName(inx).Title
+                GridPhone.Columns(COL_HeadCnt + PhoneName(inx).Pos - 1).Width = CInt(PhoneName(inx).Width * (Val(R_scale) / 100))
+                GridPhone.Columns(COL_HeadCnt + PhoneName(inx).Pos - 1).HeaderText = PhoneName(inx).Title
                 Select Case PhoneName(inx).Alignment
                     Case enl.MIDDLE_LEFT
-                        GridPhone.Columns(0 + PhoneName(inx).Pos - 1).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
+                        GridPhone.Columns(COL_HeadCnt + PhoneName(inx).Pos - 1).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
                     Case enl.MIDDLE_CENTER
-                        GridPhone.Columns(0 + PhoneName(inx).Pos - 1).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+                        GridPhone.Columns(COL_HeadCnt + PhoneName(inx).Pos - 1).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
                     Case enl.MIDDLE_RIGHT
-                        GridPhone.Columns(0 + PhoneName(inx).Pos - 1).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+                        GridPhone.Columns(COL_HeadCnt + PhoneName(inx).Pos - 1).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
                 End Select
             End If
         Next
@@ -479,11 +479,11 @@ Partial Public Class PhoneDisp
         GridPhone.SelectionMode = DataGridViewSelectionMode.FullRowSelect
 
         ''index
-        GridPhone.Columns(0 + PhoneCols + 0).Visible = False
-        GridPhone.Columns(0 + PhoneCols + 0).ReadOnly = True
+        GridPhone.Columns(COL_HeadCnt + PhoneCols + COL_RecIdx).Visible = False
+        GridPhone.Columns(COL_HeadCnt + PhoneCols + COL_RecIdx).ReadOnly = True
         ''phone_id
-        GridPhone.Columns(0 + PhoneCols + 1).Visible = False
-        GridPhone.Columns(0 + PhoneCols + 1).ReadOnly = True
+        GridPhone.Columns(COL_HeadCnt + PhoneCols + COL_MultiRecIdx).Visible = False
+        GridPhone.Columns(COL_HeadCnt + PhoneCols + COL_MultiRecIdx).ReadOnly = True
 
         Filter_Init()
         GridPhone.Visible = True
