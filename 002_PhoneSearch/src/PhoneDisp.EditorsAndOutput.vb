@@ -99,7 +99,7 @@ Partial Public Class PhoneDisp
 
     End Function
     ''' <summary>
-    ''' 一括登録名を展開
+    ''' フロア名を「階」表記と「F」表記の2通りに展開
     ''' </summary>
     ''' <param name="srcFloor"></param>
     ''' <returns></returns>

@@ -377,7 +377,7 @@ Partial Public Class PhoneDisp
                 ' RowIndex is -1 here, so this is a header click. A column of -1 is the top-left
                 ' corner and is ignored.
                 If e.ColumnIndex <> -1 Then
-                    '』の場合は、他の職種フィルタ結果が反映されていた場合、一度職種の絞り込みを0で行ってからの処理にしてもらう
+                    '職種列の場合は、他の職種フィルタ結果が反映されていた場合、一度職種の絞り込みを0で行ってからの処理にしてもらう
                     If e.ColumnIndex = PhoneName(ColOccupation).Pos - 1 Then
                         Select Case R_DispType
                             Case "フロア_部門"

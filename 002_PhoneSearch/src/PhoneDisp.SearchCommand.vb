@@ -291,7 +291,7 @@ Partial Public Class PhoneDisp
             ' otherwise it keeps the value it already had.
             Case Else
 
-                '2016/04/20 issues#7 exact指定の場合
+                '2016/04/20 exact指定の場合
                 If R_SearchText(0).ToLower = "#exact" Then
                     IsExactMatching = True      '完全一致
                     If R_SearchText.Length >= 2 Then
@@ -342,7 +342,6 @@ Partial Public Class PhoneDisp
         Select Case R_DispType
             Case "フロア"
 
-                '2016/04/28 issues#12
                 SearchTitle = "( " & R_SearchBuilding & " & " & R_SearchFloor
                 ' The array is empty after a floor command with no terms, and this check keeps an
                 ' empty "& ()" out of the title. Slots given as "*" show as blanks.
@@ -353,7 +352,6 @@ Partial Public Class PhoneDisp
 
             Case "フロア_部門"
 
-                '2016/04/28 issues#12
                 SearchTitle = "( " & R_SearchBuilding & " & " & R_SearchFloor & " & " & R_SearchDepart
                 If R_SearchText.Length > 0 Then
                     SearchTitle = SearchTitle & " & (" & String.Join(" ", R_SearchText) & ")"
@@ -377,18 +375,15 @@ Partial Public Class PhoneDisp
 
 
             Case "医師", "看護師", "コメディカル", "事務", "薬剤師" '-------------------------------#職種指定
-                '2016/04/28 issues#12
                 SearchTitle = R_DispType
 
             Case "職種", "電話種別" '-------------------------------#職種 , #電話種別
-                '2016/04/28 issues#12
                 SearchTitle = R_DispType & " (" & R_SearchText(0) & ")"
 
             Case "パーソナル" '-------------------------------#名前
 
             Case "番号", "内線番号"  '-------------------------#番号 ,電話番号指定
 
-                '2016/04/28 issues#12
                 SearchTitle = R_DispType & " (" & R_SearchText(0) & ")"
 
             Case Else '--------------------------------------上記以外
@@ -418,7 +413,6 @@ Partial Public Class PhoneDisp
                         SearchTitle = SearchTitle & " )"
 
                     Else
-                        '2016/04/28 issues#12
                         SearchTitle = "( " & String.Join(If(IsAndSearch, " & ", " "), R_SearchText) & " )"
                     End If
                 End If
