@@ -1560,32 +1560,28 @@ Public Class PhoneChangeDisp
     End Sub
 
     Private Sub ExcelOutput()
-#Disable Warning BC42016 ' 型 'Double' から型 'Integer' への暗黙的な変換を実行しています。
         Dim OutputSheetName As String = "電話帳"
-#Enable Warning BC42016 ' 型 'Double' から型 'Integer' への暗黙的な変換を実行しています。
         Dim EndCol As String = "DeleteEndCol"
-        Dim BgColor As String = "1"
+        Dim optData As String = "1"
         ' An empty grid is reported and nothing is exported.
         If GridPhone.RowCount = 0 Then
             MessageBox.Show("出力データがありません。", "Excel出力", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
 
-        Dim HeaderStr As String = ""
+        Dim hyperLinkWords As String = ""
         If TabMain.SelectedIndex >= 0 Then
             Dim msg As String = TabMain.TabPages(TabMain.SelectedIndex).Text
             If MessageBox.Show(msg & "を出力します。", "Excel出力", MessageBoxButtons.OKCancel, MessageBoxIcon.Information) = Windows.Forms.DialogResult.Cancel Then
                 Exit Sub
             End If
             Dim classOutput As New DevClassLib.ClassOutput
-            Dim OutputMode As Integer = 2       '0:フォント適用なし
-            '　　　　　　　1:GridViewフォント（MeisaiGrid_FontName・MeisaiGrid_FontSize）適用
-            '　　　　　　　2:GridView個別フォント設定適用（列単位のフォント設定）
-            Dim FontExceptionColumn As String = ""
+            Dim titleRow As Integer = 2
+            Dim userCode As String = ""
             'PhoneリストView用
             classOutput.Excel_Output("DataOutput", MeisaiGrid_FontName, MeisaiGrid_FontSize,
-                                     GridPhone, OutputMode, OutputSheetName, msg, HeaderStr,
-                                     HyperLinkTargetCols, FontExceptionColumn, EndCol, BgColor, "")
+                                     GridPhone, titleRow, OutputSheetName, msg, hyperLinkWords,
+                                     HyperLinkTargetCols, userCode, EndCol, optData, "")
 
         End If
     End Sub
