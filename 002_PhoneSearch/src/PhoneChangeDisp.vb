@@ -264,12 +264,12 @@ Public Class PhoneChangeDisp
 
         '列数設定
         '　修正項目、修正前、修正後、修正日、レコードインデックス
-        GridPhone.ColumnCount = 0 + PhoneCols + 4 + 1
+        GridPhone.ColumnCount = COL_HeadCnt + PhoneCols + COL_RecIdx + 1
 
         '表示項目見出し再設定
         For i As Integer = 0 To PhoneName_Cnt - 1
             If PhoneName(i).Use = 1 Then
-                With GridPhone.Columns(0 + PhoneName(i).Pos - 1)
+                With GridPhone.Columns(COL_HeadCnt + PhoneName(i).Pos - 1)
                     ' The configured width is scaled by the zoom. For example, 120 pixels at 150%
                     ' gives 180.
                     .Width = PhoneName(i).Width * (Val(R_scale) / 100)
@@ -290,28 +290,28 @@ Public Class PhoneChangeDisp
         Next
 
         '　修正項目、修正前、修正後、修正日、レコードインデックス
-        With GridPhone.Columns(0 + PhoneCols + 0)
+        With GridPhone.Columns(COL_HeadCnt + PhoneCols + COL_EditField)
             .HeaderText = "修正項目"
             .Width = COLWIDTH_EditField
             'デフォルトインストールのままだと、MODE:Programmaticallyのソートが利用できる仕様のため、都度コードを追加しなければ解除できない。従ってMODE:NonSortableで対策とした。
             .SortMode = DataGridViewColumnSortMode.NotSortable
         End With
 
-        With GridPhone.Columns(0 + PhoneCols + 1)
+        With GridPhone.Columns(COL_HeadCnt + PhoneCols + COL_Before)
             .HeaderText = "修正前"
             .Width = COLWIDTH_Before
             .DefaultCellStyle.ForeColor = Color.Gray
             'デフォルトインストールのままだと、MODE:Programmaticallyのソートが利用できる仕様のため、都度コードを追加しなければ解除できない。従ってMODE:NonSortableで対策とした。
             .SortMode = DataGridViewColumnSortMode.NotSortable
         End With
-        With GridPhone.Columns(0 + PhoneCols + 2)
+        With GridPhone.Columns(COL_HeadCnt + PhoneCols + COL_After)
             .HeaderText = "修正後"
             .Width = COLWIDTH_After
             .DefaultCellStyle.ForeColor = Color.Black
             'デフォルトインストールのままだと、MODE:Programmaticallyのソートが利用できる仕様のため、都度コードを追加しなければ解除できない。従ってMODE:NonSortableで対策とした。
             .SortMode = DataGridViewColumnSortMode.NotSortable
         End With
-        With GridPhone.Columns(0 + PhoneCols + 3)
+        With GridPhone.Columns(COL_HeadCnt + PhoneCols + COL_EditDate)
             .HeaderText = "修正日"
             .Width = COLWIDTH_EditDate
             'デフォルトインストールのままだと、MODE:Programmaticallyのソートが利用できる仕様のため、都度コードを追加しなければ解除できない。従ってMODE:NonSortableで対策とした。
@@ -330,8 +330,8 @@ Public Class PhoneChangeDisp
         GridPhone.MultiSelect = True      '複数行選択
         GridPhone.SelectionMode = DataGridViewSelectionMode.FullRowSelect
         'レコードインデックス
-        GridPhone.Columns(0 + PhoneCols + 4).Visible = False
-        GridPhone.Columns(0 + PhoneCols + 4).ReadOnly = True
+        GridPhone.Columns(COL_HeadCnt + PhoneCols + COL_RecIdx).Visible = False
+        GridPhone.Columns(COL_HeadCnt + PhoneCols + COL_RecIdx).ReadOnly = True
 
         'フィルタ情報初期化
         Filter_Init()
@@ -366,13 +366,13 @@ Public Class PhoneChangeDisp
                             Case "smartphone", "outsidephone", "phsoutphone", "companyoutphone", "ipoutphone", "analogoutphone", "mobileoutphone", "extnumber", "phsinphone", "companyinphone", "ipinphone", "analoginphone", "mobileinphone"
                                 ' Phone-number fields are shown in hyphenated form. All other
                                 ' fields are shown as stored.
-                                GridPhone.Item(0 + PhoneName(i).Pos - 1, targetRow).Value = TelNumberFormat(clsPhone.GetFieldData(PhoneName(i).Value, PhoneRec(targetcnt)))
+                                GridPhone.Item(COL_HeadCnt + PhoneName(i).Pos - 1, targetRow).Value = TelNumberFormat(clsPhone.GetFieldData(PhoneName(i).Value, PhoneRec(targetcnt)))
                             Case Else
-                                GridPhone.Item(0 + PhoneName(i).Pos - 1, targetRow).Value = clsPhone.GetFieldData(PhoneName(i).Value, PhoneRec(targetcnt))
+                                GridPhone.Item(COL_HeadCnt + PhoneName(i).Pos - 1, targetRow).Value = clsPhone.GetFieldData(PhoneName(i).Value, PhoneRec(targetcnt))
                         End Select
                     End If
                 Next
-                GridPhone.Item(0 + PhoneCols + 4, targetRow).Value = targetcnt
+                GridPhone.Item(COL_HeadCnt + PhoneCols + COL_RecIdx, targetRow).Value = targetcnt
 
                 targetRow += 1
             Next
@@ -487,10 +487,10 @@ Public Class PhoneChangeDisp
                 GridPhone.Rows(targetRow).Height = MeisaiGrid_RowHeight * (Val(R_scale) / 100)
                 For i As Integer = 0 To PhoneName_Cnt - 1
                     If PhoneName(i).Use = 1 Then
-                        GridPhone.Item(0 + PhoneName(i).Pos - 1, targetRow).Value = clsPhone.GetFieldData(PhoneName(i).Value, PhoneRecMulti(targetcnt))
+                        GridPhone.Item(COL_HeadCnt + PhoneName(i).Pos - 1, targetRow).Value = clsPhone.GetFieldData(PhoneName(i).Value, PhoneRecMulti(targetcnt))
                     End If
                 Next
-                GridPhone.Item(0 + PhoneCols + 4, targetRow).Value = PhoneRecMulti(targetcnt).OriginalIndex
+                GridPhone.Item(COL_HeadCnt + PhoneCols + COL_RecIdx, targetRow).Value = PhoneRecMulti(targetcnt).OriginalIndex
 
                 targetRow += 1
             Next
@@ -679,7 +679,7 @@ Public Class PhoneChangeDisp
                 GridPhone.Rows(targetRow).Height = MeisaiGrid_RowHeight * (Val(R_scale) / 100)
                 For i As Integer = 0 To PhoneName_Cnt - 1
                     If PhoneName(i).Use = 1 Then
-                        With GridPhone.Item(0 + PhoneName(i).Pos - 1, targetRow)
+                        With GridPhone.Item(COL_HeadCnt + PhoneName(i).Pos - 1, targetRow)
                             Select Case PhoneName(i).Value.ToLower
                                 Case "smartphone", "outsidephone", "phsoutphone", "companyoutphone", "ipoutphone", "analogoutphone", "mobileoutphone", "extnumber", "phsinphone", "companyinphone", "ipinphone", "analoginphone", "mobileinphone"
                                     .Value = TelNumberFormat(clsChange.GetFieldData(PhoneName(i).Value, PhoneRecMulti(targetcnt)))
@@ -692,7 +692,7 @@ Public Class PhoneChangeDisp
                 ' Row label rule: new entries show as "新規" in blue and deletions as "削除" in
                 ' tomato. For edits, an empty before value reads "追加", an empty after value reads
                 ' "削除", and anything else reads "修正".
-                With GridPhone.Item(0 + PhoneCols + 0, targetRow)
+                With GridPhone.Item(COL_HeadCnt + PhoneCols + COL_EditField, targetRow)
                     Select Case PhoneRecMulti(targetcnt).M20_DataKbn
                         Case "新規登録"
                             .Value = "新規:" & PhoneRecMulti(targetcnt).EditField
@@ -714,7 +714,7 @@ Public Class PhoneChangeDisp
 
                     End Select
                 End With
-                With GridPhone.Item(0 + PhoneCols + 1, targetRow)
+                With GridPhone.Item(COL_HeadCnt + PhoneCols + COL_Before, targetRow)
                     .Value = PhoneRecMulti(targetcnt).Before
                     Select Case PhoneRecMulti(targetcnt).M20_DataKbn
                         Case "新規登録", "削除前"
@@ -725,7 +725,7 @@ Public Class PhoneChangeDisp
                         .Value = ""
                     End If
                 End With
-                With GridPhone.Item(0 + PhoneCols + 2, targetRow)
+                With GridPhone.Item(COL_HeadCnt + PhoneCols + COL_After, targetRow)
                     .Value = PhoneRecMulti(targetcnt).After
                     Select Case PhoneRecMulti(targetcnt).M20_DataKbn
                         Case "新規登録", "削除前"
@@ -736,13 +736,13 @@ Public Class PhoneChangeDisp
                         .Value = ""
                     End If
                 End With
-                GridPhone.Item(0 + PhoneCols + 3, targetRow).Value = PhoneRecMulti(targetcnt).EditDate
+                GridPhone.Item(COL_HeadCnt + PhoneCols + COL_EditDate, targetRow).Value = PhoneRecMulti(targetcnt).EditDate
                 Select Case PhoneRecMulti(targetcnt).M20_DataKbn
                     Case "新規登録", "削除前"
                     Case Else
                 End Select
                 'レコードインデックス設定
-                GridPhone.Item(0 + PhoneCols + 4, targetRow).Value = PhoneRecMulti(targetcnt).OriginalIndex
+                GridPhone.Item(COL_HeadCnt + PhoneCols + COL_RecIdx, targetRow).Value = PhoneRecMulti(targetcnt).OriginalIndex
 
                 targetRow += 1
             Next
@@ -793,14 +793,14 @@ Public Class PhoneChangeDisp
             GridPhone.Visible = False
             For i As Integer = 0 To PhoneName_Cnt - 1
                 If PhoneName(i).Use = 1 Then
-                    GridPhone.Columns(0 + PhoneName(i).Pos - 1).Width = PhoneName(i).Width * (Val(R_scale) / 100)
+                    GridPhone.Columns(COL_HeadCnt + PhoneName(i).Pos - 1).Width = PhoneName(i).Width * (Val(R_scale) / 100)
                 End If
             Next
             '　修正項目、修正前、修正後、修正日、レコードインデックス
-            GridPhone.Columns(0 + PhoneCols + 0).Width = COLWIDTH_EditField * (Val(R_scale) / 100)
-            GridPhone.Columns(0 + PhoneCols + 1).Width = COLWIDTH_Before * (Val(R_scale) / 100)
-            GridPhone.Columns(0 + PhoneCols + 2).Width = COLWIDTH_After * (Val(R_scale) / 100)
-            GridPhone.Columns(0 + PhoneCols + 3).Width = COLWIDTH_EditDate * (Val(R_scale) / 100)
+            GridPhone.Columns(COL_HeadCnt + PhoneCols + COL_EditField).Width = COLWIDTH_EditField * (Val(R_scale) / 100)
+            GridPhone.Columns(COL_HeadCnt + PhoneCols + COL_Before).Width = COLWIDTH_Before * (Val(R_scale) / 100)
+            GridPhone.Columns(COL_HeadCnt + PhoneCols + COL_After).Width = COLWIDTH_After * (Val(R_scale) / 100)
+            GridPhone.Columns(COL_HeadCnt + PhoneCols + COL_EditDate).Width = COLWIDTH_EditDate * (Val(R_scale) / 100)
 
             GridPhone.Font = New Font(MeisaiGrid_FontName, MeisaiGrid_FontSize * (Val(R_scale) / 100))
 
@@ -1219,7 +1219,7 @@ Public Class PhoneChangeDisp
             Dim recIdx As Integer
 
             For i As Integer = 0 To GridPhone.RowCount - 1
-                recIdx = Val(GridPhone.Item(0 + PhoneCols + 4, i).Value)
+                recIdx = Val(GridPhone.Item(COL_HeadCnt + PhoneCols + COL_RecIdx, i).Value)
                 ' Rows map back to records through the hidden index column. The grid scrolls only
                 ' when the matching row is visible but off-screen.
                 If PhoneRec(recIdx).M20_RecordKey = targetCode Then
@@ -1335,7 +1335,7 @@ Public Class PhoneChangeDisp
         Select Case mode
             Case "Add"
             Case Else
-                recIdx = Val(GridPhone.Item(0 + PhoneCols + 4, rowIndex).Value)
+                recIdx = Val(GridPhone.Item(COL_HeadCnt + PhoneCols + COL_RecIdx, rowIndex).Value)
                 MainProc.cPhoneDetail.TargetPhone = PhoneRec(recIdx).M20_RecordKey
         End Select
         AddHandler MainProc.cPhoneDetail.FormClosed, AddressOf Phone_DetailInputClose
@@ -1345,7 +1345,7 @@ Public Class PhoneChangeDisp
         If IsAdminMode OrElse InputPassword("データ参照用のパスワードを入力してください。") Then
             If IsNothing(MainProc.cPhoneDetailRef) = False Then MainProc.cPhoneDetailRef.Close()
             MainProc.cPhoneDetailRef = New PhoneDetail(mode, R_UserCode, "", "")
-            Dim recIdx As Integer = Val(GridPhone.Item(0 + PhoneCols + 4, rowIndex).Value)
+            Dim recIdx As Integer = Val(GridPhone.Item(COL_HeadCnt + PhoneCols + COL_RecIdx, rowIndex).Value)
             MainProc.cPhoneDetailRef.TargetPhone = PhoneRec(recIdx).M20_RecordKey
             MainProc.cPhoneDetailRef.Show()
         End If
@@ -1380,7 +1380,7 @@ Public Class PhoneChangeDisp
     End Sub
     Private Sub Phone_RecordEditStart(rowIndex As Integer)
         If IsAdminMode OrElse InputPassword("全項目入力用のパスワードを入力してください。") Then
-            Dim recIdx As Integer = Val(GridPhone.Item(0 + PhoneCols + 4, rowIndex).Value)
+            Dim recIdx As Integer = Val(GridPhone.Item(COL_HeadCnt + PhoneCols + COL_RecIdx, rowIndex).Value)
             Dim cordKey As String = PhoneRec(recIdx).M20_RecordKey
             If IsNothing(MainProc.cPhoneRecEdit) = False Then MainProc.cPhoneRecEdit.Close()
             MainProc.cPhoneRecEdit = New PhoneRecEdit(cordKey, R_UserCode)
@@ -1960,7 +1960,7 @@ Public Class PhoneChangeDisp
 
             For i As Integer = 0 To Me.GridPhone.RowCount - 1
                 If Me.GridPhone.Rows(i).Visible Then
-                    ridx = Val(Me.GridPhone.Item(0 + PhoneCols + 4, i).Value)
+                    ridx = Val(Me.GridPhone.Item(COL_HeadCnt + PhoneCols + COL_RecIdx, i).Value)
                     ReDim Preserve retStrs(usecnt)
                     retStrs(usecnt) = PhoneRec(ridx).M20_RecordKey
                     usecnt += 1
