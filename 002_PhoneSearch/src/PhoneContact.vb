@@ -290,7 +290,7 @@ Public Class PhoneContact
     End Sub
 
     ''' <summary>
-    ''' Builds one tab from configuration records. The fields are used as follows:
+    ''' Builds one tab from configuration records.
     ''' </summary>
     Private Sub InitDetailScreenTab(ParaTabIndex As Integer, ParaConfigName As String)
 
@@ -1500,21 +1500,21 @@ Public Class PhoneContact
         ' copy, and then nothing is saved or mailed.
         Dim recKey As Long = GetMaxRecordkey()
         Dim newRecKey As Long
-        Dim NoMail As Boolean = False
+        Dim isSaved As Boolean = False
         Dim strAttachment As String = ""
         Try
             Dim sourceFile As String = Data_PhJournal.M60_Yobi(2)  ' 添付ファイル
             If sourceFile <> "" AndAlso File.Exists(sourceFile) Then
                 Dim FileName As String = Path.GetFileName(sourceFile)
                 Dim FileNameBody As String = Path.GetFileNameWithoutExtension(sourceFile)
-                Dim FileNamePhat As String = Path.GetExtension(sourceFile)
+                Dim FileNameExt As String = Path.GetExtension(sourceFile)
                 Dim destinationPath As String = AttachmentPath & FileName
 
                 ' If the file name is already taken in AttachmentPath, a timestamp is added before
                 ' the extension, so a.pdf becomes a_yyyyMMddHHmmss.pdf. Copy overwrites, so a
                 ' second clash within the same second replaces that file.
                 If File.Exists(destinationPath) Then
-                    destinationPath = AttachmentPath & FileNameBody & Now.ToString("_yyyyMMddHHmmss") & FileNamePhat
+                    destinationPath = AttachmentPath & FileNameBody & Now.ToString("_yyyyMMddHHmmss") & FileNameExt
                 End If
                 ' Only the bare name of the copy is kept, for M60_Yobi(11). It stays empty when
                 ' there is no attachment or the copy fails, because failures here are swallowed.
@@ -1535,9 +1535,9 @@ Public Class PhoneContact
             ' The new key is the current maximum plus one. With an empty table the maximum reads
             ' as 0, so the first record gets 1.
             newRecKey = recKey + 1
-            ' NoMail is True only when the insert succeeded. The catch block below uses it to tell
+            ' isSaved is True only when the insert succeeded. The catch block below uses it to tell
             ' the user whether the inquiry was at least saved.
-            NoMail = InsertContact(Data_PhJournal, newRecKey)
+            isSaved = InsertContact(Data_PhJournal, newRecKey)
         Catch ex As Exception
         End Try
 
@@ -1593,7 +1593,7 @@ Public Class PhoneContact
         Catch ex As Exception
             ' Reached when Outlook could not be created or Send failed. A saved record then keeps
             ' 未送信.
-            If NoMail Then
+            If isSaved Then
                 MessageBox.Show("送信内容は正常に保存されました。終了します。" & vbCrLf &
                                 "（この端末からはメール送信ができませんが、自動で管理者に通知されます。）", "送信処理", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Pnl_Contact.Visible = False
@@ -1617,18 +1617,18 @@ Public Class PhoneContact
     Private Function InsertContact(ByRef targetRec As ClassPhJournal.Type_PhJournal, recordKey As Long) As Boolean
         InsertContact = True
 
-        'T_日報データにインサート
-        Dim cTin As New ClassPhJournal
+        'M60_PhJournalにインサート
+        Dim cPhJournal As New ClassPhJournal
         Try
             targetRec.M60_delflg = "0"
             targetRec.M60_recordkey = recordKey
             targetRec.M60_Yobi(10) = "未送信"
-            cTin.PhoneInsert(targetRec)
+            cPhJournal.PhoneInsert(targetRec)
 
         Catch Ex As Exception
             InsertContact = False
         Finally
-            cTin = Nothing
+            cPhJournal = Nothing
         End Try
 
     End Function
