@@ -1579,8 +1579,7 @@ Public Class PhoneContact
             outlookApp = Nothing
             ' Runs only after Send returned without an exception. A failed update only warns,
             ' because the mail has already gone.
-            Dim result As Boolean = UpdateContact(newRecKey, "SendFlg", "送信") ' 送信フラグ更新
-            If Not result Then
+            If Not UpdateContact(newRecKey, "SendFlg", "送信") Then ' 送信フラグ更新
                 MessageBox.Show("送信フラグを更新できません。", "送信処理", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End If
             MessageBox.Show("正常に送信されました。終了します。", "送信処理", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -1717,7 +1716,7 @@ Public Class PhoneContact
         Dim Get_data
 
         If IsDBNull(item) = True Then
-            Get_data = CType(" ", Object) '--- NULL -> 空白へ
+            Get_data = " " '--- NULL -> 空白へ
         Else
             Get_data = item
         End If
@@ -1766,7 +1765,7 @@ Public Class PhoneContact
             Dim Txt As TextBox = DirectCast(sender, TextBox)
             Dim files() As String = e.Data.GetData(DataFormats.FileDrop, False)
             ' Only the first dropped item is used, and folders are ignored.
-            If Not Directory.Exists(files(0).ToString()) Then
+            If Not Directory.Exists(files(0)) Then
                 Txt.Text = files(0)
             End If
         Catch ex As Exception

@@ -416,7 +416,7 @@ Public Class PhoneContactList
             Next
 
             ' Font size scales with the zoom. Example: 9.75 at 120% gives 11.7.
-            GridView1.Font = New Font(MeisaiGrid_FontName, CDbl(MeisaiGrid_FontSize) * (Val(R_scale) / 100))
+            GridView1.Font = New Font(MeisaiGrid_FontName, MeisaiGrid_FontSize * (Val(R_scale) / 100))
 
             GridView1.AllowUserToDeleteRows = False      '行削除を許可(True)する：しない(False)
             GridView1.AllowUserToAddRows = False     '行追加を許可(True)する：しない(False)
@@ -583,7 +583,7 @@ Public Class PhoneContactList
         If Flg_Shown = True Then
 
 
-            R_scale = CStr(Cmb_DispScaling.Text)
+            R_scale = Cmb_DispScaling.Text
 
             'マウスカーソル：砂時計
             Cursor.Current = Cursors.WaitCursor
@@ -1371,7 +1371,7 @@ Public Class PhoneContactList
                 End With
             Next
 
-            GridView1.Font = New Font(MeisaiGrid_FontName, CDbl(MeisaiGrid_FontSize) * (Val(R_scale) / 100))
+            GridView1.Font = New Font(MeisaiGrid_FontName, MeisaiGrid_FontSize * (Val(R_scale) / 100))
 
 
             '明細部表示処理

@@ -465,7 +465,7 @@ Partial Public Class PhoneDisp
             End If
         Next
         ' The font size scales the same way: size 10 at R_scale "80" gives 8.
-        GridPhone.Font = New Font(MeisaiGrid_FontName, System.Convert.ToDouble(MeisaiGrid_FontSize) * (Val(R_scale) / 100))
+        GridPhone.Font = New Font(MeisaiGrid_FontName, MeisaiGrid_FontSize * (Val(R_scale) / 100))
         GridPhone.AllowUserToDeleteRows = False
         GridPhone.AllowUserToAddRows = False
         GridPhone.AllowUserToResizeRows = False
