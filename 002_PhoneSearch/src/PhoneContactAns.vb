@@ -342,8 +342,7 @@ Public Class PhoneContactAns
 
     End Function
     Private Function Save_RecordInfo() As Boolean
-        Dim wHikConnectFlg As Boolean = False
-        Dim HikkuriConnect As New DevClassLib.ClassPhJournal
+        Dim clsPhJournal As New DevClassLib.ClassPhJournal
         Dim wName As String = ""
         Try
             Dim wFName As String
@@ -395,7 +394,7 @@ Public Class PhoneContactAns
                                 If wYobiIdx >= 0 Then
                                     .M60_Yobi(wYobiIdx) = wStr
                                 Else
-                                    HikkuriConnect.SetFieldData(wFName, Data_PhJournalRec, wStr)
+                                    clsPhJournal.SetFieldData(wFName, Data_PhJournalRec, wStr)
                                 End If
                             End If
                         End If
@@ -405,12 +404,12 @@ Public Class PhoneContactAns
             ' The record is inserted when opening it for update does not return "OK"; otherwise it
             ' is updated in place. The add or update stamps are set just before the write, and
             ' ResultMode reports which path ran.
-            If HikkuriConnect.PhoneJournalUpdate_Open(Data_PhJournalRec.M60_recordkey, RecSetPhone) <> "OK" Then
+            If clsPhJournal.PhoneJournalUpdate_Open(Data_PhJournalRec.M60_recordkey, RecSetPhone) <> "OK" Then
                 Data_PhJournalRec.M60_AddDate = Format(Now, "yyyy/MM/dd HH:mm:ss")
                 Data_PhJournalRec.M60_AddId = R_UserCode
                 Data_PhJournalRec.M60_AddTerminal = System.Net.Dns.GetHostName
                 wName = "【レコード追加】"
-                HikkuriConnect.PhoneInsert(Data_PhJournalRec)
+                clsPhJournal.PhoneInsert(Data_PhJournalRec)
 
                 ResultMode = "Add"
             Else
@@ -418,7 +417,7 @@ Public Class PhoneContactAns
                 Data_PhJournalRec.M60_UpdateId = R_UserCode
                 Data_PhJournalRec.M60_UpdateTerminal = System.Net.Dns.GetHostName
                 wName = "【レコード更新】"
-                HikkuriConnect.PhoneJournalUpdate(Data_PhJournalRec, RecSetPhone)
+                clsPhJournal.PhoneJournalUpdate(Data_PhJournalRec, RecSetPhone)
                 ResultMode = "Update"
 
             End If
@@ -429,7 +428,7 @@ Public Class PhoneContactAns
             ' BtnSave_Click leaves the form open.
             MessageBox.Show("データ保存中にエラーが発生しました。マスタ設定を確認して下さい。" + vbCrLf + wName + vbCrLf + ex.Message, "保存", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
-            HikkuriConnect = Nothing
+            clsPhJournal = Nothing
         End Try
     End Function
     Private Sub InitDetailInfo()
@@ -1363,20 +1362,20 @@ Public Class PhoneContactAns
 
     Private wConfig() As DevClassLib.ClassConfig.TYPE_Config
     Private Sub Get設定マスタ(ByVal Para設定名 As String)
-        Dim HikkuriConnect As New DevClassLib.ClassConfig
-        HikkuriConnect.KeyD_Config.M90_configname = Para設定名
+        Dim clsConfig As New DevClassLib.ClassConfig
+        clsConfig.KeyD_Config.M90_configname = Para設定名
         Me.wConfig_Cnt = -1
-        If HikkuriConnect.ConfigSelect(14, HikkuriConnect.KeyD_Config, "") <> "NG" Then
+        If clsConfig.ConfigSelect(14, clsConfig.KeyD_Config, "") <> "NG" Then
             '読込成功
-            Me.wConfig_Cnt = HikkuriConnect.GetConfig_Cnt
+            Me.wConfig_Cnt = clsConfig.GetConfig_Cnt
             ' The config result is treated as a last index, so the array holds wConfig_Cnt + 1
             ' rows.
             ReDim Me.wConfig(Me.wConfig_Cnt)
             For Index As Integer = 0 To Me.wConfig_Cnt
-                Me.wConfig(Index) = HikkuriConnect.Get_Back_Config(CShort(Index))
+                Me.wConfig(Index) = clsConfig.Get_Back_Config(CShort(Index))
             Next
         End If
-        HikkuriConnect = Nothing
+        clsConfig = Nothing
     End Sub
 
     '*************************************************************
@@ -1384,20 +1383,20 @@ Public Class PhoneContactAns
     Public Data_PhJournalRec As DevClassLib.ClassPhJournal.Type_PhJournal
     Private PhJournalRec() As DevClassLib.ClassPhJournal.Type_PhJournal
     Private Sub GetPhoneRec(ByVal recordKey As String)
-        Dim HikkuriConnect As New DevClassLib.ClassPhJournal
+        Dim clsPhJournal As New DevClassLib.ClassPhJournal
         Dim wStart As Integer = 1
-        HikkuriConnect.KeyD_PhJournal.M60_recordkey = recordKey
+        clsPhJournal.KeyD_PhJournal.M60_recordkey = recordKey
         Me.PhJournalRec_Cnt = 0
-        If HikkuriConnect.PhJournalGetRows(wStart) <> "NG" Then
+        If clsPhJournal.PhJournalGetRows(wStart) <> "NG" Then
             '読込成功
-            Me.PhJournalRec_Cnt = HikkuriConnect.GetRecordCount
+            Me.PhJournalRec_Cnt = clsPhJournal.GetRecordCount
             ' The array is sized to the returned count, and a count of 0 gives an empty array.
             ReDim Me.PhJournalRec(Me.PhJournalRec_Cnt - 1)
             For Index As Integer = 0 To Me.PhJournalRec_Cnt - 1
-                Me.PhJournalRec(Index) = HikkuriConnect.Get_Back_PhJournal(CShort(Index))
+                Me.PhJournalRec(Index) = clsPhJournal.Get_Back_PhJournal(CShort(Index))
             Next
         End If
-        HikkuriConnect = Nothing
+        clsPhJournal = Nothing
     End Sub
 
     '*************************************************************
