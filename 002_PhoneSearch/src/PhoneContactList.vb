@@ -426,12 +426,12 @@ Public Class PhoneContactList
             GridView1.AutoSizeRowsMode = DataGridViewAutoSizeRowsMode.AllCells
 
             '明細GridViewのrecordkey列は非表示
-            GridView1.Columns(COL_HeadCnt + MeisaiGrid_Cols + 0).ReadOnly = True
+            GridView1.Columns(COL_HeadCnt + MeisaiGrid_Cols + COL_RecIdx).ReadOnly = True
             ' The index column is fixed width and unsortable so it cannot be resized or reordered
             ' by users.
-            GridView1.Columns(COL_HeadCnt + MeisaiGrid_Cols + 0).Resizable = DataGridViewTriState.False ' true or false
-            GridView1.Columns(COL_HeadCnt + MeisaiGrid_Cols + 0).SortMode = DataGridViewColumnSortMode.NotSortable
-            GridView1.Columns(COL_HeadCnt + MeisaiGrid_Cols + 0).Width = CInt(30 * (Val(R_scale) / 100))
+            GridView1.Columns(COL_HeadCnt + MeisaiGrid_Cols + COL_RecIdx).Resizable = DataGridViewTriState.False ' true or false
+            GridView1.Columns(COL_HeadCnt + MeisaiGrid_Cols + COL_RecIdx).SortMode = DataGridViewColumnSortMode.NotSortable
+            GridView1.Columns(COL_HeadCnt + MeisaiGrid_Cols + COL_RecIdx).Width = CInt(30 * (Val(R_scale) / 100))
 
             ' FilterColumn gets one entry per grid column; it must exist before
             ' PhoneJournalRec_Filter runs.
@@ -506,7 +506,7 @@ Public Class PhoneContactList
                     GridView1.Rows(xPos).Height = CInt(MeisaiGrid_RowHeight * (Val(R_scale) / 100))
 
                     'iPos(読込元PhJournalRecの要素index)をHide列にセット
-                    GridView1(COL_HeadCnt + MeisaiGrid_Cols + 0, xPos).Value = iPos
+                    GridView1(COL_HeadCnt + MeisaiGrid_Cols + COL_RecIdx, xPos).Value = iPos
                     ' The hidden column set just above stores iPos. Save, ChangeBackColor,
                     ' GetFilteredItems and the double-click handler all read it back, and it moves
                     ' with its row when the grid is sorted.
@@ -668,7 +668,7 @@ Public Class PhoneContactList
         ' The index column is painted over with the grid background instead of being made
         ' invisible. It keeps existing for index reads, and Handled stops anything else being
         ' drawn in it.
-        If e.ColumnIndex = COL_HeadCnt + MeisaiGrid_Cols + 0 Then
+        If e.ColumnIndex = COL_HeadCnt + MeisaiGrid_Cols + COL_RecIdx Then
             Dim gridBrush As Brush = New SolidBrush(GridView1.BackgroundColor)
             e.Graphics.FillRectangle(gridBrush, e.CellBounds)
             e.Handled = True
@@ -1062,7 +1062,7 @@ Public Class PhoneContactList
                 ' The hidden last column maps a grid row to its PhJournalRec element. Grid rows
                 ' differ from source order because of the unprocessed-only skip and sorting, so
                 ' never index PhJournalRec by the grid row itself.
-                R_rno = GridView1.Rows(i).Cells(COL_HeadCnt + MeisaiGrid_Cols + 0).Value
+                R_rno = GridView1.Rows(i).Cells(COL_HeadCnt + MeisaiGrid_Cols + COL_RecIdx).Value
                 R_PhJournalRec = PhJournalRec(R_rno)
 
                 '項目毎に更新データを生成
@@ -1134,7 +1134,7 @@ Public Class PhoneContactList
                     ' Stripe parity here uses the grid row index. MeisaiGrid_SetBackColor counts
                     ' only visible rows, so with rows hidden the two can choose different stripes.
                     ' Only the first cell's colour is checked before the whole row is repainted.
-                    If Not GridView1.Rows(i).Cells(COL_RecIdx).Style.BackColor = wColor Then
+                    If Not GridView1.Rows(i).Cells(0).Style.BackColor = wColor Then
                         For Each tmpCell As DataGridViewCell In GridView1.Rows(i).Cells
                             tmpCell.Style.BackColor = wColor
                         Next
@@ -1424,7 +1424,7 @@ Public Class PhoneContactList
                         GridView1.Rows(xPos).Height = CInt(MeisaiGrid_RowHeight * (Val(R_scale) / 100))
 
                         'iPos(読込元PhJournalRecの要素index)をHide列にセット
-                        GridView1(COL_HeadCnt + MeisaiGrid_Cols + 0, xPos).Value = iPos
+                        GridView1(COL_HeadCnt + MeisaiGrid_Cols + COL_RecIdx, xPos).Value = iPos
                         xPos = xPos + 1
 
                     End If
@@ -1840,7 +1840,7 @@ Public Class PhoneContactList
             If GridView1.Rows(i).Visible Then
                 wColor = If(t_Count Mod 2 = 0, Color_Back1, Color_Back2)
 
-                If Not GridView1.Rows(i).Cells(COL_RecIdx).Style.BackColor = wColor Then
+                If Not GridView1.Rows(i).Cells(0).Style.BackColor = wColor Then
                     For Each tmpCell As DataGridViewCell In GridView1.Rows(i).Cells
                         tmpCell.Style.BackColor = wColor
                     Next
@@ -1863,7 +1863,7 @@ Public Class PhoneContactList
         For i = 0 To GridView1.RowCount - 1
             If GridView1.Rows(i).Visible Then
 
-                rno = GridView1.Rows(i).Cells(COL_HeadCnt + MeisaiGrid_Cols + 0).Value
+                rno = GridView1.Rows(i).Cells(COL_HeadCnt + MeisaiGrid_Cols + COL_RecIdx).Value
                 If Not Trim(PhJournalRec(rno).M60_Yobi(3)) = "" Then
                     For Each tmpCell As DataGridViewCell In GridView1.Rows(i).Cells
                         tmpCell.Style.BackColor = Color_Back3
@@ -1895,7 +1895,7 @@ Public Class PhoneContactList
             Dim rCount As Integer = 0
             For x_Count As Integer = 0 To GridView1.RowCount - 1
                 If GridView1.Rows(x_Count).Visible = True Then
-                    Dim rno As Integer = CInt(Val(GridView1(COL_HeadCnt + MeisaiGrid_Cols + 0, x_Count).Value))
+                    Dim rno As Integer = CInt(Val(GridView1(COL_HeadCnt + MeisaiGrid_Cols + COL_RecIdx, x_Count).Value))
                     ReDim Preserve tmpRetVal(rCount)
                     tmpRetVal(rCount) = PhJournalRec(rno).M60_recordkey
                     rCount += 1
@@ -1947,8 +1947,8 @@ Public Class PhoneContactList
                 Exit Sub
             End If
 
-            Dim w_rowIdx As Integer = CInt(Val(GridView1.Rows(e.RowIndex).Cells(COL_HeadCnt + MeisaiGrid_Cols + 0).Value))       '列index
-            Dim w_answer As String = PhJournalRec(w_rowIdx).M60_recordkey
+            Dim w_rowIdx As Integer = CInt(Val(GridView1.Rows(e.RowIndex).Cells(COL_HeadCnt + MeisaiGrid_Cols + COL_RecIdx).Value))       '列index
+            Dim w_recordKey As String = PhJournalRec(w_rowIdx).M60_recordkey
 
             If MainProc.cPhoneContactAns IsNot Nothing Then
                 MainProc.cPhoneContactAns.Close()
@@ -1958,7 +1958,7 @@ Public Class PhoneContactList
             MainProc.cPhoneContactAns = New PhoneContactAns("Upd", R_UserCode, "", "")
 
             '修正対象となる問合せレコードキーセット
-            MainProc.cPhoneContactAns.TargetRecordKey = Val(w_answer)
+            MainProc.cPhoneContactAns.TargetRecordKey = Val(w_recordKey)
             MainProc.cPhoneContactAns.Show()
 
         Catch ex As Exception
