@@ -1,11 +1,6 @@
 Partial Public Class DetailScreenBuilder
     Inherits Form
 
-    ' 選択中のTabPageにアクセスするためのハンドル
-
-
-    '選択中のCtrlArrangeのIndex（現Project位置も兼ねる）
-
     '=============================================================================
     'コントロールの追加
     '=============================================================================
@@ -75,9 +70,7 @@ Partial Public Class DetailScreenBuilder
                         WkCtrlArrange_Type.ForeColor = "Black"
                         WkCtrlArrange_Type.BackColor = "LightYellow"
                         WkCtrlArrange_Type.FontName = DEFAULT_FONT_NAME
-                        ' This literal matches DEFAULT_FONT_SIZE, which the Ref branch falls back
-                        ' to; changing only one makes copied and fresh controls differ in size.
-                        WkCtrlArrange_Type.FontSize = 11.25
+                        WkCtrlArrange_Type.FontSize = DEFAULT_FONT_SIZE
                     End If
                     WkCtrlArrange_Type.Status = "Add"
 
@@ -146,7 +139,7 @@ Partial Public Class DetailScreenBuilder
                         WkCtrlArrange_Type.ForeColor = "Black"
                         WkCtrlArrange_Type.BackColor = "White"
                         WkCtrlArrange_Type.FontName = DEFAULT_FONT_NAME
-                        WkCtrlArrange_Type.FontSize = 11.25
+                        WkCtrlArrange_Type.FontSize = DEFAULT_FONT_SIZE
                     End If
                     WkCtrlArrange_Type.Status = "Add"
 
@@ -203,7 +196,7 @@ Partial Public Class DetailScreenBuilder
                         WkCtrlArrange_Type.ForeColor = "Black"
                         WkCtrlArrange_Type.BackColor = "WhiteSmoke"
                         WkCtrlArrange_Type.FontName = DEFAULT_FONT_NAME
-                        WkCtrlArrange_Type.FontSize = 11.25
+                        WkCtrlArrange_Type.FontSize = DEFAULT_FONT_SIZE
                     End If
                     WkCtrlArrange_Type.Status = "Add"
 
@@ -265,7 +258,7 @@ Partial Public Class DetailScreenBuilder
                         WkCtrlArrange_Type.ForeColor = ""
                         WkCtrlArrange_Type.BackColor = ""
                         WkCtrlArrange_Type.FontName = DEFAULT_FONT_NAME
-                        WkCtrlArrange_Type.FontSize = 11.25
+                        WkCtrlArrange_Type.FontSize = DEFAULT_FONT_SIZE
                     End If
                     WkCtrlArrange_Type.Status = "Add"
 
@@ -323,7 +316,7 @@ Partial Public Class DetailScreenBuilder
                         WkCtrlArrange_Type.ForeColor = ""
                         WkCtrlArrange_Type.BackColor = ""
                         WkCtrlArrange_Type.FontName = DEFAULT_FONT_NAME
-                        WkCtrlArrange_Type.FontSize = 11.25
+                        WkCtrlArrange_Type.FontSize = DEFAULT_FONT_SIZE
                     End If
                     WkCtrlArrange_Type.Status = "Add"
 
@@ -382,7 +375,7 @@ Partial Public Class DetailScreenBuilder
                         WkCtrlArrange_Type.ForeColor = ""
                         WkCtrlArrange_Type.BackColor = ""
                         WkCtrlArrange_Type.FontName = DEFAULT_FONT_NAME
-                        WkCtrlArrange_Type.FontSize = 11.25
+                        WkCtrlArrange_Type.FontSize = DEFAULT_FONT_SIZE
                     End If
                     WkCtrlArrange_Type.Status = "Add"
 
@@ -443,7 +436,7 @@ Partial Public Class DetailScreenBuilder
                         WkCtrlArrange_Type.ForeColor = ""
                         WkCtrlArrange_Type.BackColor = ""
                         WkCtrlArrange_Type.FontName = DEFAULT_FONT_NAME
-                        WkCtrlArrange_Type.FontSize = 11.25
+                        WkCtrlArrange_Type.FontSize = DEFAULT_FONT_SIZE
                     End If
                     WkCtrlArrange_Type.Status = "Add"
 

@@ -146,8 +146,7 @@ Partial Public Class DetailScreenBuilder
                                         stFontName = If(stWork <> "", stWork, DEFAULT_FONT_NAME)
                                         stWork = CtrlArrange_Config(i).M90_yobi14.Trim
                                         nFontSize = If(IsNumeric(stWork) AndAlso Val(stWork) > 0, CSng(stWork), DEFAULT_FONT_SIZE)
-                                        Dim myfont As Font = New Font(stFontName, nFontSize, FontStyle.Regular)
-                                        .Font = myfont
+                                        .Font = New Font(stFontName, nFontSize, FontStyle.Regular)
                                         Select Case CtrlArrange_Config(i).M90_yobi16.Trim.ToUpper '使用可否
                                             Case "FALSE", "0"
                                         End Select

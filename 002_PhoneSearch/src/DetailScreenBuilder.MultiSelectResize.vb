@@ -3,9 +3,6 @@ Imports DevClassLib
 Partial Public Class DetailScreenBuilder
 	Inherits System.Windows.Forms.Form
 
-	' Controlの最小幅と高さ
-
-
 #Region "複数選択管理"
 	''' <summary>
 	''' Mode "Cnt" returns the selection count. "Init" and the clearing modes reset the selection,
@@ -235,9 +232,9 @@ Partial Public Class DetailScreenBuilder
 				' Adding a label to the current page's Controls moves it from any earlier parent,
 				' so the outline follows tab switches.
 				BaseTabPage.Controls.Add(LblRectU)		' LblRectU, LblRectD, LblRectL, LblRectR はデフォルトでCONTROLSコレクションに追加されていないので追加する
-				BaseTabPage.Controls.Add(LblRectD)		' LblRectU, LblRectD, LblRectL, LblRectR はデフォルトでCONTROLSコレクションに追加されていないので追加する
-				BaseTabPage.Controls.Add(LblRectL)		' LblRectU, LblRectD, LblRectL, LblRectR はデフォルトでCONTROLSコレクションに追加されていないので追加する
-				BaseTabPage.Controls.Add(LblRectR)		' LblRectU, LblRectD, LblRectL, LblRectR はデフォルトでCONTROLSコレクションに追加されていないので追加する
+				BaseTabPage.Controls.Add(LblRectD)
+				BaseTabPage.Controls.Add(LblRectL)
+				BaseTabPage.Controls.Add(LblRectR)
 				LblRectU.Width = 10
 				LblRectU.Height = 2
 				LblRectD.Width = 10
@@ -431,7 +428,7 @@ Partial Public Class DetailScreenBuilder
 									' The minimum width clamp also runs after Control_KeepInside
 									' and overrides it.
 									If ShapeHandleR.Left - ShapeHandleL.Left < CtrlMinWidth Then			' Controlの幅が最小の場合は移動をストップ 2014.8.21
-										ctrl.Left = CInt(ShapeHandleR.Left - CtrlMinWidth)					' 最小値にセット
+										ctrl.Left = ShapeHandleR.Left - CtrlMinWidth					' 最小値にセット
 									End If
 
 									ShapeFrameL.Left = CInt(ctrl.Left + (ctrl.Width / 2))
@@ -550,16 +547,13 @@ Partial Public Class DetailScreenBuilder
 									Rate = CSng(.CtrlHeight / .CtrlWidth)			' 固定化している場合は高さと幅の比率を求めておく(1.0 / Rate の処理が必要)
 									Control_KeepInside(ctrl, "Detail")									' 移動中コントロールがPictureBoxShape.DisplayRectangle内に収まるか？
 									If ShapeHandleD.Top - ShapeHandleU.Top < CtrlMinHeight Then			' Controlの高さが最小の場合は移動をストップ 2014.8.21
-										ctrl.Top = CInt(ShapeHandleD.Top - CtrlMinHeight)				' 最小値にセット
+										ctrl.Top = ShapeHandleD.Top - CtrlMinHeight				' 最小値にセット
 									End If
 
 									ShapeFrameU.Top = CInt(ctrl.Top + (ctrl.Height / 2))				' コントロールのUピッチにドラッグ中コントロールのUピッチを制限->ドラッグ中コントロールのUピッチにFrameのUピッチを合わせる
-									' The bottom edge stays fixed, and move_Width here holds the
-									' new height, e.g. CtrlTop 100 and CtrlHeight 80 with the
-									' frame at 120 give 60.
-									Dim move_Width As Integer = (.CtrlTop + .CtrlHeight) - ShapeFrameU.Top
-									Dim move_Height As Integer = CInt(move_Width / Rate)			' 揺れを防ぐために求め直し 2014.7.6
-									ShapeFrameL.Height = move_Width						' デバッグの際の視に見やすいようFrameHをそのまま適用
+									Dim move_Height As Integer = (.CtrlTop + .CtrlHeight) - ShapeFrameU.Top
+									Dim move_Width As Integer = CInt(move_Height / Rate)			' 揺れを防ぐために求め直し 2014.7.6
+									ShapeFrameL.Height = move_Height						' デバッグの際の視に見やすいようFrameHをそのまま適用
 									' The side frames move their top to the new top edge as well
 									' as taking the new height.
 									ShapeFrameL.Top = ShapeFrameU.Top

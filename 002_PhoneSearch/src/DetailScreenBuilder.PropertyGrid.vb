@@ -245,8 +245,6 @@ Partial Public Class DetailScreenBuilder
         ' rule in CellValidating.
         If e.ColumnIndex = PropColumn.value AndAlso GridPropertyTargetName = CtrlTargetName Then
             Try
-                BaseTabPage.Controls.Contains(CtrlArrange(CtrlTargetIndex).Ctrl)
-
                 With CtrlArrange(CtrlTargetIndex)
                     Select Case e.RowIndex
                         Case PropRow.Number

@@ -192,7 +192,7 @@ Partial Public Class DetailScreenBuilder
     ''' already gone.
     ''' </summary>
     Private Sub Save_DetailScreen()
-        Call Backup_DetailScreen()
+        Call Delete_DetailScreen()
 
         Dim class_db As New ClassDB
         Dim classConf As New ClassConfig
@@ -295,7 +295,7 @@ Partial Public Class DetailScreenBuilder
     ''' the inserts that follow replace the layout rather than add to it. Errors here are ignored
     ''' and saving continues.
     ''' </summary>
-    Private Sub Backup_DetailScreen()
+    Private Sub Delete_DetailScreen()
         Dim class_db As New ClassDB
         Dim strSQL As String
         Dim ConfigName As String

@@ -1,5 +1,4 @@
 Imports VB = Microsoft.VisualBasic
-Imports DevClassLib.StaticClass
 Imports System.Windows.Forms.ComboBox
 
 Partial Public Class DetailScreenBuilder

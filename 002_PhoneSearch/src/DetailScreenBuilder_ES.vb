@@ -1,15 +1,6 @@
 Partial Public Class DetailScreenBuilder
     Inherits System.Windows.Forms.Form
 
-    'タブコントロール作業用
-
-    'コントロール格納配列
-
-    'マルチ選択用
-
-    'プロパティグリッド用
-
-
     ''' <summary>
     ''' コントロール位置補正
     ''' </summary>
@@ -70,7 +61,7 @@ Partial Public Class DetailScreenBuilder
                 GridProperty.Font = New Font("Meiryo UI", 10)
 
                 GridProperty.Columns(0).DefaultCellStyle.BackColor = Color.WhiteSmoke
-                GridProperty.Columns(1).DefaultCellStyle.BackColor = Color.White
+                GridProperty.Columns(PropColumn.value).DefaultCellStyle.BackColor = Color.White
                 GridProperty.Rows.Clear()
                 GridProperty.RowCount = 29
                 Return
@@ -89,111 +80,111 @@ Partial Public Class DetailScreenBuilder
         End If
         ' Column 1 is reset to editable and black before the fixed rows are locked and greyed one
         ' by one.
-        Me.GridProperty.Columns(1).ReadOnly = False
-        Me.GridProperty.Columns(1).DefaultCellStyle.ForeColor = Color.Black
+        Me.GridProperty.Columns(PropColumn.value).ReadOnly = False
+        Me.GridProperty.Columns(PropColumn.value).DefaultCellStyle.ForeColor = Color.Black
 
         With Me.CtrlArrange(index)
             Me.GridProperty.Item(0, 0).Value = "タブ番号"
-            Me.GridProperty.Item(1, 0).Value = CStr(.TabNo)
-            Me.GridProperty.Item(1, 0).ReadOnly = True
-            Me.GridProperty.Item(1, 0).Style.ForeColor = Color.Gray
+            Me.GridProperty.Item(PropColumn.value, 0).Value = CStr(.TabNo)
+            Me.GridProperty.Item(PropColumn.value, 0).ReadOnly = True
+            Me.GridProperty.Item(PropColumn.value, 0).Style.ForeColor = Color.Gray
 
             Me.GridProperty.Item(0, 1).Value = "連番 (number)"
-            Me.GridProperty.Item(1, 1).Value = CStr(.Number)
+            Me.GridProperty.Item(PropColumn.value, PropRow.Number).Value = CStr(.Number)
             ' Number = 0 marks a tab entry, so its number, title and tab name are read-only.
             If .Number = 0 Then
-                Me.GridProperty.Item(1, 1).ReadOnly = True
-                Me.GridProperty.Item(1, 1).Style.ForeColor = Color.Gray
+                Me.GridProperty.Item(PropColumn.value, PropRow.Number).ReadOnly = True
+                Me.GridProperty.Item(PropColumn.value, PropRow.Number).Style.ForeColor = Color.Gray
             Else
-                Me.GridProperty.Item(1, 1).Style.ForeColor = Color.Black
+                Me.GridProperty.Item(PropColumn.value, PropRow.Number).Style.ForeColor = Color.Black
 
             End If
 
 
             If .Number = 0 Then
                 Me.GridProperty.Item(0, 2).Value = "タイトル (value)"
-                Me.GridProperty.Item(1, 2).Value = .FieldName
+                Me.GridProperty.Item(PropColumn.value, PropRow.FieldName).Value = .FieldName
             Else
                 Me.GridProperty.Item(0, 2).Value = "フィールド (value)"
-                Me.GridProperty.Item(1, 2).Value = .FieldName
+                Me.GridProperty.Item(PropColumn.value, PropRow.FieldName).Value = .FieldName
             End If
             Me.GridProperty.Item(0, 3).Value = "説明 (remarks)"
-            Me.GridProperty.Item(1, 3).Value = .Remarks
+            Me.GridProperty.Item(PropColumn.value, PropRow.Remarks).Value = .Remarks
             Me.GridProperty.Item(0, 4).Value = "行番号 (line)"
-            Me.GridProperty.Item(1, 4).Value = CStr(.Line)
+            Me.GridProperty.Item(PropColumn.value, PropRow.Line).Value = CStr(.Line)
             Me.GridProperty.Item(0, 5).Value = "削除Flg (yobi1)"
-            Me.GridProperty.Item(1, 5).Value = .DelFlg
+            Me.GridProperty.Item(PropColumn.value, PropRow.DelFlg).Value = .DelFlg
             Me.GridProperty.Item(0, 6).Value = "種別 (yobi2)"
-            Me.GridProperty.Item(1, 6).Value = .CtrlType
-            Me.GridProperty.Item(1, 6).ReadOnly = True
-            Me.GridProperty.Item(1, 6).Style.ForeColor = Color.Gray
+            Me.GridProperty.Item(PropColumn.value, 6).Value = .CtrlType
+            Me.GridProperty.Item(PropColumn.value, 6).ReadOnly = True
+            Me.GridProperty.Item(PropColumn.value, 6).Style.ForeColor = Color.Gray
 
-            Me.GridProperty.Item(1, 7).Value = .CtrlName
+            Me.GridProperty.Item(PropColumn.value, PropRow.CtrlName).Value = .CtrlName
             ' Records which control the grid rows belong to.
             Me.GridPropertyTargetName = .CtrlName
 
             If .Number = 0 Then
                 Me.GridProperty.Item(0, 7).Value = "タブ名"
-                Me.GridProperty.Item(1, 7).ReadOnly = True
-                Me.GridProperty.Item(1, 7).Style.ForeColor = Color.Gray
+                Me.GridProperty.Item(PropColumn.value, PropRow.CtrlName).ReadOnly = True
+                Me.GridProperty.Item(PropColumn.value, PropRow.CtrlName).Style.ForeColor = Color.Gray
             Else
                 Me.GridProperty.Item(0, 7).Value = "Name (yobi3)"
-                Me.GridProperty.Item(1, 7).Style.ForeColor = Color.Black
+                Me.GridProperty.Item(PropColumn.value, PropRow.CtrlName).Style.ForeColor = Color.Black
 
             End If
             Me.GridProperty.Item(0, 8).Value = "Text (yobi4)"
-            Me.GridProperty.Item(1, 8).Value = .CtrlText
+            Me.GridProperty.Item(PropColumn.value, PropRow.CtrlText).Value = .CtrlText
 
 
             Me.GridProperty.Item(0, 9).Value = "Left (yobi5)"
             ' Zero values show as empty text, so 0 and unset look the same in the grid.
-            Me.GridProperty.Item(1, 9).Value = If(.CtrlLeft = 0, "", CStr(.CtrlLeft))
+            Me.GridProperty.Item(PropColumn.value, PropRow.Left).Value = If(.CtrlLeft = 0, "", CStr(.CtrlLeft))
             Me.GridProperty.Item(0, 10).Value = "Top (yobi6)"
-            Me.GridProperty.Item(1, 10).Value = If(.CtrlTop = 0, "", CStr(.CtrlTop))
+            Me.GridProperty.Item(PropColumn.value, PropRow.Top).Value = If(.CtrlTop = 0, "", CStr(.CtrlTop))
             Me.GridProperty.Item(0, 11).Value = "Width (yobi7)"
-            Me.GridProperty.Item(1, 11).Value = If(.CtrlWidth = 0, "", CStr(.CtrlWidth))
+            Me.GridProperty.Item(PropColumn.value, PropRow.Width).Value = If(.CtrlWidth = 0, "", CStr(.CtrlWidth))
             Me.GridProperty.Item(0, 12).Value = "Height (yobi8)"
-            Me.GridProperty.Item(1, 12).Value = If(.CtrlHeight = 0, "", CStr(.CtrlHeight))
+            Me.GridProperty.Item(PropColumn.value, PropRow.Height).Value = If(.CtrlHeight = 0, "", CStr(.CtrlHeight))
             Me.GridProperty.Item(0, 13).Value = "MaxLength (yobi9)"
-            Me.GridProperty.Item(1, 13).Value = If(.MaxLength = 0, "", CStr(.MaxLength))
+            Me.GridProperty.Item(PropColumn.value, PropRow.MaxLength).Value = If(.MaxLength = 0, "", CStr(.MaxLength))
             Me.GridProperty.Item(0, 14).Value = "書式 (yobi10)"
-            Me.GridProperty.Item(1, 14).Value = .TextFormat
+            Me.GridProperty.Item(PropColumn.value, PropRow.TextFormat).Value = .TextFormat
             Me.GridProperty.Item(0, 15).Value = "ForeColor (yobi11)"
-            Me.GridProperty.Item(1, 15).Value = .ForeColor
+            Me.GridProperty.Item(PropColumn.value, PropRow.ForeColor).Value = .ForeColor
             Me.GridProperty.Item(0, 16).Value = "BackColor (yobi12)"
-            Me.GridProperty.Item(1, 16).Value = .BackColor
+            Me.GridProperty.Item(PropColumn.value, PropRow.BackColor).Value = .BackColor
             Me.GridProperty.Item(0, 17).Value = "FontName (yobi13)"
-            Me.GridProperty.Item(1, 17).Value = .FontName
+            Me.GridProperty.Item(PropColumn.value, PropRow.FontName).Value = .FontName
             Me.GridProperty.Item(0, 18).Value = "FontSize (yobi14)"
-            Me.GridProperty.Item(1, 18).Value = If(.FontSize = 0, "", CStr(.FontSize))
+            Me.GridProperty.Item(PropColumn.value, PropRow.FontSize).Value = If(.FontSize = 0, "", CStr(.FontSize))
             Me.GridProperty.Item(0, 19).Value = "Font詳細 (yobi15)"
-            Me.GridProperty.Item(1, 19).Value = .FontOther
+            Me.GridProperty.Item(PropColumn.value, PropRow.FontOther).Value = .FontOther
 
             Me.GridProperty.Item(0, 20).Value = "Enabled (yobi16)"
-            Me.GridProperty.Item(1, 20).Value = If(.Enabled, "True", "False")
+            Me.GridProperty.Item(PropColumn.value, PropRow.Enabled).Value = If(.Enabled, "True", "False")
 
             Me.GridProperty.Item(0, 21).Value = "個別設定1 (yobi17)"
-            Me.GridProperty.Item(1, 21).Value = .Other1
+            Me.GridProperty.Item(PropColumn.value, PropRow.Other1).Value = .Other1
             Me.GridProperty.Item(0, 22).Value = "個別設定2 (yobi18)"
-            Me.GridProperty.Item(1, 22).Value = .Other2
+            Me.GridProperty.Item(PropColumn.value, PropRow.Other2).Value = .Other2
             Me.GridProperty.Item(0, 23).Value = "個別設定3 (yobi19)"
-            Me.GridProperty.Item(1, 23).Value = .Other3
+            Me.GridProperty.Item(PropColumn.value, PropRow.Other3).Value = .Other3
             Me.GridProperty.Item(0, 24).Value = "属性 (yobi20)"
-            Me.GridProperty.Item(1, 24).Value = .Other4
+            Me.GridProperty.Item(PropColumn.value, PropRow.Other4).Value = .Other4
 
             Me.GridProperty.Item(0, 25).Value = "関連設定名 (yobi21)"
-            Me.GridProperty.Item(1, 25).Value = .RelationName
+            Me.GridProperty.Item(PropColumn.value, PropRow.RelationName).Value = .RelationName
             Me.GridProperty.Item(0, 26).Value = "関連設定ﾃﾞｰﾀ (yobi22)"
-            Me.GridProperty.Item(1, 26).Value = .RelationData
+            Me.GridProperty.Item(PropColumn.value, PropRow.RelationData).Value = .RelationData
 
 
             Me.GridProperty.Item(0, 27).Value = "TabIndex (yobi23)"
-            Me.GridProperty.Item(1, 27).Value = If(.TabIndex = 0, "", CStr(.TabIndex))
+            Me.GridProperty.Item(PropColumn.value, PropRow.TabIndex).Value = If(.TabIndex = 0, "", CStr(.TabIndex))
 
             Me.GridProperty.Item(0, 28).Value = "ｺﾝﾄﾛｰﾙ編集状態"
-            Me.GridProperty.Item(1, 28).Value = .Status
-            Me.GridProperty.Item(1, 28).ReadOnly = True
-            Me.GridProperty.Item(1, 28).Style.ForeColor = Color.Gray
+            Me.GridProperty.Item(PropColumn.value, 28).Value = .Status
+            Me.GridProperty.Item(PropColumn.value, 28).ReadOnly = True
+            Me.GridProperty.Item(PropColumn.value, 28).Style.ForeColor = Color.Gray
 
 
         End With
@@ -468,7 +459,7 @@ Partial Public Class DetailScreenBuilder
             End If
             ' A size of zero or less falls back to 11.25.
             If newFontSize <= 0 Then
-                newFontSize = 11.25
+                newFontSize = DEFAULT_FONT_SIZE
             End If
             ' The style is always Regular, so any bold or italic on the control is dropped.
             c.Font = New Font(newFontName, newFontSize, FontStyle.Regular)
