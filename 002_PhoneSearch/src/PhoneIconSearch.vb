@@ -64,7 +64,7 @@ Public Class PhoneIconSearch
         ' Kept hidden until the grid is filled, then shown below.
         Me.Visible = False
         ControlBox = True           ' コントロールボックスを表示
-        MaximizeBox = False         ' 最大化ボタンを表示
+        MaximizeBox = False         ' 最大化ボタンを非表示
         MinimizeBox = True          ' 最小化ボタンを表示
         Me.Text = "アイコン選択"
 
@@ -108,7 +108,7 @@ Public Class PhoneIconSearch
     End Sub
 
     '----------------------------------------------------------
-    Private Sub PhoneExpPreview_ResizeEnd(sender As Object, e As EventArgs) Handles Me.ResizeEnd
+    Private Sub PhoneIconSearch_ResizeEnd(sender As Object, e As EventArgs) Handles Me.ResizeEnd
         'フォームサイズの最小値を指定
         If Me.Height < Form_MinHeight Then
             Me.Height = Form_MinHeight
@@ -159,24 +159,24 @@ Public Class PhoneIconSearch
 
 
         Call CursorDefault()
-        Dim webform = New Windows.Forms.FolderBrowserDialog
+        Dim folderDialog = New Windows.Forms.FolderBrowserDialog
         'ボタンを押したらたときに説明文を設定する。
-        webform.Description = "フォルダを指定してください。"
+        folderDialog.Description = "フォルダを指定してください。"
 
         'デフォルトの場所を指定
-        webform.ShowNewFolderButton = True
+        folderDialog.ShowNewFolderButton = True
         If TextDir.Text <> "" Then
-            webform.RootFolder = System.Environment.SpecialFolder.MyComputer
-            webform.SelectedPath = TextDir.Text
+            folderDialog.RootFolder = System.Environment.SpecialFolder.MyComputer
+            folderDialog.SelectedPath = TextDir.Text
         Else
-            webform.RootFolder = System.Environment.SpecialFolder.Desktop
-            webform.SelectedPath = "C:\Windows"
+            folderDialog.RootFolder = System.Environment.SpecialFolder.Desktop
+            folderDialog.SelectedPath = "C:\Windows"
         End If
 
 
-        If webform.ShowDialog(Me) = DialogResult.OK Then
+        If folderDialog.ShowDialog(Me) = DialogResult.OK Then
             'テキストボックスに選択フォルダを表示
-            TextDir.Text = webform.SelectedPath
+            TextDir.Text = folderDialog.SelectedPath
             ' Same guard as during load, because Get_File clears and re-adds tab pages.
             FLoad_sw = "On"
             Call Get_File()
@@ -221,11 +221,11 @@ Public Class PhoneIconSearch
         ReDim Iconfiles(files.Length)
         Iconfiles_Cnt = 0
         For Each fileName In files
-            Dim aa = System.IO.Path.GetFileName(fileName)
+            Dim iconFileName = System.IO.Path.GetFileName(fileName)
             Dim pos As Integer
-            pos = aa.IndexOf("-")
+            pos = iconFileName.IndexOf("-")
             Dim filename_wk As String
-            Iconfiles(Iconfiles_Cnt).IconFile = aa
+            Iconfiles(Iconfiles_Cnt).IconFile = iconFileName
             filename_wk = TextDir.Text + "/" + Iconfiles(Iconfiles_Cnt).IconFile
             If Trim(filename_wk) <> "" Then
                 Iconfiles(Iconfiles_Cnt).Icon = CreateImage(filename_wk)
