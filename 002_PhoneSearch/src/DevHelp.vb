@@ -326,7 +326,6 @@ Public Class DevHelp
                     DataGridView1(2, LopCnt).Style.BackColor = Color.White
                     DataGridView1(2, LopCnt).Value = .M09_shortname2
                     'マニュアル
-                    DataGridView1(2, LopCnt).Style.BackColor = Color.White
 
                     '
                     WY = LopCnt
