@@ -129,7 +129,7 @@ Public Class InputDialog
         Me.Close()
     End Sub
 
-    ' 入力ボックスのキーダウン処理
+    ' 入力ボックスのフォーカス取得処理
     Private Sub TxtInput_GotFocus(sender As Object, e As EventArgs) Handles TxtInput.GotFocus
         ' Selecting all lets typing replace the default response.
         TxtInput.SelectAll()
@@ -148,7 +148,7 @@ Public Class InputDialog
         End Select
     End Sub
 
-    ' ユーザーボックスのキーダウン処理
+    ' ユーザーボックスのフォーカス取得処理
     Private Sub TxtUser_GotFocus(sender As Object, e As EventArgs) Handles TxtUser.GotFocus
         TxtUser.SelectAll()
     End Sub
