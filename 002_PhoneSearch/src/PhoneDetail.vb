@@ -486,7 +486,7 @@ Public Class PhoneDetail
 
 
             Dim wFieldName As String
-            Dim IsParam As Boolean = False
+            Dim IsDuplicateAccepted As Boolean = False
             For Each tp As TabPage In TabControl1.TabPages
                 For Each c As Control In tp.Controls
 
@@ -515,30 +515,30 @@ Public Class PhoneDetail
                                     Return False
                                 Else
                                     ' Val compares numerically, so 007 and 7 count as the same
-                                    ' number. Answering Yes sets IsParam, which suppresses the
-                                    ' second duplicate prompt below.
+                                    ' number. Answering Yes sets IsDuplicateAccepted, which
+                                    ' suppresses the second duplicate prompt below.
                                     If R_EditMode = "refadd" AndAlso Val(PhoneRec(0).M01_SerialNo) = Val(w_val) Then
                                         If MessageBox.Show("「" & GetPhoneNameValue(wFieldName, "Title") & "」が参照元の値から変更されていません。このまま登録すると番号が重複しますが続行しますか？", "入力データチェック", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = Windows.Forms.DialogResult.No Then
                                             Return False
                                         Else
-                                            IsParam = True
+                                            IsDuplicateAccepted = True
                                         End If
                                     End If
 
-                                    Dim w_needCheck As Boolean = False
+                                    Dim w_isDuplicate As Boolean = False
                                     Select Case R_EditMode
                                         Case "add", "refadd"
-                                            w_needCheck = Exist_SerialNo(w_val)
+                                            w_isDuplicate = Exist_SerialNo(w_val)
                                         Case "upd"
                                             ' An update checks for duplicates only when the number
                                             ' has changed, so the record does not collide with
                                             ' itself.
                                             If Val(PhoneRec(0).M01_SerialNo) <> Val(w_val) Then
-                                                w_needCheck = Exist_SerialNo(w_val)
+                                                w_isDuplicate = Exist_SerialNo(w_val)
                                             End If
                                     End Select
 
-                                    If w_needCheck AndAlso Not IsParam Then
+                                    If w_isDuplicate AndAlso Not IsDuplicateAccepted Then
                                         If MessageBox.Show("「" & GetPhoneNameValue(wFieldName, "Title") & "」は既に使用されてる番号です。このまま登録すると番号が重複しますが続行しますか？", "入力データチェック", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = Windows.Forms.DialogResult.No Then
                                             Return False
                                         End If
@@ -565,10 +565,8 @@ Public Class PhoneDetail
         Dim wRet As Boolean = False
         Dim cu As New DevClassLib.ClassPhone
         Try
-            Dim rket As Integer = 1
-
             cu.KeyD_Phone.M01_SerialNo = targetNo.Trim()
-            If cu.PhoneGetRows(rket) <> "NG" Then
+            If cu.PhoneGetRows(1) <> "NG" Then
                 ''あり
                 wRet = True
             End If
@@ -596,13 +594,13 @@ Public Class PhoneDetail
         RecSetPhone.Open(strSQL, cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
 
         If Not RecSetPhone.EOF Then
-            Dim maxLastDigit = Type_Null(RecSetPhone.Fields("MaxRecordKey").Value).ToString()
+            Dim maxKey = Type_Null(RecSetPhone.Fields("MaxRecordKey").Value).ToString()
 
-            If maxLastDigit.Trim() <> "" Then
+            If maxKey.Trim() <> "" Then
                 ' Substring(1) drops exactly one character, so the prefix must be a single
                 ' character. With a longer prefix Val meets a letter first and reads 0. Val also
                 ' stops at the first non-digit, so P12A yields 12.
-                Dim wval As Long = Val(maxLastDigit.Substring(1))
+                Dim wval As Long = Val(maxKey.Substring(1))
                 ' Past P99999999 the number gets nine digits and no longer sorts as the text
                 ' maximum.
                 wCode = prefix & (wval + 1).ToString().PadLeft(8, "0"c)
@@ -620,8 +618,7 @@ Public Class PhoneDetail
     Private Function Type_Null(item) As Object
         ' When no key matches, MAX returns NULL. It becomes a single space here, so the Trim check
         ' in GetNewRecordKey treats it as empty.
-        Dim retVal As Object = If(IsDBNull(item), " ", item)
-        Return retVal
+        Return If(IsDBNull(item), " ", item)
     End Function
     ''' <summary>
     ''' Deletion is logical: the record is rewritten with M01_DelFlg 9 and the update stamps, not
@@ -694,10 +691,10 @@ Public Class PhoneDetail
 
         Dim wLog As String = ""
         Try
-            Dim Customerold As New DevClassLib.ClassMainJournal.Type_PhoneMainJournal
-            Dim Customernew As New DevClassLib.ClassMainJournal.Type_PhoneMainJournal
-            cMain.PhoneClear(Customerold)
-            cMain.PhoneClear(Customernew)
+            Dim Phoneold As New DevClassLib.ClassMainJournal.Type_PhoneMainJournal
+            Dim Phonenew As New DevClassLib.ClassMainJournal.Type_PhoneMainJournal
+            cMain.PhoneClear(Phoneold)
+            cMain.PhoneClear(Phonenew)
 
             ''' recordkey が重複する可能性に留意。大体において非数値なら専用画面作成の方が適切と判断
 
@@ -712,7 +709,7 @@ Public Class PhoneDetail
 
                 Case "upd"
                     cPhone.PhoneCopy(PhoneRec(0), Data_PhoneRec)
-                    cMain.PhoneCopy(PhoneRec(0), Customerold)
+                    cMain.PhoneCopy(PhoneRec(0), Phoneold)
                 Case Else
                     Return False
             End Select
@@ -767,7 +764,7 @@ Public Class PhoneDetail
 
             ' The after image is copied before the add or update stamps are set, so this journal
             ' row carries only the values taken from the form.
-            cMain.PhoneCopy(Data_PhoneRec, Customernew)
+            cMain.PhoneCopy(Data_PhoneRec, Phonenew)
 
             ' Any result other than OK from PhoneUpdate_Open leads to an insert with add stamps,
             ' whatever the mode.
@@ -794,7 +791,7 @@ Public Class PhoneDetail
 
             ' wRet is already True, and InsertMainJournal swallows its own errors. A journal
             ' failure therefore neither undoes nor reports the saved change.
-            InsertMainJournal(Customerold, Customernew)
+            InsertMainJournal(Phoneold, Phonenew)
 
         Catch ex As Exception
             MessageBox.Show("データ保存中にエラーが発生しました。マスタ設定を確認して下さい。" & vbCrLf _
@@ -928,8 +925,7 @@ Public Class PhoneDetail
             ' A page is added when there are fewer than ParaTabIndex pages, so page ParaTabIndex -
             ' 1 exists below.
             If TabControl1.TabCount < ParaTabIndex Then
-                Dim wadd As String = ""
-                TabControl1.TabPages.Add(wadd)
+                TabControl1.TabPages.Add("")
             End If
 
             Dim wTabPage As TabPage = TabControl1.TabPages(ParaTabIndex - 1)
@@ -1949,7 +1945,6 @@ Public Class PhoneDetail
     ''' Lookup type 12 by department code. Any result other than OK gives an empty name.
     ''' </summary>
     Private Function Get部署名(ParaCode As String) As String
-        Dim retValue As String
         Dim cu As New DevClassLib.ClassDepart
         Dim w名称 As String = ""
         Dim rket As Short
@@ -1964,15 +1959,13 @@ Public Class PhoneDetail
 
 
         cu = Nothing
-        retValue = w名称
-        Return retValue
+        Return w名称
     End Function
 
     ''' <summary>
     ''' Lookup type 11 by department and room code. Any result other than OK gives an empty name.
     ''' </summary>
     Private Function Getルーム名(ParaCode部署 As String, ParaCodeルーム As String) As String
-        Dim retValue As String
         Dim cr As New DevClassLib.ClassRoom
         Dim w名称 As String = ""
         Dim rket As Short
@@ -1988,8 +1981,7 @@ Public Class PhoneDetail
 
 
         cr = Nothing
-        retValue = w名称
-        Return retValue
+        Return w名称
     End Function
 
     ''' <summary>
