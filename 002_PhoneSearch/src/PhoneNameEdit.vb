@@ -115,13 +115,13 @@ Public Class PhoneNameEdit
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Me.Visible = False
         Me.Text = "電話帳見出し情報の編集"
-        Dim w_font As String = ""
+        Dim w_savedScale As String = ""
 
         Dim w_menuStr As String = ""
         Dim wScale As Integer
         Dim lClass As New DevClassLib.ClassCommon
 
-        lClass.All_load(Me, Nothing, "", w_font, "", "", 0, 0, 0, 0, 0, 0, w_menuStr)
+        lClass.All_load(Me, Nothing, "", w_savedScale, "", "", 0, 0, 0, 0, 0, 0, w_menuStr)
 
         If Me.Top = -1 And Me.Left = -1 Then
             Me.Top = 0
@@ -134,7 +134,7 @@ Public Class PhoneNameEdit
         For i As Integer = 0 To 15
             Cmb_DispScaling.Items.Add(Trim(i * 10 + 50) & "%")
         Next
-        wScale = Val(GetSplitData(0, w_font, "|"))
+        wScale = Val(GetSplitData(0, w_savedScale, "|"))
         If wScale < 50 OrElse wScale > 200 Then wScale = 100
         R_scale = CStr(wScale) & "%"
         Cmb_DispScaling.Text = R_scale
@@ -294,9 +294,9 @@ Public Class PhoneNameEdit
         Dim wNowDisp As String
         Dim wNowDispEx As String
         Dim i As Integer
-        Dim wWidth As Double
+        Dim wScaleRate As Double
 
-        wWidth = Val(Me.R_scale) / 100
+        wScaleRate = Val(Me.R_scale) / 100
 
         If w_syori = "On" Then
             Me.MeisaiGridView.Visible = False
@@ -315,7 +315,7 @@ Public Class PhoneNameEdit
             For i = 1 To Me.wList_Cnt
                 If MeisaiCol_Use(i) = 1 Then
 
-                    MeisaiGridView.Columns(MeisaiCol_Pos(i) - 1).Width = CInt(MeisaiCol_Width(i) * wWidth)
+                    MeisaiGridView.Columns(MeisaiCol_Pos(i) - 1).Width = CInt(MeisaiCol_Width(i) * wScaleRate)
 
                     MeisaiGridView.Columns(MeisaiCol_Pos(i) - 1).HeaderText = MeisaiCol_Title(i)
                     If i = 1 Then
@@ -352,11 +352,11 @@ Public Class PhoneNameEdit
         MeisaiGridView.RowCount = PhoneNameConfig_UBound + 1
         For i = 0 To PhoneNameConfig_UBound
 
-            MeisaiGridView.Rows(i).Height = CInt(Me.MeisaiGrid_RowHeight * wWidth)
+            MeisaiGridView.Rows(i).Height = CInt(Me.MeisaiGrid_RowHeight * wScaleRate)
 
-            MeisaiGridView(0, i).Value = 1 + i
-            MeisaiGridView(1, i).Value = PhoneNameConfig(i).M90_yobi1
-            MeisaiGridView(2, i).Value = PhoneNameConfig(i).M90_yobi2
+            MeisaiGridView(COL_No, i).Value = 1 + i
+            MeisaiGridView(COL_Title, i).Value = PhoneNameConfig(i).M90_yobi1
+            MeisaiGridView(COL_Width, i).Value = PhoneNameConfig(i).M90_yobi2
 
             wNowDisp = ""
             wNowDispEx = ""
@@ -404,8 +404,8 @@ Public Class PhoneNameEdit
                 Case 18 ' 部門 15
                     wNowDisp = PhoneName2Config(i).M90_yobi46
             End Select
-            MeisaiGridView(3, i).Value = wNowDisp
-            MeisaiGridView(4, i).Value = wNowDispEx
+            MeisaiGridView(COL_Pos, i).Value = wNowDisp
+            MeisaiGridView(COL_ExcelCol, i).Value = wNowDispEx
         Next
 
         If w_syori = "On" Then Me.MeisaiGridView.Visible = True
@@ -421,19 +421,19 @@ Public Class PhoneNameEdit
         ' スケーリング変更
 
         Dim i As Integer
-        Dim wWidth As Double
-        wWidth = Val(Me.R_scale) / 100
+        Dim wScaleRate As Double
+        wScaleRate = Val(Me.R_scale) / 100
         For i = 1 To Me.wList_Cnt
             If MeisaiCol_Use(i) = 1 Then
 
-                Me.MeisaiGridView.Columns(MeisaiCol_Pos(i) - 1).Width = CInt(MeisaiCol_Width(i) * wWidth)
+                Me.MeisaiGridView.Columns(MeisaiCol_Pos(i) - 1).Width = CInt(MeisaiCol_Width(i) * wScaleRate)
 
 
             End If
         Next
-        Me.MeisaiGridView.Font = New System.Drawing.Font(Me.MeisaiGrid_FontName, CSng(Me.MeisaiGrid_FontSize * wWidth))
+        Me.MeisaiGridView.Font = New System.Drawing.Font(Me.MeisaiGrid_FontName, CSng(Me.MeisaiGrid_FontSize * wScaleRate))
         For i = 0 To Me.MeisaiGridView.RowCount - 1
-            Me.MeisaiGridView.Rows(i).Height = CInt(Me.MeisaiGrid_RowHeight * wWidth)
+            Me.MeisaiGridView.Rows(i).Height = CInt(Me.MeisaiGrid_RowHeight * wScaleRate)
 
         Next
 
@@ -443,9 +443,9 @@ Public Class PhoneNameEdit
         GridDepartEdit.Columns(Me.COL_DP_Name).Width = CInt(Me.COLWIDTH_Name * (Val(Me.R_scale) / 100))
         GridDepartEdit.Columns(Me.COL_DP_Pass).Width = CInt(Me.COLWIDTH_Pass * (Val(Me.R_scale) / 100))
         GridDepartEdit.Columns(Me.COL_DP_SetNo).Width = CInt(Me.COLWIDTH_SetNo * (Val(Me.R_scale) / 100))
-        Me.GridDepartEdit.Font = New System.Drawing.Font(Me.MeisaiGrid_FontName, CSng(Me.MeisaiGrid_FontSize * wWidth))
+        Me.GridDepartEdit.Font = New System.Drawing.Font(Me.MeisaiGrid_FontName, CSng(Me.MeisaiGrid_FontSize * wScaleRate))
         For i = 0 To Me.GridDepartEdit.RowCount - 1
-            Me.GridDepartEdit.Rows(i).Height = CInt(Me.MeisaiGrid_RowHeight * wWidth)
+            Me.GridDepartEdit.Rows(i).Height = CInt(Me.MeisaiGrid_RowHeight * wScaleRate)
         Next
     End Sub
     Private Sub MeisaiGridView1_CellEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles MeisaiGridView.CellEnter
@@ -473,7 +473,7 @@ Public Class PhoneNameEdit
                         Dim Mydgv As DataGridView = CType(sender, DataGridView)
                         Dim wrow As DataGridViewRow = Mydgv.Rows(e.RowIndex)
                         Dim wCell As DataGridViewCell = wrow.Cells(e.ColumnIndex)
-                        Dim wRowIndex = CInt(Me.MeisaiGridView.Rows(e.RowIndex).Cells(0).Value) - 1 ' No
+                        Dim wRowIndex = CInt(Me.MeisaiGridView.Rows(e.RowIndex).Cells(COL_No).Value) - 1 ' No
 
                         Dim cursorX As Integer = Windows.Forms.Cursor.Position.X
                         Dim cursorY As Integer = Windows.Forms.Cursor.Position.Y
@@ -482,7 +482,7 @@ Public Class PhoneNameEdit
                             ColIndex = e.ColumnIndex
                             IsMyDialogShowing = True
                             MyDialog = New Dialog1("COLUMN_NameEdit", False, "", cursorX, cursorY)
-                            AddHandler MyDialog.FormClosed, AddressOf Me.DialogC_Pf_Close_Click
+                            AddHandler MyDialog.FormClosed, AddressOf Me.MyDialog_FormClosed
                             MyDialog.Show()
                         End If
                         Exit Sub
@@ -653,7 +653,7 @@ Public Class PhoneNameEdit
         If e.RowIndex <> wGridView.NewRowIndex Then
             'newCellがDirty状態の時だけ、検証を行う
             If wGridView.IsCurrentRowDirty OrElse RowEdited Then
-                Dim wRowIndex = CInt(Me.MeisaiGridView.Rows(e.RowIndex).Cells(0).Value) - 1 ' No
+                Dim wRowIndex = CInt(Me.MeisaiGridView.Rows(e.RowIndex).Cells(COL_No).Value) - 1 ' No
                 Dim newValue As String
                 Dim textError As String = ""
                 ReDim TargetRows(Me.PhoneNameConfig_UBound)
@@ -723,15 +723,15 @@ Public Class PhoneNameEdit
         End If
     End Sub
     Private Sub DataSave(ByVal TargetRows() As Integer)
-        Dim FSonho_Work As DevClassLib.ClassConfig.TYPE_Config
+        Dim NameRow_Work As DevClassLib.ClassConfig.TYPE_Config
         Dim w_string As String
-        Dim PSonho_Work As DevClassLib.ClassConfig.TYPE_Config
-        PSonho_Work = New DevClassLib.ClassConfig.TYPE_Config
+        Dim Name2Row_Work As DevClassLib.ClassConfig.TYPE_Config
+        Name2Row_Work = New DevClassLib.ClassConfig.TYPE_Config
         For i As Integer = 0 To PhoneNameConfig_UBound
             If TargetRows(i) = -1 Then
-                Dim PhoneNo As Integer = CInt(Me.MeisaiGridView.Rows(i).Cells(0).Value) - 1 'No
-                FSonho_Work = PhoneNameConfig(PhoneNo)
-                If Me.RadioButton_List >= 4 Then PSonho_Work = PhoneName2Config(PhoneNo)
+                Dim PhoneNo As Integer = CInt(Me.MeisaiGridView.Rows(i).Cells(COL_No).Value) - 1 'No
+                NameRow_Work = PhoneNameConfig(PhoneNo)
+                If Me.RadioButton_List >= 4 Then Name2Row_Work = PhoneName2Config(PhoneNo)
 
                 For Each w_Mycell As DataGridViewCell In Me.MeisaiGridView.Rows(i).Cells
                     If w_Mycell.ReadOnly Then Continue For
@@ -740,57 +740,57 @@ Public Class PhoneNameEdit
                     Select Case w_Mycell.ColumnIndex
                         Case COL_ExcelCol
                         Case COL_Title
-                            FSonho_Work.M90_yobi1 = w_string
+                            NameRow_Work.M90_yobi1 = w_string
                         Case COL_Width
-                            FSonho_Work.M90_yobi2 = w_string
+                            NameRow_Work.M90_yobi2 = w_string
                         Case COL_Pos '表示にする
                             Select Case Me.RadioButton_List
                                 Case 0 ' 50音
-                                    FSonho_Work.M90_yobi26 = w_string
+                                    NameRow_Work.M90_yobi26 = w_string
                                 Case 1 ' Person
-                                    FSonho_Work.M90_yobi22 = w_string
+                                    NameRow_Work.M90_yobi22 = w_string
                                 Case 2 ' Disp
-                                    FSonho_Work.M90_yobi10 = w_string
+                                    NameRow_Work.M90_yobi10 = w_string
                                 Case 3 ' ADMIN
-                                    FSonho_Work.M90_yobi18 = w_string
+                                    NameRow_Work.M90_yobi18 = w_string
 
                                 Case 4 ' 部門 1
-                                    PSonho_Work.M90_yobi4 = w_string
+                                    Name2Row_Work.M90_yobi4 = w_string
                                 Case 5 ' 部門 2
-                                    PSonho_Work.M90_yobi7 = w_string
+                                    Name2Row_Work.M90_yobi7 = w_string
                                 Case 6 ' 部門 3
-                                    PSonho_Work.M90_yobi10 = w_string
+                                    Name2Row_Work.M90_yobi10 = w_string
                                 Case 7 ' 部門 4
-                                    PSonho_Work.M90_yobi13 = w_string
+                                    Name2Row_Work.M90_yobi13 = w_string
                                 Case 8 ' 部門 5
-                                    PSonho_Work.M90_yobi16 = w_string
+                                    Name2Row_Work.M90_yobi16 = w_string
                                 Case 9 ' 部門 6
-                                    PSonho_Work.M90_yobi19 = w_string
+                                    Name2Row_Work.M90_yobi19 = w_string
                                 Case 10 ' 部門 7
-                                    PSonho_Work.M90_yobi22 = w_string
+                                    Name2Row_Work.M90_yobi22 = w_string
                                 Case 11 ' 部門 8
-                                    PSonho_Work.M90_yobi25 = w_string
+                                    Name2Row_Work.M90_yobi25 = w_string
                                 Case 12 ' 部門 9
-                                    PSonho_Work.M90_yobi28 = w_string
+                                    Name2Row_Work.M90_yobi28 = w_string
                                 Case 13 ' 部門 10
-                                    PSonho_Work.M90_yobi31 = w_string
+                                    Name2Row_Work.M90_yobi31 = w_string
                                 Case 14 ' 部門 11
-                                    PSonho_Work.M90_yobi34 = w_string
+                                    Name2Row_Work.M90_yobi34 = w_string
                                 Case 15 ' 部門 12
-                                    PSonho_Work.M90_yobi37 = w_string
+                                    Name2Row_Work.M90_yobi37 = w_string
                                 Case 16 ' 部門 13
-                                    PSonho_Work.M90_yobi40 = w_string
+                                    Name2Row_Work.M90_yobi40 = w_string
                                 Case 17 ' 部門 14
-                                    PSonho_Work.M90_yobi43 = w_string
+                                    Name2Row_Work.M90_yobi43 = w_string
                                 Case 18 ' 部門 15
-                                    PSonho_Work.M90_yobi46 = w_string
+                                    Name2Row_Work.M90_yobi46 = w_string
                             End Select
 
                     End Select
                 Next
-                PhoneNameConfig(PhoneNo) = FSonho_Work
+                PhoneNameConfig(PhoneNo) = NameRow_Work
                 If Me.RadioButton_List >= 4 Then
-                    PhoneName2Config(PhoneNo) = PSonho_Work
+                    PhoneName2Config(PhoneNo) = Name2Row_Work
                 End If
 
                 Continue For
@@ -1562,19 +1562,19 @@ Public Class PhoneNameEdit
             Exit Sub
         End If
 
-        Dim wPosMax As Integer
+        Dim wPos As Integer
         Dim wColName As String
         Dim wRowIndex As Integer
         For i As Integer = 0 To Me.PhoneNameConfig_UBound
-            wPosMax = Val(Me.MeisaiGridView(3, i).Value)
-            If wPosMax <= 0 OrElse wPosMax = 999 OrElse wPosMax > 654 Then
+            wPos = Val(Me.MeisaiGridView(COL_Pos, i).Value)
+            If wPos <= 0 OrElse wPos = 999 OrElse wPos > 654 Then
                 wColName = ""
             Else
-                wColName = ConvertToLetter(wPosMax)
+                wColName = ConvertToLetter(wPos)
             End If
-            Me.MeisaiGridView(4, i).Value = wColName
+            Me.MeisaiGridView(COL_ExcelCol, i).Value = wColName
 
-            wRowIndex = CInt(Me.MeisaiGridView.Rows(i).Cells(0).Value) - 1
+            wRowIndex = CInt(Me.MeisaiGridView.Rows(i).Cells(COL_No).Value) - 1
             With PhoneNameConfig(wRowIndex)
                 Select Case Me.RadioButton_List
                     Case 0
@@ -1624,7 +1624,7 @@ Public Class PhoneNameEdit
         Return prefix
 
     End Function
-    Private Sub DialogC_Pf_Close_Click(sender As Object, e As FormClosedEventArgs)
+    Private Sub MyDialog_FormClosed(sender As Object, e As FormClosedEventArgs)
         Dim wDialog As Dialog1 = DirectCast(sender, Dialog1)
         Me.Enabled = True
         IsMyDialogShowing = False
@@ -1672,7 +1672,7 @@ Public Class PhoneNameEdit
         End If
         Me.Refresh()
         wDialog.Dispose()
-        Dim wRowIndex = CInt(Me.MeisaiGridView.Rows(Me.RowIndex).Cells(0).Value) - 1
+        Dim wRowIndex = CInt(Me.MeisaiGridView.Rows(Me.RowIndex).Cells(COL_No).Value) - 1
         Dim wColName As String = CStr(MeisaiGridView(Me.ColIndex, Me.RowIndex).Value)
         Select Case Me.RadioButton_List
             Case 0
@@ -1719,7 +1719,7 @@ Public Class PhoneNameEdit
         Try
             ' srcStringを配列に
             srcArr = srcString.Split(CChar(delimiter))
-            arrLen = CInt(srcArr.Length)
+            arrLen = srcArr.Length
             If targetIndex < arrLen Then
                 ret = srcArr(targetIndex)
             End If
@@ -1734,10 +1734,10 @@ Public Class PhoneNameEdit
         Dim SetNo As Integer
 
         Me.GridDepartEdit.RowCount = Me.DepartPass_Cnt
-        Dim wHeight As Double
-        wHeight = Val(Me.R_scale) / 100
+        Dim wScaleRate As Double
+        wScaleRate = Val(Me.R_scale) / 100
         For i As Integer = 0 To Me.DepartPass_Cnt - 1
-            Me.GridDepartEdit.Rows(i).Height = CInt(Me.MeisaiGrid_RowHeight * wHeight)
+            Me.GridDepartEdit.Rows(i).Height = CInt(Me.MeisaiGrid_RowHeight * wScaleRate)
             Me.GridDepartEdit(Me.COL_DP_No, i).Value = CStr(1 + i)
 
             Me.GridDepartEdit(Me.COL_DP_Name, i).Value = Me.DepartPass(i).DepartName
@@ -1815,7 +1815,7 @@ Public Class PhoneNameEdit
                     Case Me.COL_DP_Name, Me.COL_DP_Pass
                     Case Me.COL_DP_SetNo
                         If newValue <> "" Then
-                            chkValue = CDbl(Val(newValue))
+                            chkValue = Val(newValue)
                             If chkValue < 1 OrElse chkValue > 15 Then
                                 textError = True
                                 errMsg = "レイアウト番号は 1～15 を入力してください。"
