@@ -824,7 +824,7 @@ Public Class PhoneImport
             ' line are never read.
             For i As Integer = CInt(Val(TxtLine.Text)) To maxCnt
                 Dim searchResult As String
-                Dim needAdd As Boolean, needUpdate As Boolean
+                Dim needAdd As Boolean, skipRow As Boolean
                 Dim hasError As Boolean = False
 
                 ' The record buffer is cleared for every row so values from the previous row never
@@ -870,7 +870,7 @@ Public Class PhoneImport
                 End If
 
                 needAdd = False
-                needUpdate = False
+                skipRow = False
 
                 ' Once a "#END" key has been seen, every later row skips field mapping and is only
                 ' counted as not updated.
@@ -890,13 +890,12 @@ Public Class PhoneImport
                     isEndLine = True
                 End If
 
-                ' End-marker and error rows are routed to the skipped count; the needUpdate name
-                ' here means "skip", not "write".
+                ' End-marker and error rows are routed to the skipped count.
                 If isEndLine OrElse hasError Then
-                    needUpdate = True
+                    skipRow = True
                 End If
 
-                If needUpdate Then
+                If skipRow Then
                     noUpdCnt += 1
                 Else
                     If needAdd Then
