@@ -596,12 +596,9 @@ Public Class PhoneExpPreview
     ''' clears cPhoneExpPreview so it no longer refers to this form.
     ''' </summary>
     Public Sub Local_Unload()
-        Dim Tmp_Teireibi1 As String
-
         '終了処理
-        Tmp_Teireibi1 = CType(R_DispType, String) & "|"
         Dim CLS As New DevClassLib.ClassCommon
-        CLS.All_UNload(Me, R_Scale & "|" & Text, "", "", 0, 0, 0, 0, 0, 0, Tmp_Teireibi1)
+        CLS.All_UNload(Me, R_Scale & "|" & Text, "", "", 0, 0, 0, 0, 0, 0, CType(R_DispType, String) & "|")
         cPhoneExpPreview = Nothing
     End Sub
 
@@ -627,7 +624,7 @@ Public Class PhoneExpPreview
     Private Sub OutputFile(fileType As String)
         Dim orgScreenName As String = "電話帳"
         Dim headerStr As String = ""
-        Dim orientation As String = ""
+        Dim titleText As String = ""
         Dim outType As String = "Excel"
         If fileType.ToUpper = "CSV" Then outType = "CSV"
         Select Case R_Proc
@@ -639,7 +636,7 @@ Public Class PhoneExpPreview
                 orgScreenName = "電話帳50音"
             Case "検索"
                 headerStr = "Title"
-                orientation = "電話帳検索結果 " & R_DisplayOptionMode
+                titleText = "電話帳検索結果 " & R_DisplayOptionMode
                 If MeisaiGridView.RowCount = 0 Then
                     MessageBox.Show("出力データがありません。",
                                     "データ出力", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -725,7 +722,7 @@ Public Class PhoneExpPreview
             Else
                 ' Convert.ToInt32 rounds the font size to a whole number, so 9.75 becomes 10.
                 cls_Out.Excel_Output("DataOutput", MeisaiGrid_FontName, Convert.ToInt32(MeisaiGrid_FontSize), MeisaiGridView,
-                                    outStartRow, orgScreenName, outFileName, fileTailStr, HyperLinkTargetCols, orgUserCode, headerStr, orientation, "")
+                                    outStartRow, orgScreenName, outFileName, fileTailStr, HyperLinkTargetCols, orgUserCode, headerStr, titleText, "")
             End If
         Else 'Tab指定をLoopで見ていく
             Dim tmpTabSelectedIndex As Integer
