@@ -452,19 +452,19 @@ Public Class PhoneMigration
             OccupationList = .M90_yobi10.Trim.Split("|"c)
         End With
 
-        Dim w_flg As Integer = 0
+        Dim recCount As Integer = 0
         w_ClsConfig.KeyD_Config.M90_configname = "PhoneName"
         If w_ClsConfig.ConfigSelect(14, w_ClsConfig.KeyD_Config, "") <> "NG" Then
-            w_flg = w_ClsConfig.GetRecordCount
-            ' PhoneNameConfig is only resized when the lookup succeeds. Otherwise w_flg stays 0
+            recCount = w_ClsConfig.GetRecordCount
+            ' PhoneNameConfig is only resized when the lookup succeeds. Otherwise recCount stays 0
             ' and it is never read.
-            ReDim PhoneNameConfig(w_flg - 1)
-            For i As Integer = 0 To w_flg - 1
+            ReDim PhoneNameConfig(recCount - 1)
+            For i As Integer = 0 To recCount - 1
                 PhoneNameConfig(i) = w_ClsConfig.Get_Back_Config(i)
             Next
         End If
 
-        PhoneName_Cnt = w_flg
+        PhoneName_Cnt = recCount
         ' With zero PhoneName rows this gives an empty array, and the loop below does not run.
         ReDim PhoneName(PhoneName_Cnt - 1)
         For i As Integer = 0 To PhoneName_Cnt - 1
