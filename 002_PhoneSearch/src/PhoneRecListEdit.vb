@@ -129,9 +129,9 @@ Public Class PhoneRecListEdit
         Me.Text = "一覧入力 【" & R_DepartName & "】"
 
         ' タイトル得失情報を取得して、フォームサイズ及び位置を復元する。
-        Dim heightHistoryString As String = ""
+        Dim scaleText As String = ""
         Dim classCommon As New DevClassLib.ClassCommon()
-        Call classCommon.All_load(Me, Nothing, "", heightHistoryString, "", "", 0, 0, 0, 0, 0, 0, "")
+        Call classCommon.All_load(Me, Nothing, "", scaleText, "", "", 0, 0, 0, 0, 0, 0, "")
 
         '画面の初期位置を LEFT=2、TOP=2 とする。
         If Top = -1 And Left = -1 Then
@@ -151,7 +151,7 @@ Public Class PhoneRecListEdit
         Dim w_argScaleFind As Integer
         ' The Integer argument selects the positional overload. Val reads the leading number, so
         ' "120%" gives 120. An empty or unreadable entry gives 0 and falls back to 100.
-        w_argScaleFind = Val(GetSplitData(0, heightHistoryString, "|"))
+        w_argScaleFind = Val(GetSplitData(0, scaleText, "|"))
         If w_argScaleFind < 50 OrElse w_argScaleFind > 200 Then
             w_argScaleFind = 100
         End If
@@ -449,12 +449,12 @@ Public Class PhoneRecListEdit
     End Sub
     'レコード番号の印字
     Private Sub MeisaiGridView_RowPostPaint(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowPostPaintEventArgs) Handles MeisaiGridView.RowPostPaint
-        Dim rtLeftBottom As TextFormatFlags = TextFormatFlags.Right Or TextFormatFlags.VerticalCenter
+        Dim flags As TextFormatFlags = TextFormatFlags.Right Or TextFormatFlags.VerticalCenter
 
         '行番号用の矩形を作成
         Dim rect As Rectangle = New Rectangle(e.RowBounds.Location.X, e.RowBounds.Location.Y, MeisaiGridView.RowHeadersWidth - 4, e.RowBounds.Height)
 
-        System.Windows.Forms.TextRenderer.DrawText(e.Graphics, (e.RowIndex + 1).ToString(), If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font), rect, If(e.InheritedRowStyle.ForeColor.IsEmpty, CType(sender, DataGridView).ForeColor, e.InheritedRowStyle.ForeColor), rtLeftBottom)
+        System.Windows.Forms.TextRenderer.DrawText(e.Graphics, (e.RowIndex + 1).ToString(), If(e.InheritedRowStyle.Font, CType(sender, DataGridView).Font), rect, If(e.InheritedRowStyle.ForeColor.IsEmpty, CType(sender, DataGridView).ForeColor, e.InheritedRowStyle.ForeColor), flags)
     End Sub
     Private Sub MeisaiGridView_RowValidating(ByVal sender As Object, ByVal e As DataGridViewCellCancelEventArgs) Handles MeisaiGridView.RowValidating
         Try
@@ -599,7 +599,7 @@ Public Class PhoneRecListEdit
 
                         classDB.DB_Connect(cnn, HiKg, HiKan)
 
-                        Dim delrecordkey As String              '削除用SQL
+                        Dim delSql As String              '削除用SQL
                         Dim rowidxDel As Integer
                         For rowidxDel = 0 To MeisaiGridView.RowCount - 1
                             If MeisaiGridView.Rows(rowidxDel).Visible Then
@@ -608,8 +608,8 @@ Public Class PhoneRecListEdit
                                 ' statements in Save_ChangeRec and TargetCell_Replace only touch
                                 ' rows with delflg '0'. Quotes in the key are doubled for the SQL
                                 ' literal.
-                                delrecordkey = "UPDATE M01_Phone SET delflg = '9' WHERE recordkey = '" & Replace(PhoneRec(phoneidx).M01_RecordKey, "'", "''") & "'"
-                                cnn.Execute(delrecordkey)
+                                delSql = "UPDATE M01_Phone SET delflg = '9' WHERE recordkey = '" & Replace(PhoneRec(phoneidx).M01_RecordKey, "'", "''") & "'"
+                                cnn.Execute(delSql)
                                 cntDel += 1
                             End If
                         Next
@@ -629,16 +629,16 @@ Public Class PhoneRecListEdit
                 End If
             Case "追加", "修正", "削除", "参照追加"
                 '右クリックメニュー処理
-                Dim presiData As Integer = -1
+                Dim recIdx As Integer = -1
                 Try
-                    ' A row without a readable index leaves presiData at -1, and nothing opens.
+                    ' A row without a readable index leaves recIdx at -1, and nothing opens.
                     ' "追加" also needs a clicked row, even though it passes no key.
-                    presiData = Val(MeisaiGridView.Item(PhoneCols + 0, rowidx).Value)
+                    recIdx = Val(MeisaiGridView.Item(PhoneCols + 0, rowidx).Value)
                 Catch ex As Exception
-                    presiData = -1
+                    recIdx = -1
                 End Try
 
-                If presiData <> -1 Then
+                If recIdx <> -1 Then
                     Dim w_mode As String
                     TargetRecordKey = ""
                     Select Case (e.ClickedItem.Text)
@@ -646,13 +646,13 @@ Public Class PhoneRecListEdit
                             w_mode = "Add"
                         Case "参照追加"
                             w_mode = "RefAdd"
-                            TargetRecordKey = PhoneRec(presiData).M01_RecordKey            '参照追加の場合参照データキーを格納
+                            TargetRecordKey = PhoneRec(recIdx).M01_RecordKey            '参照追加の場合参照データキーを格納
                         Case "修正"
                             w_mode = "Upd"
-                            TargetRecordKey = PhoneRec(presiData).M01_RecordKey
+                            TargetRecordKey = PhoneRec(recIdx).M01_RecordKey
                         Case "削除"
                             w_mode = "Del"
-                            TargetRecordKey = PhoneRec(presiData).M01_RecordKey
+                            TargetRecordKey = PhoneRec(recIdx).M01_RecordKey
                         Case Else
                             Exit Sub
                     End Select
@@ -725,10 +725,10 @@ Public Class PhoneRecListEdit
         Cursor.Current = Cursors.WaitCursor
 
         Dim phoneidx As Integer
-        Dim dataName As String
+        Dim cellText As String
         Dim lstrParam As String = ""                    'テーブルデータ変数化操作
 
-        Dim clmName As Integer
+        Dim nameIdx As Integer
 
         ' Grid row and PhoneRec index differ once the grid has been sorted or filtered, so the
         ' record is found through the hidden index column.
@@ -739,38 +739,38 @@ Public Class PhoneRecListEdit
             For Each w_dgc As DataGridViewCell In MeisaiGridView.Rows(rowIdx).Cells
                 ' The hidden record-index column is ReadOnly, so it is never written back.
                 If w_dgc.ReadOnly = False Then
-                    dataName = If(w_dgc.Value Is Nothing, "", w_dgc.Value.ToString)
-                    clmName = GetNameIndex(w_dgc.ColumnIndex)
+                    cellText = If(w_dgc.Value Is Nothing, "", w_dgc.Value.ToString)
+                    nameIdx = GetNameIndex(w_dgc.ColumnIndex)
                     ' Columns with no PhoneNameInfo entry, such as gaps in Pos, are skipped.
-                    If clmName >= 0 Then
-                        Dim w_fieldName As String = PhoneNameInfo(clmName).FieldName.ToLower
+                    If nameIdx >= 0 Then
+                        Dim w_fieldName As String = PhoneNameInfo(nameIdx).FieldName.ToLower
                         ' A non-numeric serial number aborts the whole save. None of the row's
                         ' columns are written, and RowValidating keeps the row.
-                        If w_fieldName = "serialno" AndAlso Not IsNumeric(dataName) Then
+                        If w_fieldName = "serialno" AndAlso Not IsNumeric(cellText) Then
                             '対象データ：シリアル番号は数値のみ入力可能
-                            MessageBox.Show("「" & PhoneNameInfo(clmName).Title & "」は数値で入力してください。", "入力データチェック", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            MessageBox.Show("「" & PhoneNameInfo(nameIdx).Title & "」は数値で入力してください。", "入力データチェック", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             Return False
                         End If
                         ' Builds a list such as "NAME = 'x',[MEMO] = 'y'", with quotes in values
                         ' doubled.
                         If lstrParam <> "" Then lstrParam = lstrParam & ","
-                        lstrParam = lstrParam & GetCorrectFieldName(PhoneNameInfo(clmName).FieldName) & " = '" & Replace(dataName, "'", "''") & "'"
+                        lstrParam = lstrParam & GetCorrectFieldName(PhoneNameInfo(nameIdx).FieldName) & " = '" & Replace(cellText, "'", "''") & "'"
 
                     End If
                 End If
             Next
         Else
             Dim w_dgc As DataGridViewCell = MeisaiGridView.Rows(rowIdx).Cells(colIdx)
-            dataName = If(w_dgc.Value Is Nothing, "", w_dgc.Value.ToString)
-            clmName = GetNameIndex(w_dgc.ColumnIndex)
-            If clmName >= 0 Then
-                Dim w_fieldName As String = PhoneNameInfo(clmName).FieldName.ToLower
-                If w_fieldName = "serialno" AndAlso Not IsNumeric(dataName) Then
+            cellText = If(w_dgc.Value Is Nothing, "", w_dgc.Value.ToString)
+            nameIdx = GetNameIndex(w_dgc.ColumnIndex)
+            If nameIdx >= 0 Then
+                Dim w_fieldName As String = PhoneNameInfo(nameIdx).FieldName.ToLower
+                If w_fieldName = "serialno" AndAlso Not IsNumeric(cellText) Then
                     '対象データ：シリアル番号は数値のみ入力可能
-                    MessageBox.Show("「" & PhoneNameInfo(clmName).Title & "」は数値で入力してください。", "入力データチェック", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show("「" & PhoneNameInfo(nameIdx).Title & "」は数値で入力してください。", "入力データチェック", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Return False
                 End If
-                lstrParam = GetCorrectFieldName(PhoneNameInfo(clmName).FieldName) & " = '" & Replace(dataName, "'", "''") & "'"
+                lstrParam = GetCorrectFieldName(PhoneNameInfo(nameIdx).FieldName) & " = '" & Replace(cellText, "'", "''") & "'"
 
             End If
         End If
@@ -958,12 +958,12 @@ Public Class PhoneRecListEdit
 
         Dim classDB As New DevClassLib.ClassDB
 
-        Dim debugname As String = ""
+        Dim rowLabel As String = ""
         Cursor.Current = Cursors.WaitCursor
         Try
             classDB.DB_Connect(cnn, HiKg, HiKan)
             For ii As Integer = 0 To MeisaiGridView.RowCount - 1
-                debugname = CStr(1 + ii) & "行目"
+                rowLabel = CStr(1 + ii) & "行目"
                 findRow = False
                 If MeisaiGridView.Rows(ii).Visible Then
 
@@ -983,7 +983,7 @@ Public Class PhoneRecListEdit
 
                         dataidx = Val(MeisaiGridView.Rows(ii).Cells(PhoneCols).Value)
                         Data_PhoneRec = PhoneRec(dataidx)   '名称が変わっている場合はセットし直し必要！！「DevClassLib.ClassPhone.Type_Phone」に変数名を追加した場合にはセットし直し必要！！
-                        debugname &= ", シリアル番号 " & Data_PhoneRec.M01_SerialNo & " (" & Data_PhoneRec.M01_PhoneBook & ")"
+                        rowLabel &= ", シリアル番号 " & Data_PhoneRec.M01_SerialNo & " (" & Data_PhoneRec.M01_PhoneBook & ")"
                         '置換操作（部分一致の場合、一致した部分をすべて置き換える）
                         If textVal2 = "" Then
                             textVal2 = replaceTxt
@@ -1021,7 +1021,7 @@ Public Class PhoneRecListEdit
         Catch ex As Exception
             ' No transaction is opened, so rows updated before the failing one stay updated. The
             ' returned count covers only those rows.
-            MessageBox.Show(debugname & "の更新中にエラーがありました。" & vbCrLf & ex.Message, "置換", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(rowLabel & "の更新中にエラーがありました。" & vbCrLf & ex.Message, "置換", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return counter
         Finally
             Cursor.Current = Cursors.Default
