@@ -225,7 +225,7 @@ Public Class PhoneRecListEdit
             classPhone.KeyMaskStatus = ""
             classPhone.KeyD_Phone.M01_Depart = ""
         End If
-        classPhone.KeyOrderBy = MainProc.cPhoneKeySearch.OrderByString(4)
+        classPhone.KeyOrderBy = MainProc.cPhoneKeySearch.OrderByString(PhoneKeySearch.OrderByIdx.ListEdit)
         Select Case dispType
             Case "全表示"
                 readFormat = 104
@@ -361,7 +361,7 @@ Public Class PhoneRecListEdit
                 ' The hidden last column keeps the index into PhoneRec, because sorting and
                 ' filtering move grid rows. Every save, delete and highlight maps a grid row back
                 ' through this cell, never through the row number.
-                MeisaiGridView(PhoneCols + 0, cntrow).Value = ll    'レコードindex
+                MeisaiGridView(PhoneCols + COL_RecIdx, cntrow).Value = ll    'レコードindex
                 cntrow += 1
             Next
         End If
@@ -513,9 +513,7 @@ Public Class PhoneRecListEdit
                 'アクティブ設定（－１はヘッダーのため除外）
                 If e.ColumnIndex = -1 Then
                     Try
-                        ' COL_RecIdx is 0, the first grid column. The record index itself is read
-                        ' from column PhoneCols.
-                        MeisaiGridView.CurrentCell = MeisaiGridView.Item(COL_RecIdx, e.RowIndex)
+                        MeisaiGridView.CurrentCell = MeisaiGridView.Item(0, e.RowIndex)
                     Catch ex As Exception
                     End Try
                     ' The grid row is carried in Tag and read back with Val when an item is
@@ -633,7 +631,7 @@ Public Class PhoneRecListEdit
                 Try
                     ' A row without a readable index leaves recIdx at -1, and nothing opens.
                     ' "追加" also needs a clicked row, even though it passes no key.
-                    recIdx = Val(MeisaiGridView.Item(PhoneCols + 0, rowidx).Value)
+                    recIdx = Val(MeisaiGridView.Item(PhoneCols + COL_RecIdx, rowidx).Value)
                 Catch ex As Exception
                     recIdx = -1
                 End Try
@@ -698,7 +696,7 @@ Public Class PhoneRecListEdit
         Try
             Dim phoneidx As Integer
             For rro As Integer = 0 To MeisaiGridView.RowCount - 1
-                phoneidx = Val(MeisaiGridView.Item(PhoneCols + 0, rro).Value) '一覧のレコードindex→原本レコードindex変換
+                phoneidx = Val(MeisaiGridView.Item(PhoneCols + COL_RecIdx, rro).Value) '一覧のレコードindex→原本レコードindex変換
                 ' Rows are matched by record key because the redisplay rebuilt them and their
                 ' positions may have changed.
                 If PhoneRec(phoneidx).M01_RecordKey = targetCode Then
@@ -732,7 +730,7 @@ Public Class PhoneRecListEdit
 
         ' Grid row and PhoneRec index differ once the grid has been sorted or filtered, so the
         ' record is found through the hidden index column.
-        phoneidx = Val(MeisaiGridView.Rows(rowIdx).Cells(PhoneCols + 0).Value)
+        phoneidx = Val(MeisaiGridView.Rows(rowIdx).Cells(PhoneCols + COL_RecIdx).Value)
         Data_PhoneRec = PhoneRec(phoneidx)   '名称が変わっている場合はセットし直し必要！！「DevClassLib.ClassPhone.Type_Phone」に変数名を追加した場合にはセットし直し必要！！
 
         If colIdx = -1 Then
