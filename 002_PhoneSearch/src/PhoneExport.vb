@@ -258,10 +258,10 @@ Public Class PhoneExport
         For I As Integer = 0 To PhoneNameInfo.Length - 2
             Dim ExcelCol As String = PhoneNameInfo(I).ExcelCol
             If ExcelCol <> "" Then
-                Dim titleCheck As String
+                Dim otherCol As String
                 For J As Integer = I + 1 To PhoneNameInfo.Length - 1
-                    titleCheck = PhoneNameInfo(J).ExcelCol
-                    If ExcelCol = titleCheck Then
+                    otherCol = PhoneNameInfo(J).ExcelCol
+                    If ExcelCol = otherCol Then
                         checkMsg = checkMsg & ExcelCol & "：" & PhoneNameInfo(I).Title & "," & PhoneNameInfo(J).Title & ","
                     End If
                 Next
@@ -295,7 +295,7 @@ Public Class PhoneExport
         Dim colNumber(cnt - 1) As Integer
         Dim colStr(cnt - 1) As String
 
-        Dim cntColNumber, targetColNumber As Integer
+        Dim otherColNumber, targetColNumber As Integer
         Dim workStr As String = ""
 
         '文字列を数字に変換
@@ -316,8 +316,8 @@ Recheck:
             End If
 
             For J As Integer = I + 1 To cnt - 1
-                cntColNumber = colNumber(J)
-                If targetColNumber = cntColNumber Then
+                otherColNumber = colNumber(J)
+                If targetColNumber = otherColNumber Then
                     'ダブっている場合の処理
                     moved = True
                     For K As Integer = 0 To cnt - 1
