@@ -296,13 +296,11 @@ Public Class PhoneExport
         Dim colStr(cnt - 1) As String
 
         Dim otherColNumber, targetColNumber As Integer
-        Dim workStr As String = ""
 
         '文字列を数字に変換
         For I As Integer = 0 To cnt - 1
             colStr(I) = PhoneNameInfo(I).ExcelCol
             colNumber(I) = Me.AlphaToNum(colStr(I))
-            workStr += colStr(I) & ","
         Next
 
         'チェック
@@ -335,10 +333,8 @@ Recheck:
         If moved Then GoTo Recheck
 
         '文字列に戻す。
-        workStr = ""
         For I As Integer = 0 To cnt - 1
             colStr(I) = If(colNumber(I) = 0, "", Me.ConvertToLetter(colNumber(I)))
-            workStr += colStr(I) & ","
 
             ' Only entries whose letter changed are written back, one UPDATE per entry.
             If colStr(I).Trim <> "" AndAlso colStr(I).Trim <> PhoneNameInfo(I).ExcelCol Then
@@ -452,10 +448,8 @@ Recheck:
         PhoneNameInfo(titleIdx).ExcelCol = CStr(Me.TargetGridView.Item(Me.ColIndex, Me.RowIndex).Value)
 
         'DB Update
-        Dim sqlCmd As String
         ' Only Excel letters reach this value, so it is not quote-escaped.
-        sqlCmd = Me.ExcelColField & " = '" & PhoneNameInfo(titleIdx).ExcelCol & "'"
-        Me.DataUpdate(PhoneNameInfo(titleIdx).Number, sqlCmd)
+        Me.DataUpdate(PhoneNameInfo(titleIdx).Number, Me.ExcelColField & " = '" & PhoneNameInfo(titleIdx).ExcelCol & "'")
 
         'Grid再表示
         If gridIdx = 1 Then

@@ -66,12 +66,6 @@ Public Class PhoneImpPreview
         ' ダイアログを使って、シートを読み込む
         DataIn()
 
-        Dim StartLine As Long = 0
-        StartLine = R_StartLine
-
-        Dim EndLine As Long = 0
-        EndLine = Wdt.Rows.Count - 0
-
         Me.Visible = True
         MeisaiGrid_Disp()
 

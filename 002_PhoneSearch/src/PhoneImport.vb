@@ -608,8 +608,7 @@ Public Class PhoneImport
             targetRow = CInt(TargetGridView.Rows(RowIndex).Cells(0).Value) - 1
             PhoneNameInfo(targetRow).ExcelCol = TargetGridView.Item(ColIndex, RowIndex).Value
 
-            Dim sqlInsert As String = ExcelColField & " = '" & PhoneNameInfo(targetRow).ExcelCol & "'"
-            Call DataUpdate(PhoneNameInfo(targetRow).Number, sqlInsert)
+            Call DataUpdate(PhoneNameInfo(targetRow).Number, ExcelColField & " = '" & PhoneNameInfo(targetRow).ExcelCol & "'")
 
             'Configが最新化されていないので更新 0～
             PhoneName(targetRow) = Data_Config

@@ -347,13 +347,12 @@ Public Class PhoneMigration
     End Sub
 
     Sub Local_Unload()
-        Dim wrk_From As String = ""
         Dim ClsCommon As New ClassCommon
         ' A left edge between -100 and 0 is saved as 0.
         If Left < 0 AndAlso Left > -100 Then Left = 0
 
         ' The first "|" field is R_scale, which Me_Load reads back as the scale on the next open.
-        Call ClsCommon.All_UNload(Me, R_scale & "|" & Text, "", "", 0, 0, 0, 0, 0, 0, wrk_From)
+        Call ClsCommon.All_UNload(Me, R_scale & "|" & Text, "", "", 0, 0, 0, 0, 0, 0, "")
     End Sub
 
     ''' <summary>

@@ -205,7 +205,6 @@ Public Class PhoneRecListEdit
         ' The search boxes take the grid's font name but keep their own size.
         TxtBefore.Font = New Drawing.Font(MeisaiGrid_FontName, TxtBefore.Font.Size)
         TxtAfter.Font = New Drawing.Font(MeisaiGrid_FontName, TxtAfter.Font.Size)
-        Dim w_classPhone As New DevClassLib.ClassPhone()
         '一覧記録読込処理
         Me.Text = "一覧入力 【" & R_DepartName & "】 - 全表示"
         Call PhoneRec_Read("全表示")
