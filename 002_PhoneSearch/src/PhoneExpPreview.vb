@@ -819,9 +819,9 @@ Public Class PhoneExpPreview
         'セルの上でクリックされた時、その行のインデックスをDataGridView.Tagプロパティに記憶する
         If ht.Type = DataGridViewHitTestType.RowHeader OrElse
                 ht.Type = DataGridViewHitTestType.Cell Then
-            If sender.Rows(CType(ht, Object).RowIndex).Selected Then
+            If sender.Rows(ht.RowIndex).Selected Then
                 'すでに選択されていた場合は、解除しないようにする
-                sender.Tag = CType(ht, Object).RowIndex
+                sender.Tag = ht.RowIndex
             End If
         End If
     End Sub

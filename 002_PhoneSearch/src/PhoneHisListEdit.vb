@@ -669,7 +669,7 @@ Public Class PhoneHisListEdit
                         lstrSQL += " AND   jnlrecordkey = '" & SqlText(JournalRec(recIdx).M20_JnlRecordKey) & "'"
                     End If
 
-                    cnn.Execute(lstrSQL, , CInt(CommandTypeEnum.adCmdUnknown))
+                    cnn.Execute(lstrSQL, , CommandTypeEnum.adCmdUnknown)
 
                     cDB.DB_Disconnect(cnn)
 
@@ -800,7 +800,7 @@ Public Class PhoneHisListEdit
         lstrSQL += " WHERE delflg   = '0'"
         lstrSQL += " AND   jnlrecordkey = '" & SqlText(Data_JournalRec.M20_JnlRecordKey) & "'"
 
-        Call cnn.Execute(lstrSQL, , CInt(CommandTypeEnum.adCmdUnknown))
+        Call cnn.Execute(lstrSQL, , CommandTypeEnum.adCmdUnknown)
 
         'コネクションのクローズ
         cDB.DB_Disconnect(cnn)
@@ -1039,7 +1039,7 @@ Public Class PhoneHisListEdit
                     lstrSQL += " WHERE delflg   = '0'"
                     lstrSQL += " AND   jnlrecordkey = '" & SqlText(Data_JournalRec.M20_JnlRecordKey) & "'"
 
-                    Call cnn.Execute(lstrSQL, , CInt(CommandTypeEnum.adCmdUnknown))
+                    Call cnn.Execute(lstrSQL, , CommandTypeEnum.adCmdUnknown)
 
                     'コネクションのクローズ
                     cDB.DB_Disconnect(cnn)
