@@ -411,8 +411,6 @@ Recheck:
         ElseIf MyDialog.DialogResult = Windows.Forms.DialogResult.OK Then
             'クリア
             Me.TargetGridView.Item(Me.ColIndex, Me.RowIndex).Value = ""
-            If Me.TargetGridView.Item(Col_OutputFlg, Me.RowIndex).Value = "あり" Then
-            End If
             Me.TargetGridView.Item(Col_OutputFlg, Me.RowIndex).Value = "なし"
         ElseIf MyDialog.DialogResult = Windows.Forms.DialogResult.Yes Then
             Dim newStr As String = Me.ConvertToLetter(MyDialog.ResultTxt)
@@ -431,8 +429,6 @@ Recheck:
                 End If
             Next
             Me.TargetGridView.Item(Me.ColIndex, Me.RowIndex).Value = newStr
-            If Me.TargetGridView.Item(Col_OutputFlg, Me.RowIndex).Value = "あり" Then
-            End If
             Me.TargetGridView.Item(Col_OutputFlg, Me.RowIndex).Value = "あり"
         Else
             MyDialog.Dispose()
@@ -802,8 +798,7 @@ Recheck:
             Else    '連番
                 Me.MeisaiGrid_RowNo = S_DataPos + 1
             End If
-            Dim mGrid As DataGridView = New DataGridView
-            mGrid = New DataGridView With {
+            Dim mGrid As DataGridView = New DataGridView With {
                 .Top = 2,
                 .Height = Me.flpDialogList.Height - 28,
                 .Width = Me.GridWidth,

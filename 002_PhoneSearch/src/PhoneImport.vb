@@ -1470,7 +1470,6 @@ Public Class PhoneImport
             End If
 
             Dim DataGridView As New DataGridView
-            DataGridView = New DataGridView
 
             DataGridView.Top = 2
             DataGridView.Height = flpDialogList.Height - 28
