@@ -169,7 +169,6 @@ Public Class PhoneExpPreview
     Private Sub Me_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
         '終了処理
         Local_Unload()
-        Exit Sub
 
     End Sub
 

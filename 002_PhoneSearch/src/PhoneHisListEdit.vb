@@ -12,7 +12,6 @@ Public Class PhoneHisListEdit
     '----------------------------------------------------------------------------
     ' 変数定義
     '----------------------------------------------------------------------------
-    ' 変数定義
     Private HiKg As String
     Private HiKan As String
     Private cnn As ADODB.Connection     ' Connection オブジェクト
@@ -1249,7 +1248,7 @@ Public Class PhoneHisListEdit
         Dim srcData() As String
         Dim cnt As Integer
 
-        srcData = srcString.Split(delimiter) ' movenoのセット
+        srcData = srcString.Split(delimiter)
 
         cnt = srcData.Length \ 2
         If cnt > 0 Then
@@ -1275,7 +1274,7 @@ Public Class PhoneHisListEdit
         Dim cnt As Integer
 
         Try
-            srcData = srcString.Split(delimiter) ' movenoのセット
+            srcData = srcString.Split(delimiter)
             cnt = srcData.Length
             If targetIndex < cnt Then
                 outData = srcData(targetIndex)

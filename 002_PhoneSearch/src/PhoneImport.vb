@@ -860,7 +860,6 @@ Public Class PhoneImport
                         ' e.g. "固定|X" gives "X". It runs after the Excel value, so it overrides
                         ' any mapped column.
                         If PhoneNameInfo(j).ImpOpt1.StartsWith("固定") Then
-                            ' 第一引数で指定されたキーのデータ項目名を取得
                             cellValue = GetSplitData(1, PhoneNameInfo(j).ImpOpt1)
                             Call cls.SetFieldData(PhoneNameInfo(j).FieldName, Data_PhoneRec, cellValue)
                         End If
@@ -1626,7 +1625,6 @@ Public Class PhoneImport
 
     End Function
 
-    ' [元データ,キーNo,データNo]
     Private Function GetSplitData(ByVal targetIndex As Integer, ByVal srcString As String, Optional ByVal delimiter As String = "|") As String
 
         Dim result As String = ""

@@ -349,7 +349,7 @@ Public Class PhoneRecListEdit
         cntrow = 0
         If PhoneCols > 0 Then
             Dim classPhone As New DevClassLib.ClassPhone
-            For ll As Integer = 0 To PhoneRec_Cnt - 1       'PhoneNoIdxはレコードindexのため0から開始
+            For ll As Integer = 0 To PhoneRec_Cnt - 1
                 ' The row height is scaled the same way: 21 at 120% gives 25.2, stored as 25.
                 MeisaiGridView.Rows(cntrow).Height = MeisaiGrid_RowHeight * (Val(r_scale) / 100)
                 For ii As Integer = 0 To PhoneName_Cnt - 1
