@@ -305,6 +305,7 @@ Public Class LibraryTests
         Assert.Equal(" 1,234", common.Cobol_Format("1234", "ZZ,ZZ9"))
         Assert.Equal("-0012.50", common.Cobol_Format("-12.5", "S9999.99"))
         Assert.Equal("  -5", common.Cobol_Format("-5", "---9"))
+        Assert.Equal("123 ", common.Cobol_Format("123", "999-"))
         Assert.Equal("電話", common.Cobol_Format("電話帳", "XX"))
     End Sub
 

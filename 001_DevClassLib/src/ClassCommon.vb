@@ -70,7 +70,7 @@ Public Class ClassCommon
 
             Loop
             intY = 0
-            Do Until EOF(FN)
+            Do Until リードリターン <> "OK" OrElse EOF(FN)
                 Rec = LineInput(FN)
                 'キー項目のセット
 
@@ -88,7 +88,7 @@ Public Class ClassCommon
 
             Loop
 
-            FileClose(FN)
+            If リードリターン = "OK" Then FileClose(FN)
         End If
         Return リードリターン
 
@@ -451,7 +451,7 @@ Public Class ClassCommon
             Print(CType(w_fileNo, Integer), "[" & FormId.Name & "]" & vbCrLf)
 
             ' Header lines carry no "=" and are ignored by All_load and Get_IniItem.
-            Print(CType(w_fileNo, Integer), "UnLoadNow" & "<" & Format(Now, "yyyy/MM/dd hh:mm:ss") & ">" & vbCrLf)
+            Print(CType(w_fileNo, Integer), "UnLoadNow" & "<" & Format(Now, "yyyy/MM/dd HH:mm:ss") & ">" & vbCrLf)
             Print(CType(w_fileNo, Integer), "Top=" & Trim(CType(FormId.Top, String)) & vbCrLf)
             Print(CType(w_fileNo, Integer), "Height=" & Trim(CType(FormId.Height, String)) & vbCrLf)
             Print(CType(w_fileNo, Integer), "Left=" & Trim(CType(FormId.Left, String)) & vbCrLf)
@@ -669,6 +669,7 @@ Public Class ClassCommon
                 Else
                     ''整数部
                     i = Len(work_string)
+                    If Right(編集形式, 1) = "-" Then i = i - 1
                 End If
 
                 '---------------------------------------------
