@@ -334,6 +334,7 @@ Public Class ClassDepart
         If clsFncConfig.ConfigSelect(141, clsFncConfig.KeyD_Config, "") = "NG" Then
             MsgBox("部署一覧の定義がされていないため部署一覧の表示ができません。")
             Cmb_DepartSet = "NG"
+            clsFncDBA.DB_Disconnect(cnn)
             Exit Function
         End If
         '-------------------------------------------------------------------------
@@ -346,7 +347,7 @@ Public Class ClassDepart
         ' R_departcode is left as Nothing when no row is read.
         Erase R_departcode
         ' Rows are written by index into these 30 pre-created rows before the final count is
-        ' known. The floor range must therefore not yield more than 30 rows.
+        ' known. Further rows are added while reading when the floor range yields more than 30.
         DataGridView1.RowCount = 30
 
         ' GetConfig_Cnt is used as the last config index, so the grid gets that value plus one
@@ -423,6 +424,9 @@ Public Class ClassDepart
 
                 ReDim Preserve R_departcode(CK_Su)
                 R_departcode(CK_Su) = Type_Null((lobjDepart.Fields("departcode").Value))
+                If CK_Su >= DataGridView1.RowCount Then
+                    DataGridView1.RowCount = CK_Su + 1
+                End If
 
                 '-------------------------------------------------------------------------
                 ' 比較用組織名称 事前処理
@@ -821,6 +825,8 @@ Public Class ClassDepart
                 ' that the function returns "" and the counter is not written.
                 If wk_val > 99999999 Then
                     GetNewArrangeCode = ""
+                    lobjDepart.Close()
+                    clsFncDBA.DB_Disconnect(cnn)
                     Exit Function
                 End If
 
