@@ -162,6 +162,7 @@ Partial Public Class ClassExcel
             FrmProg.Proc_Max = DataGridView.Rows.Count '行の設定
             FrmProg.TopMost = True
             FrmProg.Show()
+            Try
 
             '-----------------
             For i = 0 To DataGridView.Rows.Count - 1
@@ -270,8 +271,10 @@ Partial Public Class ClassExcel
 
             '金額などのカンマ編集---------------
 
+            Finally
             FrmProg.Close()
             FrmProg.Dispose()
+            End Try
 
             ' 印刷するする時は タイトル行を繰り返す設定を入れる
             '************************************************
@@ -301,7 +304,9 @@ Partial Public Class ClassExcel
         R_First = DataGridView.Columns.Count + Col_Start + 1
         ' Without the serial column, this also removes the blank last column of the array.
         R_End = objSheet.UsedRange.Columns.Count
-        objSheet.Range(objSheet.Cells(1, R_First), objSheet.Cells(1, R_End)).EntireColumn.Delete()
+        If R_End >= R_First Then
+            objSheet.Range(objSheet.Cells(1, R_First), objSheet.Cells(1, R_End)).EntireColumn.Delete()
+        End If
 
         ' "NG" is never returned. A failing Excel call raises an exception instead.
         stRet = "OK"
