@@ -634,7 +634,12 @@ EndOfPhoneGetRows:
         SqlCmd = "SELECT * FROM M01_Mail"
         SqlCmd = SqlCmd & " WHERE delflg = '0'"
         SqlCmd = SqlCmd & " AND   recordkey = '" & EscapeSql(recordKey.Trim) & "'"
-        recSet.Open(SqlCmd, Cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
+        Try
+            recSet.Open(SqlCmd, Cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
+        Catch
+            ClassDb.DB_Disconnect(Cnn)
+            Throw
+        End Try
         If recSet.EOF = True Then
             PhoneUpdate_Open = "NG"
             ClassDb.DB_Disconnect(Cnn)
@@ -803,10 +808,12 @@ EndOfPhoneGetRows:
         SqlCmd = SqlCmd & "','" & EscapeSql(targetRec.M01_UpdateId)              'updateid
         SqlCmd = SqlCmd & "','" & EscapeSql(targetRec.M01_UpdateTerminal)        'updateterminal
         SqlCmd = SqlCmd & "')"
-        RecSetPhone.Open(SqlCmd, Cnn, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
-
-        'データベースの破棄
-        ClassDb.DB_Disconnect(Cnn)
+        Try
+            RecSetPhone.Open(SqlCmd, Cnn, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
+        Finally
+            'データベースの破棄
+            ClassDb.DB_Disconnect(Cnn)
+        End Try
 
         ClassDb = Nothing
 
