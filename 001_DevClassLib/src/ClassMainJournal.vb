@@ -94,13 +94,16 @@ Public Class ClassMainJournal
                 SqlCmd = "SELECT M20_MainJournal.* FROM M20_MainJournal"
                 SqlCmd += " LEFT JOIN M01_Phone ON M20_MainJournal.recordkey = M01_Phone.recordkey"
                 SqlCmd += " WHERE M20_MainJournal.delflg = '0'"
-                SqlCmd += " AND M01_Phone.status IN(" & maskStatus & ")"
+                If maskStatus <> "" Then
+                    SqlCmd += " AND M01_Phone.status IN(" & maskStatus & ")"
+                End If
                 If KeyD_Phone.M20_AddDate <> "" Then
                     SqlCmd += " AND M20_MainJournal.adddate >= '" & SqlEscape(KeyD_Phone.M20_AddDate) & "'"
                 End If
                 SqlCmd += " ORDER BY jnlrecordkey DESC"
             Case Else
                 MessageBox.Show("読込モード " & mode & " はサポートされていません。最新のライブラリを使用してください。", "電話帳履歴クラス", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                GoTo PhoneGetRows_Exit
         End Select
         BuiltSql = SqlCmd
         Try
@@ -527,8 +530,6 @@ PhoneGetRows_Exit:
             SqlCmd += "','" & SqlEscape(targetRec.M20_UpdateTerminal)
             SqlCmd += "')"
             Cnn.Execute(SqlCmd)
-        Catch e As Exception
-            ' Do nothing
         Finally
             Call DB.DB_Disconnect(Cnn)
             DB = Nothing
