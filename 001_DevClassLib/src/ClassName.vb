@@ -160,6 +160,7 @@ Public Class ClassName
                 System.Windows.Forms.MessageBox.Show(sMsg, "Nameクラス", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Select
 
+        Try
         ' The forward-only cursor reads each row once, in order, moving only with MoveNext.
         lobjName.Open(lstrSQL, cnn, adOpenForwardOnly, adLockOptimistic)
 
@@ -327,11 +328,13 @@ Public Class ClassName
         ' and Name_Cnt 2. Zero rows give -1, with Back_Name left as Nothing.
         Name_Cnt = idx - 1
 
+        Finally
         ''レコードポインターを閉じる
-        lobjName.Close()
+        If lobjName.State <> ADODB.ObjectStateEnum.adStateClosed Then lobjName.Close()
 
         'クラスのインスタンス削除
         clsClassDB.DB_Disconnect(cnn)
+        End Try
         clsClassDB = Nothing
         clsClassComm = Nothing
 
@@ -572,10 +575,12 @@ Public Class ClassName
 
         ' The INSERT runs through Recordset.Open. A duplicate key or a value-count mismatch raises
         ' an error to the caller.
-        lobjName.Open(lstrSQL, cnn, adOpenDynamic, adLockOptimistic)
-
-        'クラスのインスタンス削除
-        clsClassDB.DB_Disconnect(cnn)
+        Try
+            lobjName.Open(lstrSQL, cnn, adOpenDynamic, adLockOptimistic)
+        Finally
+            'クラスのインスタンス削除
+            clsClassDB.DB_Disconnect(cnn)
+        End Try
 
     End Sub
     ''' <summary>
@@ -939,10 +944,12 @@ Public Class ClassName
         lobjName.Fields("updateterminal").Value = Data_Name.M09_updateterminal
 
         '更新終了
-        lobjName.Update()
-
-        'クラスのインスタンス削除
-        clsClassDB.DB_Disconnect(cnn)
+        Try
+            lobjName.Update()
+        Finally
+            'クラスのインスタンス削除
+            clsClassDB.DB_Disconnect(cnn)
+        End Try
 
     End Sub
     ''' <summary>

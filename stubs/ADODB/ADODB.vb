@@ -37,6 +37,11 @@ Namespace ADODB
         adCmdUnknown = 8
     End Enum
 
+    Public Enum ObjectStateEnum
+        adStateClosed = 0
+        adStateOpen = 1
+    End Enum
+
     Public Class Connection
         Public Property ConnectionString As String = ""
         Friend Db As SqliteConnection
@@ -64,6 +69,12 @@ Namespace ADODB
             Db = New SqliteConnection("Data Source=" & path)
             Db.Open()
         End Sub
+
+        Public ReadOnly Property State As ObjectStateEnum
+            Get
+                Return If(Db Is Nothing, ObjectStateEnum.adStateClosed, ObjectStateEnum.adStateOpen)
+            End Get
+        End Property
 
         Public Sub Close()
             If Db Is Nothing Then Throw New InvalidOperationException("オブジェクトが閉じている場合は、操作は許可されません。")
@@ -270,6 +281,12 @@ Namespace ADODB
             End Using
             Changed.Clear()
         End Sub
+
+        Public ReadOnly Property State As ObjectStateEnum
+            Get
+                Return If(isOpen, ObjectStateEnum.adStateOpen, ObjectStateEnum.adStateClosed)
+            End Get
+        End Property
 
         Public Sub Close()
             If Not isOpen Then Throw New InvalidOperationException("オブジェクトが閉じている場合は、操作は許可されません。")
