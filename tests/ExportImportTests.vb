@@ -130,7 +130,7 @@ Public Class ExportImportTests
 
     <Fact>
     Public Sub PreviewShowsARowPerPhoneTypeAndWritesItToExcelAndCsv()
-        Query(site, "UPDATE M01_Phone SET companyInPhone='7100' WHERE recordkey='P00000001'")
+        Query(site, "UPDATE M01_Phone SET companyInPhone='7100', post='部長,代理' WHERE recordkey='P00000001'")
         OpenExport()
         Dim p = cPhoneExpPreview
         Dim rows = {"青木 太郎 PHS 5001", "青木 太郎 社給 7100", "井上 花子 PHS 5002"}
@@ -143,7 +143,7 @@ Public Class ExportImportTests
         p.ChkNoHeader.Checked = True
         Answering(Sub() p.BtnCSVOutput.PerformClick())
         Dim csv = File.ReadAllLines(Path.Combine(site, "Data", "ExcelOut", "電話帳50音_ア行.csv"), Text.Encoding.GetEncoding("Shift_JIS"))
-        Assert.Equal({"青木 太郎,アオキ タロウ,内科,医師,部長,PHS,5001,,1F", "青木 太郎", "井上 花子"}, {csv(0), csv(1).Split(","c)(0), csv(2).Split(","c)(0)})
+        Assert.Equal({"青木 太郎,アオキ タロウ,内科,医師,""部長,代理"",PHS,5001,,1F", "青木 太郎", "井上 花子"}, {csv(0), csv(1).Split(","c)(0), csv(2).Split(","c)(0)})
     End Sub
 
     <Fact>

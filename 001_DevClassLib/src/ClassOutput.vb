@@ -313,7 +313,9 @@ Public Class ClassOutput
                 '必要な行数をプラスして(+1)　色が入っている行は一気に消す 
                 Dim wEndRow As Long = dataGridView.Rows.Count + titleRow + 1
                 Dim wEndRow2 As Long = objSheet.UsedRange.Rows.Count
-                objSheet.Range(wEndRow & ":" & wEndRow2).Delete
+                If wEndRow2 >= wEndRow Then
+                    objSheet.Range(wEndRow & ":" & wEndRow2).Delete
+                End If
 
                 '必要な列数をプラスして(+1)　色が入っている行は一気に消す
                 wEndRow = dataGridView.Columns.Count + wColmun + 1
@@ -328,7 +330,9 @@ Public Class ClassOutput
 
                 End If
                 wEndRow2 = objSheet.UsedRange.Columns.Count
-                objSheet.Range(objSheet.Cells(1, wEndRow), objSheet.Cells(1, wEndRow2)).EntireColumn.Delete
+                If wEndRow2 >= wEndRow Then
+                    objSheet.Range(objSheet.Cells(1, wEndRow), objSheet.Cells(1, wEndRow2)).EntireColumn.Delete
+                End If
 
                 ' This matches exactly, while the Contains above also matches it, so both
                 ' deletions run. Field 1 counts columns removed from B: optData "2|3" deletes B to
@@ -542,16 +546,15 @@ Public Class ClassOutput
             If optMode.Contains("NoHeader") = False Then
 
                 ' ヘッダー行の追加
-                Dim headers As String() = dataGridView.Columns.Cast(Of DataGridViewColumn).Select(Function(column) column.HeaderText).ToArray()
+                Dim headers As String() = dataGridView.Columns.Cast(Of DataGridViewColumn).Select(Function(column) EscapeCsvField(column.HeaderText)).ToArray()
                 sb.AppendLine([String].Join(",", headers))
             End If
 
 
             ' データ行の追加
             For Each row As DataGridViewRow In dataGridView.Rows
-                ' A Nothing value gives an empty field; DBNull makes CStr throw and the call
-                ' returns "ERR".
-                Dim cells As String() = row.Cells.Cast(Of DataGridViewCell).Select(Function(cell) CStr(cell.Value)).ToArray()
+                ' A Nothing or DBNull value gives an empty field.
+                Dim cells As String() = row.Cells.Cast(Of DataGridViewCell).Select(Function(cell) EscapeCsvField(If(TypeOf cell.Value Is DBNull, "", CStr(cell.Value)))).ToArray()
                 ' 各セル値の間にカンマを挿入するためにJoinを使用
                 sb.AppendLine([String].Join(",", cells))
             Next
@@ -627,6 +630,14 @@ Public Class ClassOutput
         End If
 
     End Sub
+
+    Private Function EscapeCsvField(value As String) As String
+        If value Is Nothing Then Return ""
+        If value.IndexOfAny({","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & value.Replace("""", """""") & """"
+        End If
+        Return value
+    End Function
 
     Private Function IsUniqueSheetName(ByRef book As Object, targetName As String) As Boolean
         '　書込み済みのシート名称を調べる
