@@ -105,6 +105,8 @@ Public Class ClassPhJournal
                 SqlCmd += " ORDER BY recordkey"
             Case Else
                 MessageBox.Show($"読込モード {mode} はサポートされていません。最新のライブラリを使用してください。", "電話ジャーナルクラス", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                PhJournal_Count = 0
+                GoTo EndSec
         End Select
         ' Holds the last built query so callers can inspect it.
         BuiltSql = SqlCmd
@@ -113,6 +115,7 @@ Public Class ClassPhJournal
             RecSetPhone.Open(SqlCmd, Cnn)
         Catch ex As Exception
             MessageBox.Show("問合せ情報を取得できませんでした。マスタ設定を確認してください。" & vbCrLf & ex.Message, System.Reflection.MethodBase.GetCurrentMethod().Name, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            PhJournal_Count = 0
             GoTo EndSec
         End Try
 
@@ -270,7 +273,13 @@ EndSec:
 
         ' Optimistic locking lets recSet.Update write back without holding a lock while the caller
         ' edits.
-        recSet.Open(SqlCmd, Cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
+        Try
+            recSet.Open(SqlCmd, Cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
+        Catch
+            'DBの切断
+            Call clsDB.DB_Disconnect(Cnn)
+            Throw
+        End Try
         If recSet.EOF = True Then
             PhoneJournalUpdate_Open = "NG"
             'DBの切断
@@ -330,10 +339,12 @@ EndSec:
         recSet.Fields("updateid").Value = updateRecord.M60_UpdateId
         recSet.Fields("updateterminal").Value = updateRecord.M60_UpdateTerminal
 
-        recSet.Update()
-
-        'DBの切断
-        Call clsDB.DB_Disconnect(Cnn)
+        Try
+            recSet.Update()
+        Finally
+            'DBの切断
+            Call clsDB.DB_Disconnect(Cnn)
+        End Try
         clsDB = Nothing
     End Sub
 
@@ -424,10 +435,12 @@ EndSec:
         SqlCmd += "','" & SqlText(targetRec.M60_UpdateTerminal)
         SqlCmd += "')"
 
-        RecSetPhone.Open(SqlCmd, Cnn, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
-
-        'DBの切断
-        Call clsDB.DB_Disconnect(Cnn)
+        Try
+            RecSetPhone.Open(SqlCmd, Cnn, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
+        Finally
+            'DBの切断
+            Call clsDB.DB_Disconnect(Cnn)
+        End Try
         clsDB = Nothing
     End Sub
 
