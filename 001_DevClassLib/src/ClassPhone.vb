@@ -882,6 +882,7 @@ Public Class ClassPhone
 
             Case Else
                 MessageBox.Show(String.Format("読込モード {0} はサポートされていません。最新のライブラリを使用してください。", mode), "電話帳クラス", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                GoTo END_PROC
         End Select
         '履歴情報取得-------------------------------------------------------------------------
         BuiltSql = SqlCmd
@@ -1068,7 +1069,12 @@ END_PROC:
         SqlCmd += " WHERE delflg = '0'"
         SqlCmd += " AND   recordkey = '" & SqlEscape(recordKey.Trim) & "'"
 
-        recSet.Open(SqlCmd, Cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
+        Try
+            recSet.Open(SqlCmd, Cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
+        Catch
+            DB.DB_Disconnect(Cnn)
+            Throw
+        End Try
         If recSet.EOF Then
             WORK = "NG"
             DB.DB_Disconnect(Cnn)
@@ -1087,6 +1093,7 @@ END_PROC:
         Dim DB As New ClassDB
         Dim i As Integer
 
+        Try
         With recSet
             .Fields("recordkey").Value = updateRecord.M01_RecordKey
             .Fields("delflg").Value = updateRecord.M01_DelFlg
@@ -1136,8 +1143,9 @@ END_PROC:
             .Fields("updateterminal").Value = updateRecord.M01_UpdateTerminal
             .Update()
         End With
-
-        DB.DB_Disconnect(Cnn)
+        Finally
+            DB.DB_Disconnect(Cnn)
+        End Try
         DB = Nothing
 
     End Sub
@@ -1249,9 +1257,11 @@ END_PROC:
         SqlCmd &= "','" & SqlEscape(targetRec.M01_UpdateTerminal)
         SqlCmd &= "')"
 
-        RecSetPhone.Open(SqlCmd, Cnn, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
-
-        DB.DB_Disconnect(Cnn)
+        Try
+            RecSetPhone.Open(SqlCmd, Cnn, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
+        Finally
+            DB.DB_Disconnect(Cnn)
+        End Try
         DB = Nothing
 
     End Sub
