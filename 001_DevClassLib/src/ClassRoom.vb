@@ -97,6 +97,7 @@ Public Class ClassRoom
                 lstrSQL = lstrSQL & " Order by " & " DepartCode, RoomCode"
         End Select
 
+        Try
         lobjRoom.Open(lstrSQL, cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
 
         i = 0
@@ -144,9 +145,11 @@ Public Class ClassRoom
         ' rows give -1.
         Room_Cnt = i - 1
 
-        lobjRoom.Close()
+        Finally
+        If lobjRoom.State <> ADODB.ObjectStateEnum.adStateClosed Then lobjRoom.Close()
 
         DB1.DB_Disconnect(cnn)
+        End Try
         DB1 = Nothing
 
     End Function
@@ -213,9 +216,11 @@ Public Class ClassRoom
         lstrSQL = lstrSQL & ",'" & Sql_Str(Data_Room.M02_updateterminal) & "'"
         lstrSQL = lstrSQL & " )"
 
-        lobjRoom.Open(lstrSQL, cnn, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
-
-        DB_Con.DB_Disconnect(cnn)
+        Try
+            lobjRoom.Open(lstrSQL, cnn, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
+        Finally
+            DB_Con.DB_Disconnect(cnn)
+        End Try
         DB_Con = Nothing
 
     End Sub
@@ -306,9 +311,11 @@ Public Class ClassRoom
         lobjRoom.Fields("updateid").Value = Data_Room.M02_updateid
         lobjRoom.Fields("updateterminal").Value = Data_Room.M02_updateterminal
 
-        lobjRoom.Update()
-
-        DB_Con.DB_Disconnect(cnn)
+        Try
+            lobjRoom.Update()
+        Finally
+            DB_Con.DB_Disconnect(cnn)
+        End Try
         DB_Con = Nothing
 
     End Sub
