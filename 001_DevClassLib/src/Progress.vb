@@ -7,10 +7,12 @@ Public Class Progress
     Property Proc_cnt1 As Integer = 0
     Property Proc_cnt2 As Integer = 0
     Property Proc_Max As Integer = 0
+    Private Title_set As Boolean = False
 
     Public Property TitleText As String
         Set(value As String)
             Lbl_Progress1.Text = value
+            Title_set = True
             Lbl_Progress1.Update()
         End Set
         Get
@@ -53,7 +55,9 @@ Public Class Progress
         Me.Visible = False
         Me.Left = CInt((Sagyou_width / 2) - (Me.Width / 2))
         Me.Top = CInt((Sagyou_heigth / 2) - (Me.Height / 2))
-        Lbl_Progress1.Text = "【　ＥＸＣＥＬへ出力中　】"
+        If Not Title_set Then
+            Lbl_Progress1.Text = "【　ＥＸＣＥＬへ出力中　】"
+        End If
         ' Proc_cnt1, Proc_cnt2 and Proc_Max are read here, so they must be set before Show.
         Lbl_Progress2.Text = Proc_cnt1
         Lbl_Progress4.Text = Proc_cnt2
