@@ -202,7 +202,7 @@ Partial Public Class ClassExcel
             Post_Colmn = 1
             ' FacilityAssets_Excel_Print has written the assets list above.
             If DataGridView.Rows.Count <> 0 AndAlso Proc <> "FacilityAssetsMeisai" Then
-                If Trim(FloorName) <> "" Then
+                If Trim(FloorName) <> "" AndAlso (Proc = "Meisai" OrElse Proc = "Input" OrElse Proc = "Cnt") Then
                     Select Case Proc
                         Case "Meisai", "Input"
                             wrkYosin = Trim(FloorName) & "-" & Trim(DepName)
@@ -610,7 +610,9 @@ Partial Public Class ClassExcel
                         DataColumn2 = CType(objSheet.UsedRange.Rows.Count, Long)
                         ' This deletes template rows left below the data. It also removes the
                         ' scratch cells, which sit on the first row after the data.
-                        objSheet.Range(DataColumn1 & ":" & DataColumn2).Delete()
+                        If DataColumn2 >= DataColumn1 Then
+                            objSheet.Range(DataColumn1 & ":" & DataColumn2).Delete()
+                        End If
                         ' The first column to delete is Columns.Count + Post_Colmn + 1. With a
                         ' number column, data ends at Columns.Count + 1. Without one, it ends at
                         ' Columns.Count.
@@ -716,6 +718,10 @@ Partial Public Class ClassExcel
             ResultCd = "ERR"
 
         Finally
+            If CP IsNot Nothing AndAlso Not CP.IsDisposed Then
+                CP.Close()
+                CP.Dispose()
+            End If
             If Not IsNothing(objWorkBook) Then
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(objWorkBook)
                 objWorkBook = Nothing
