@@ -510,6 +510,7 @@ Err_Control_LoadTab:
 
         Exit Sub
 Err_CtrlArrange_Set:
+        MessageBox.Show("入力画面作成中にエラーが発生しました。マスタ設定を確認して下さい。" & vbNewLine & cnfData.M90_configname & "(" & cnfData.M90_number & ")" & vbNewLine & Err.Description, Err.Source, MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Sub
 
     ''' <summary>
