@@ -22,6 +22,7 @@ Partial Public Class DetailScreenBuilder
                 For idx1 As Integer = 0 To SelectedCtrlCnt - 1
                     With CtrlArrange(SelectedCtrl(idx1))
                         BaseTabPage.Controls.Remove(.Ctrl)
+                        If .Ctrl IsNot Nothing Then .Ctrl.Dispose()
                         ' The entry stays in CtrlArrange and is only marked deleted, so the
                         ' indices held in SelectedCtrl and CtrlTargetIndex still point at the same
                         ' entries.
@@ -42,6 +43,7 @@ Partial Public Class DetailScreenBuilder
                 ' With nothing multi-selected, the single current target is removed instead.
                 With CtrlArrange(CtrlTargetIndex)
                     BaseTabPage.Controls.Remove(.Ctrl)
+                    If .Ctrl IsNot Nothing Then .Ctrl.Dispose()
 
                     .Ctrl = Nothing
                     .Status = "Delete"
