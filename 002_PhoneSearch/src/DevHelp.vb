@@ -299,6 +299,7 @@ Public Class DevHelp
 
         ' Rows are written by index below, so the grid is sized first and then trimmed. One topic
         ' can fill at most 100 rows.
+        DataGridView1.Rows.Clear()
         DataGridView1.RowCount = 100
 
         '//読み取り専用に設定する
@@ -432,6 +433,7 @@ Public Class DevHelp
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show(ex.Message, "エラー", System.Windows.Forms.MessageBoxButtons.OK)
         End Try
+        hProc.Dispose()
 
         '// マウスカーソルの形を元に戻す
         Cursor.Current = Cursors.Default
