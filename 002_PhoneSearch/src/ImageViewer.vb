@@ -87,9 +87,13 @@ Public Class ImageViewer
         Try
             ' FileShare.ReadWrite lets the file open even while another process has it open for
             ' writing.
-            Dim fs As New FileStream(filePath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-            PicImage.Image = Image.FromStream(fs)
-            fs.Close()
+            Using fs As New FileStream(filePath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+                ' The image keeps reading its source stream while shown, so it gets an in-memory copy.
+                Dim ms As New MemoryStream()
+                fs.CopyTo(ms)
+                ms.Position = 0
+                PicImage.Image = Image.FromStream(ms)
+            End Using
         Catch ex As Exception
             ' Any failure, such as a missing file or an unreadable format, ends here, and the
             ' previously shown image stays.
