@@ -165,10 +165,12 @@ Public Class InputDialog
 
     '　開発時のテストコード
     Private Sub LblText_DoubleClick(sender As Object, e As EventArgs) Handles LblText.DoubleClick
+#If DEBUG Then
         ResponseText = "SampleText"
         ResponseUser = "TestOperator"
         Result = "OK"
         Me.Close()
+#End If
     End Sub
 
 End Class
