@@ -584,6 +584,7 @@ Public Class PhoneChangeDisp
                             Continue For
                         End If
                         clsChange.PhoneCopy(PhoneRec(targetcnt + 1), AfterRec)
+                        AfterRec.EditDate = BeforeRec.EditDate
                         'レコード比較(修正前後対)
                         If ChangeRec.M20_RecordKey = AfterRec.M20_RecordKey AndAlso ChangeRec.M20_AddDate = AfterRec.M20_AddDate Then
                             strAfter = True
