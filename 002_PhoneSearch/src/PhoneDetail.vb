@@ -78,7 +78,7 @@ Public Class PhoneDetail
     Private Structure TabIndexInfo_type
         ''' <summary>
         ''' There is one entry per TextBox that its setting left enabled. Page is the zero-based
-        ''' position of its setting, so PhoneDetail1 is 0. BackColor is the configured color, which
+        ''' index of its tab page once empty tabs are removed. BackColor is the configured color, which
         ''' LostFocus restores after the yellow focus color.
         ''' </summary>
         Dim Index As Integer
@@ -551,7 +551,9 @@ Public Class PhoneDetail
                 Next
             Next
         Catch ex As Exception
-
+            MessageBox.Show("入力チェック中にエラーが発生しました。マスタ設定を確認して下さい。" & vbCrLf _
+                             & ex.Message, "入力データチェック", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
         End Try
 
         Return True
@@ -762,6 +764,10 @@ Public Class PhoneDetail
                 Next
             Next
 
+            If (R_EditMode = "add" Or R_EditMode = "refadd") AndAlso Data_PhoneRec.M01_RecordKey.Trim() = "" Then
+                Data_PhoneRec.M01_RecordKey = TargetPhone
+            End If
+
             ' The after image is copied before the add or update stamps are set, so this journal
             ' row carries only the values taken from the form.
             cMain.PhoneCopy(Data_PhoneRec, Phonenew)
@@ -888,6 +894,10 @@ Public Class PhoneDetail
         For Each tp As TabPage In TabControl1.TabPages.Cast(Of TabPage).ToArray()
             ''フィールド設定で無効にしてるタブは消す
             If tp.Controls.Count = 0 Then
+                Dim wRemovedIndex As Integer = TabControl1.TabPages.IndexOf(tp)
+                For ii As Integer = 0 To tabIndexInfo_Cnt - 1
+                    If tabIndexInfo(ii).Page > wRemovedIndex Then tabIndexInfo(ii).Page -= 1
+                Next
                 Me.TabControl1.TabPages.Remove(tp)
             End If
         Next
@@ -1698,7 +1708,7 @@ Public Class PhoneDetail
             If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
                 ' OKボタンがクリックされたとき、選択されたファイル名を表示する
                 Me.Cursor = Cursors.WaitCursor
-                Dim ctls() As Control = Controls.Find(wStr, True)
+                Dim ctls() As Control = If(wStr = "", New Control() {}, Controls.Find(wStr, True))
                 If ctls.Length > 0 Then
                     DirectCast(ctls(0), TextBox).Text = OpenFileDialog1.FileName
                     TextLink(DirectCast(ctls(0), TextBox))
