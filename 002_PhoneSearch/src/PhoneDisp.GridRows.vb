@@ -74,6 +74,9 @@ Partial Public Class PhoneDisp
         ' Forces exactly five labels so that label i lines up with COL_PHONE_INPHONE(i),
         ' COL_PHONE_OUTPHONE(i) and the indices returned by GetPhoneTypeIdx.
         If arySyurui.Length <> 5 Then ReDim Preserve arySyurui(4)
+        For i As Integer = 0 To 4
+            If arySyurui(i) Is Nothing Then arySyurui(i) = ""
+        Next
         Dim Cls_Phone As New DevClassLib.ClassPhone
 
         GridPhone.CurrentCell = Nothing
