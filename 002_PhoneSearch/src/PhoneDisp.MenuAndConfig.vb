@@ -279,7 +279,7 @@ Partial Public Class PhoneDisp
 DataGridViewContentAlignment.MiddleRight Then
 
             '整数に変換して比較する
-            e.SortResult = CInt(e.CellValue1) - CInt(e.CellValue2)
+            e.SortResult = Val(Convert.ToString(e.CellValue1)).CompareTo(Val(Convert.ToString(e.CellValue2)))
             e.Handled = True
 
         End If
@@ -306,7 +306,9 @@ DataGridViewContentAlignment.MiddleRight Then
         Form_MinHeight = Val(PhoneDispConfig.M90_yobi5)
         Form_MinWidth = Val(PhoneDispConfig.M90_yobi6)
 
-        Select_Config_Phone()
+        If cPhoneKeySearch IsNot Nothing Then
+            Select_Config_Phone()
+        End If
 
         ' OrderByString must already hold at least ten elements; exactly slots 0 to 9 are copied.
         If cPhoneKeySearch IsNot Nothing Then
