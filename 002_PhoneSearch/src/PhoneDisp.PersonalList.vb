@@ -9,6 +9,8 @@ Partial Public Class PhoneDisp
     '画面設定関連
     '制御値
     '検索用変数
+    Private SpecialList_LoadFailed As Boolean
+    Private PersonalList_LoadFailed As Boolean
 
     '電話帳検索
     Public Sub PhoneRec_Read()
@@ -155,8 +157,8 @@ Partial Public Class PhoneDisp
 
     ''' <summary>
     ''' Loads one tab's list from the name table. The special list is keyed by AdminPassword and
-    ''' the personal list by R_UserCode. Any exception is swallowed, leaving the list with
-    ''' whatever was read before it.
+    ''' the personal list by R_UserCode. Any exception is shown and marks the list as not loaded,
+    ''' leaving the list with whatever was read before it; PersonalList_Add then refuses to add.
     ''' </summary>
     Private Sub PersonalList_Load(tabIdx As Integer, Optional ByVal mode As String = "")
 
@@ -174,6 +176,7 @@ Partial Public Class PhoneDisp
 
         Try
 
+            If mode = "スペシャル" Then SpecialList_LoadFailed = False Else PersonalList_LoadFailed = False
             '次回起動命令ロード
             strCode = If(mode = "スペシャル", AdminPassword, R_UserCode) '管理者/親
             objCls.KeyD_Name.M09_namedivision = "P01"
@@ -259,6 +262,8 @@ Partial Public Class PhoneDisp
 
 
         Catch ex As Exception
+            If mode = "スペシャル" Then SpecialList_LoadFailed = True Else PersonalList_LoadFailed = True
+            MessageBox.Show("リストを読み込めませんでした。" & ex.Message, "リスト読込", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -312,6 +317,7 @@ Partial Public Class PhoneDisp
 
             If mode = "スペシャル" Then
 
+                If SpecialList_LoadFailed Then Throw New Exception("リストが読み込まれていないため追加できません。")
                 If SpecialList_Cnt >= 50 Then
                     MessageBox.Show("追加できるのは最大50件です。スペシャルリストから不要な項目を削除してください。", strCaption, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Return 1
@@ -360,6 +366,7 @@ Partial Public Class PhoneDisp
 
             Else
 
+                If PersonalList_LoadFailed Then Throw New Exception("リストが読み込まれていないため追加できません。")
                 If PersonalList_Cnt >= 50 Then
                     MessageBox.Show("追加できるのは最大50件です。パーソナルリストから不要な項目を削除してください。", strCaption, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Return 1
