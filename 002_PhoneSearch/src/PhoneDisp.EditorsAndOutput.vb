@@ -18,8 +18,9 @@ Partial Public Class PhoneDisp
     Private Function GetRelatedFamilyName_Cmd(ByVal srcNames() As String) As String()
 
         ' Turns srcNames into a search-token list. Names are joined by "##AND" or "##OR" according
-        ' to IsAndSearch. A name with a P02 name-master entry is replaced by its non-blank yobiTbl
-        ' values, in the form "##(" v1 "##OR" v2 … "##)", and the name itself is not kept. Example
+        ' to IsAndSearch. A name whose P02 name-master entry has any non-blank yobiTbl value is
+        ' replaced by those values, in the form "##(" v1 "##OR" v2 … "##)", and the name itself is
+        ' not kept. An entry whose values are all blank keeps the name. Example
         ' with OR search, srcNames {"A","B"}, and A listing X and Y:
         ' {"##(","X","##OR","Y","##)","##OR","B"}. An empty srcNames returns an empty array.
         Dim rtn() As String = {}
@@ -85,9 +86,15 @@ Partial Public Class PhoneDisp
                         End If
                     Next
 
-                    ReDim Preserve rtn(rtnCount)
-                    rtn(rtnCount) = "##)"
-                    rtnCount += 1
+                    If i > 0 Then
+                        ReDim Preserve rtn(rtnCount)
+                        rtn(rtnCount) = "##)"
+                        rtnCount += 1
+                    Else
+                        ReDim Preserve rtn(rtnCount)
+                        rtn(rtnCount) = srcname
+                        rtnCount += 1
+                    End If
                 Case Else
                     ReDim Preserve rtn(rtnCount)
                     rtn(rtnCount) = srcname
@@ -463,10 +470,12 @@ Partial Public Class PhoneDisp
     End Sub
 
     Public Shared Function CreateImage(ByVal filename As String) As Image
-        Dim fs As New System.IO.FileStream(filename, IO.FileMode.Open, IO.FileAccess.Read)
-        Dim img As Image = Image.FromStream(fs)
-        fs.Close()
-        Return img
+        Using fs As New System.IO.FileStream(filename, IO.FileMode.Open, IO.FileAccess.Read)
+            Using srcImg As Image = Image.FromStream(fs)
+                Dim img As Image = New Bitmap(srcImg)
+                Return img
+            End Using
+        End Using
     End Function
 
     Private Sub Button_SetParentImage(ByRef targetButton As Button, ByRef parentButton As Button, ByVal caption As String)
@@ -717,13 +726,10 @@ Partial Public Class PhoneDisp
             Return False
         Else
             Dim retPass As String = cInputDialog.ResponseText.Trim
-            Dim curUserCode As String = cInputDialog.ResponseUser.Trim
             cInputDialog.Dispose()
-            If curUserCode <> "ADMIN_USER_PLACEHOLDER" OrElse retPass <> "ADMIN_PASSWORD_PLACEHOLDER" Then
-                If retPass <> pass Then
-                    System.Windows.Forms.MessageBox.Show("パスワードが違います", title, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
-                    Return False
-                End If
+            If retPass <> pass Then
+                System.Windows.Forms.MessageBox.Show("パスワードが違います", title, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+                Return False
             End If
         End If
         Return True
