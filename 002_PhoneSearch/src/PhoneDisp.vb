@@ -141,6 +141,7 @@ Partial Public Class PhoneDisp
         If PhoneName_Cnt = 0 Then
             MessageBox.Show("電話帳一覧のマスタ設定(PhoneName)がありません。マスタ内容を確認してください。", "設定エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Me.Close()
+            Exit Sub
         End If
 
         ' Set again because Cursor.Current reverts once messages are processed, as the message box
