@@ -856,9 +856,9 @@ Public Class PhoneExpPreview
     Private Sub MeisaiGridView_SortCompare(sender As Object, e As DataGridViewSortCompareEventArgs) Handles MeisaiGridView.SortCompare
         '数値列ごとのソートに対応（対象：右揃え列）
         If MeisaiGridView.Columns(e.Column.Index).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight Then
-            ' Cell values in right-aligned columns must convert to Integer. The difference of the
-            ' two values gives the order.
-            e.SortResult = CType(e.CellValue1, Integer) - CType(e.CellValue2, Integer)
+            ' Cell values in right-aligned columns are read as numbers, with empty or non-numeric
+            ' text counting as 0. The comparison of the two values gives the order.
+            e.SortResult = Val(Convert.ToString(e.CellValue1)).CompareTo(Val(Convert.ToString(e.CellValue2)))
             e.Handled = True
         End If
     End Sub
@@ -867,7 +867,7 @@ Public Class PhoneExpPreview
         Dim cConfig As New DevClassLib.ClassConfig
         Dim index As Integer
 
-        PhoneKeySearchConfig = cPhoneKeySearch.PhoneKeySearchConfig
+        If cPhoneKeySearch IsNot Nothing Then PhoneKeySearchConfig = cPhoneKeySearch.PhoneKeySearchConfig
 
         With PhoneKeySearchConfig
             AdminPassword = .M90_yobi8.Trim
@@ -1279,7 +1279,7 @@ ReadExit:
                     MeisaiGrid_Disp_Multi()
                 End If
         End Select
-        Cursor.Current = Cursors.WaitCursor
+        Cursor.Current = Cursors.Default
     End Sub
 
     ''' <summary>
