@@ -208,8 +208,12 @@ Public Class PhoneIconSearch
         Dim di As System.IO.DirectoryInfo = New System.IO.DirectoryInfo(TextDir.Text)
 
         '拡張子が指定した拡張子のいずれかで終わっているファイルを取得
-        Dim files As String() =
-            System.IO.Directory.GetFiles(TextDir.Text).Where(Function(file) extension.Contains(System.IO.Path.GetExtension(file).ToLower())).ToArray()
+        Dim files As String()
+        Try
+            files = System.IO.Directory.GetFiles(TextDir.Text).Where(Function(file) extension.Contains(System.IO.Path.GetExtension(file).ToLower())).ToArray()
+        Catch ex As System.IO.IOException
+            files = New String() {}
+        End Try
 
         ' Reset first, so an empty folder leaves IconTab as Nothing.
         IconTab = Nothing
@@ -287,10 +291,11 @@ Public Class PhoneIconSearch
     End Sub
 
     Public Shared Function CreateImage(ByVal filename As String) As Image
-        Dim fs As New System.IO.FileStream(filename, System.IO.FileMode.Open, System.IO.FileAccess.Read)
-        Dim retImage As Image = Image.FromStream(fs)
-        fs.Close()
-        Return retImage
+        Using fs As New System.IO.FileStream(filename, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+            Using srcImage As Image = Image.FromStream(fs)
+                Return New Bitmap(srcImage)
+            End Using
+        End Using
     End Function
 
     ''' <summary>
@@ -446,6 +451,8 @@ Public Class PhoneIconSearch
                 iconimg = CreateImage(TextDir.Text + "\" + icondata)
                 g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
                 g.DrawImage(iconimg, New Rectangle(0, 0, iconWidth, iconHeght), New Rectangle(0, 0, iconimg.Width, iconimg.Height), GraphicsUnit.Pixel)
+                g.Dispose()
+                iconimg.Dispose()
                 ' The cursor is built from an HICON of the scaled bitmap.
                 Me.Cursor = New Cursor(iconbmp.GetHicon)
                 LblMsg.Text = "※プロットを中断してカーソルを元に戻すには右クリックしてください。"
