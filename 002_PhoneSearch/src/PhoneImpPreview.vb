@@ -21,6 +21,7 @@ Public Class PhoneImpPreview
     Private R_StartLine As Long
     Private R_FontName As String   ' エクセルフォント（名称）
     Private R_FontSize As Decimal  ' エクセルフォント（サイズ）
+    Private Grid_Font As Font
 
     Public Sub New(sheetName() As String, sheetNo As Integer, startLine As Integer,
                    fontName As String, fontSize As Decimal)
@@ -65,6 +66,10 @@ Public Class PhoneImpPreview
 
         ' ダイアログを使って、シートを読み込む
         DataIn()
+        If Wdt.Rows.Count = 0 Then
+            Cursor.Current = Cursors.Default
+            Exit Sub
+        End If
 
         Me.Visible = True
         MeisaiGrid_Disp()
@@ -76,6 +81,13 @@ Public Class PhoneImpPreview
 
     Private Sub PhoneImpPreview_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
         Flg_Shown = True
+    End Sub
+
+    Private Sub PhoneImpPreview_Disposed(sender As Object, e As EventArgs) Handles MyBase.Disposed
+        If Grid_Font IsNot Nothing Then
+            Grid_Font.Dispose()
+            Grid_Font = Nothing
+        End If
     End Sub
 
     Public Sub Frm_Init()
@@ -162,7 +174,10 @@ Public Class PhoneImpPreview
         MeisaiGridView.RowHeadersDefaultCellStyle.WrapMode = DataGridViewTriState.True
 
         ' 項目設定フォントの設定
-        MeisaiGridView.Font = New Font(R_FontName, Convert.ToSingle(R_FontSize))
+        If Grid_Font Is Nothing Then
+            Grid_Font = New Font(R_FontName, Convert.ToSingle(R_FontSize))
+        End If
+        MeisaiGridView.Font = Grid_Font
 
         ' 編集機能なし
         MeisaiGridView.AllowUserToDeleteRows = False
