@@ -25,8 +25,8 @@ Partial Public Class PhoneKeySearch
                         '選択されたExcelをPDF変換、画像化され結果を表示（同一ファイルの場合は２回目からは更新)
                         If ChkImageConv.Checked = True Then
                             ' Drops as many leading characters as "#xlsfloor" has (9) and trims
-                            ' the rest. Text shorter than 9 characters throws here, and the empty
-                            ' Catch below swallows it, so nothing is shown.
+                            ' the rest. Text shorter than 9 characters throws here, and the
+                            ' Catch below reports it.
                             Dim xlsPath As String = strText.Substring("#xlsfloor".Length).Trim
                             Dim imagePath As String = CreateExcelImage(xlsPath)
                             If imagePath <> "" Then
@@ -63,7 +63,7 @@ Partial Public Class PhoneKeySearch
                     End If
 
                 Catch ex As Exception
-
+                    MessageBox.Show("表示できませんでした。" & vbCrLf & ex.Message, LblLinkTitle.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Finally
                     ' Resets the cursor that CreateExcelImage can leave as a wait cursor after an
                     ' exception.
@@ -208,6 +208,8 @@ Partial Public Class PhoneKeySearch
         TxtLinkS5.Text = ""
         CmbLinkBuilding.Text = ""
         CmbLinkFloor.Text = ""
+        CmbLinkDepart.Text = ""
+        CmbLinkPhone.Text = ""
         CmbLinkPic.Text = ""
 
         ' Clearing the fields re-enables the division choice.
