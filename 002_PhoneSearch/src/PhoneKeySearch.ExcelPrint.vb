@@ -51,6 +51,7 @@ Partial Public Class PhoneKeySearch
             ' here is reported as the template being in use.
             Dim fs As New FileStream(files(0), FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             Template = fs.Name
+            fs.Close()
         Catch ex As Exception
             MessageBox.Show("テンプレートファイル(" & XslFileName & ")は他のユーザーが使用中です。", "フロア図面印刷", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
@@ -208,9 +209,9 @@ Partial Public Class PhoneKeySearch
             MessageBox.Show("Excelテンプレートへの出力で想定外のエラーが発生しました" & vbCrLf & ex.Message, "フロア図面印刷", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         Finally
-            ' Print mode closes the workbook and quits Excel. Disp mode only drops the references,
-            ' so the Excel window shown to the user stays open.
-            Excel_ReleaseObject(If((mode = "Print"), "Close", "Keep"))
+            ' The workbook is closed and Excel quit, except when Disp mode has shown Excel; then only
+            ' the references are dropped, so the Excel window shown to the user stays open.
+            Excel_ReleaseObject(If((mode = "Disp" AndAlso FloorPrint), "Keep", "Close"))
             Cursor.Current = Cursors.Default
         End Try
 
