@@ -227,7 +227,8 @@ Partial Public Class PhoneKeySearch
                     }
                     ' Process.Start does not wait for pdf2png.exe to finish, so the image may not
                     ' exist yet when this returns. The polling loop below covers that gap.
-                    Process.Start(psInfo)
+                    Using proc As Process = Process.Start(psInfo)
+                    End Using
                     Environment.CurrentDirectory = currentDir
                 End If
             End If
@@ -240,7 +241,7 @@ Partial Public Class PhoneKeySearch
             ' イメージが作成され、かつPDFより新しいかどうか監視し返す
 
             For i As Integer = 0 To Me.PdfWaitTime
-                If File.Exists(imag101_000Path) Then
+                If File.Exists(imag101_000Path) AndAlso File.GetLastWriteTime(imag101_000Path) > pdfFileTime Then
                     ' The image must be strictly newer than the PDF, so a PNG left from an older
                     ' PDF is never returned. GetPdfImagePath accepts equal times instead.
                     If File.GetLastWriteTime(imag101_000Path) > pdfFileTime Then
