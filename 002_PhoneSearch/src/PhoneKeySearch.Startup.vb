@@ -413,7 +413,10 @@ Partial Public Class PhoneKeySearch
 	Public Shared Function CreateImage(filename As String) As Image
 		'Image生成
 		Dim fs As New System.IO.FileStream(filename, System.IO.FileMode.Open, System.IO.FileAccess.Read)
-		Dim img As Image = Image.FromStream(fs)
+		Dim ms As New System.IO.MemoryStream()
+		fs.CopyTo(ms)
+		ms.Position = 0
+		Dim img As Image = Image.FromStream(ms)
 		fs.Close()
 		Return img
 	End Function
