@@ -120,6 +120,7 @@ Partial Public Class PhoneKeySearch
                             'OK
                         Else
                             MessageBox.Show("パスワードが一致しません。もう一度最初からやり直してください。", STR_Caption, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            InputDiag.Dispose()
                             Return False
                         End If
                         InputDiag.Dispose()
