@@ -227,6 +227,7 @@ Partial Public Class PhoneKeySearch
             End Select
 
         Catch exx As Exception
+            MessageBox.Show(exx.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     Private Sub PersonalList_Show(Optional mode As String = "", Optional personalID As String = "")
