@@ -361,6 +361,9 @@ Partial Public Class PhoneKeySearch
             FLoad_sw = "Off"
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             Me.KeyPreview = False
+        Else
+            Me.ResumeLayout()
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         End If
     End Sub
 
