@@ -18,15 +18,15 @@ Partial Public Class PhoneKeySearch
                 If picIcon.Left < 0 Then
                     picIcon.Left = 0
                 End If
-                If picIcon.Right > PnlBase.Width Then
-                    picIcon.Left = PnlBase.Width - picIcon.Width
+                If picIcon.Right > PicFloor.Width Then
+                    picIcon.Left = PicFloor.Width - picIcon.Width
                 End If
 
                 If picIcon.Top < 0 Then
                     picIcon.Top = 0
                 End If
-                If picIcon.Bottom > PnlBase.Height Then
-                    picIcon.Top = PnlBase.Height - picIcon.Height
+                If picIcon.Bottom > PicFloor.Height Then
+                    picIcon.Top = PicFloor.Height - picIcon.Height
                 End If
 
                 ' Using the difference rather than the absolute Left/Top keeps the offsets that
@@ -358,6 +358,7 @@ Partial Public Class PhoneKeySearch
 
             ' Only Excel floors narrower than PicFloor are enlarged, keeping the aspect ratio. For
             ' example, 600x400 shown in a width of 900 uses ratio 1.5 and becomes 900x600.
+            Dim w_OldImage As Image = PicFloor.Image
             If mode.ToLower = "excel" AndAlso R_SplitWidth < PicFloor.Width Then
                 Dim w_ratio As Single = PicFloor.Width / R_SplitWidth
                 R_SplitWidth = PicFloor.Width
@@ -376,6 +377,9 @@ Partial Public Class PhoneKeySearch
                 PicFloor.Width = R_SplitWidth
                 PicFloor.Height = R_SplitHeight
 
+            End If
+            If w_OldImage IsNot Nothing Then
+                w_OldImage.Dispose()
             End If
 
             R_SplitRatio = PicFloor.Width / R_SplitWidth
@@ -568,6 +572,9 @@ Partial Public Class PhoneKeySearch
 
         Catch ex As Exception
             ret_isSuccess = False
+            If cnn IsNot Nothing AndAlso cnn.State <> ADODB.ObjectStateEnum.adStateClosed Then
+                w_objDB.DB_Disconnect(cnn)
+            End If
             MessageBox.Show(arrangeCode & "のデバイス情報を更新できませんでした。" & ex.Message _
                 , Reflection.MethodBase.GetCurrentMethod().Name, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -608,7 +615,11 @@ Partial Public Class PhoneKeySearch
 
         End If
 
+        Dim w_OldIconImage As Image = PictureBox_DevArrange(ix).Image
         PictureBox_DevArrange(ix).Image = Nothing
+        If w_OldIconImage IsNot Nothing Then
+            w_OldIconImage.Dispose()
+        End If
         ' Icons without a picture path stay hidden, since FloorIcon_Hide already set every icon
         ' invisible.
         If Trim(R_PicturePath) <> "" Then
@@ -875,9 +886,9 @@ Partial Public Class PhoneKeySearch
                 Continue For
             End If
 
-            ' This is a prefix match on the tag, and the first index wins. For example, "A1" also
-            ' matches a tag beginning "A10|".
-            If PictureBox_DevArrange(itemIcons).Tag.ToString.StartsWith(arrangeCode) Then
+            ' The first field of the tag must equal the arrange code, and the first index wins.
+            ' For example, "A1" does not match a tag beginning "A10|".
+            If GetSplitData(0, PictureBox_DevArrange(itemIcons).Tag.ToString, "|") = arrangeCode Then
                 retIconIndex = itemIcons
                 Exit For
             End If
