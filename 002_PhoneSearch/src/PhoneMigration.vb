@@ -133,6 +133,7 @@ Public Class PhoneMigration
         If PhoneName_Cnt = 0 Then
             MessageBox.Show("電話帳一覧のマスタ設定(PhoneName)がありません。マスタ内容を確認してください。", "設定エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Me.Close()
+            Exit Sub
         End If
 
         '画面データセット
