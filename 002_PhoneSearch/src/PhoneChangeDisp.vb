@@ -1028,10 +1028,10 @@ Public Class PhoneChangeDisp
             sFormat)
     End Sub
     Private Sub MeisaiGridView_SortCompare(sender As Object, e As DataGridViewSortCompareEventArgs) Handles GridPhone.SortCompare
-        ' Right-aligned columns compare as integers, so 9 sorts before 10 instead of after it as
-        ' text.
+        ' Right-aligned columns compare as numbers, so 9 sorts before 10 instead of after it as
+        ' text. Empty or non-numeric text counts as 0.
         If GridPhone.Columns(e.Column.Index).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight Then
-            e.SortResult = CInt(e.CellValue1) - CInt(e.CellValue2)
+            e.SortResult = Val(Convert.ToString(e.CellValue1)).CompareTo(Val(Convert.ToString(e.CellValue2)))
             e.Handled = True
         End If
     End Sub

@@ -962,10 +962,10 @@ Public Class PhoneContactList
 
     '右寄せ列は数値としてソート
     Private Sub GridView1_SortCompare(sender As Object, e As DataGridViewSortCompareEventArgs) Handles GridView1.SortCompare
-        ' Right-aligned columns are compared as integers, so every value in such a column must
-        ' convert with CInt.
+        ' Right-aligned columns are compared as numbers, with empty or non-numeric text counting
+        ' as 0.
         If GridView1.Columns(e.Column.Index).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight Then
-            e.SortResult = CInt(e.CellValue1) - CInt(e.CellValue2)
+            e.SortResult = Val(Convert.ToString(e.CellValue1)).CompareTo(Val(Convert.ToString(e.CellValue2)))
             e.Handled = True
         End If
     End Sub

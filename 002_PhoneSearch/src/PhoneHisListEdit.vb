@@ -554,10 +554,10 @@ Public Class PhoneHisListEdit
     End Sub
 
     Private Sub MeisaiGridView_SortCompare(sender As Object, e As DataGridViewSortCompareEventArgs) Handles MeisaiGridView.SortCompare
-        ' Right-aligned columns compare as integers, so 9 sorts before 10. Other columns keep the
-        ' default text comparison.
+        ' Right-aligned columns compare as numbers, so 9 sorts before 10, and empty or non-numeric
+        ' text counts as 0. Other columns keep the default text comparison.
         If MeisaiGridView.Columns(e.Column.Index).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight Then
-            e.SortResult = CInt(e.CellValue1) - CInt(e.CellValue2)
+            e.SortResult = Val(Convert.ToString(e.CellValue1)).CompareTo(Val(Convert.ToString(e.CellValue2)))
             e.Handled = True
         End If
 

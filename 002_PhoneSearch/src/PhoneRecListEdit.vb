@@ -487,10 +487,9 @@ Public Class PhoneRecListEdit
     Private Sub MeisaiGridView_SortCompare(ByVal sender As Object, ByVal e As DataGridViewSortCompareEventArgs) Handles MeisaiGridView.SortCompare
         Try
             If MeisaiGridView.Columns(e.Column.Index).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight Then
-                ' Right-aligned columns are sorted as integers, while other columns keep the
-                ' default text comparison. A non-numeric cell raises in CInt, and the error
-                ' message is shown for that comparison.
-                e.SortResult = CInt(e.CellValue1) - CInt(e.CellValue2)
+                ' Right-aligned columns are sorted as numbers, with empty or non-numeric text
+                ' counting as 0, while other columns keep the default text comparison.
+                e.SortResult = Val(Convert.ToString(e.CellValue1)).CompareTo(Val(Convert.ToString(e.CellValue2)))
                 e.Handled = True
             End If
         Catch ex As Exception
