@@ -688,10 +688,12 @@ EndSec:
 
         lstrSQL = lstrSQL & " )"
 
-        lobjConfig.Open(lstrSQL, cnn, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
-
-        'DBクロ－ズ
-        cn.DB_Disconnect(cnn)
+        Try
+            lobjConfig.Open(lstrSQL, cnn, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
+        Finally
+            'DBクロ－ズ
+            cn.DB_Disconnect(cnn)
+        End Try
 
     End Sub
 
@@ -816,10 +818,12 @@ EndSec:
 
         ' Update writes the recordset's current row, which is the first row with that line. The
         ' recordset is not closed here and remains the caller's.
-        lobjConfig.Update()
-
-        'DBクロ－ズ
-        cn.DB_Disconnect(cnn)
+        Try
+            lobjConfig.Update()
+        Finally
+            'DBクロ－ズ
+            cn.DB_Disconnect(cnn)
+        End Try
     End Sub
 
     '機能　　:設定マスターのINIT処理

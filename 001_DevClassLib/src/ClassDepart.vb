@@ -603,10 +603,12 @@ Public Class ClassDepart
         lstrSQL = lstrSQL & " )"
 
         ' Opening the INSERT text as a recordset runs the statement. No rows come back.
-        lobjDepart.Open(lstrSQL, cnn, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockOptimistic)
-
-        'クローズ処理
-        clsFncDBA.DB_Disconnect(cnn)
+        Try
+            lobjDepart.Open(lstrSQL, cnn, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockOptimistic)
+        Finally
+            'クローズ処理
+            clsFncDBA.DB_Disconnect(cnn)
+        End Try
 
     End Sub
     '
@@ -675,10 +677,12 @@ Public Class ClassDepart
 
         ' This writes the current row of the recordset opened by DepartUpdate_Open. The caller
         ' must pass that same recordset, still positioned on its row.
-        lobjDepart.Update()
-
-        'クローズ処理
-        clsFncDBA.DB_Disconnect(cnn)
+        Try
+            lobjDepart.Update()
+        Finally
+            'クローズ処理
+            clsFncDBA.DB_Disconnect(cnn)
+        End Try
 
     End Sub
     '

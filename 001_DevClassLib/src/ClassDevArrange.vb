@@ -799,9 +799,11 @@ err_rtn:
         lstrSQL = lstrSQL & " )"
 
         ' The INSERT statement runs through Recordset.Open; no rows come back.
-        lobjDevice.Open(lstrSQL, cnn, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
-
-        objDB.DB_Disconnect(cnn)
+        Try
+            lobjDevice.Open(lstrSQL, cnn, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
+        Finally
+            objDB.DB_Disconnect(cnn)
+        End Try
         ReDim Data_DevArrange.M01_yobi(Yobi_su)
         objDB = Nothing
 
@@ -953,8 +955,11 @@ err_rtn:
         lobjDevice.Fields("updatedate").Value = Data_DevArrange.M01_updatedate
         lobjDevice.Fields("updateid").Value = Data_DevArrange.M01_updateid
         lobjDevice.Fields("updateterminal").Value = Data_DevArrange.M01_updateterminal
-        lobjDevice.Update()
-        objDB.DB_Disconnect(cnn)
+        Try
+            lobjDevice.Update()
+        Finally
+            objDB.DB_Disconnect(cnn)
+        End Try
         objDB = Nothing
     End Sub
 
