@@ -722,7 +722,12 @@ EndSec:
         ' follow on the same instance, because it writes through that recordset and closes cnn. On
         ' "NG" the connection is closed here. The parameter lobjConfig hides the class field of
         ' the same name.
-        lobjConfig.Open(lstrSQL, cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
+        Try
+            lobjConfig.Open(lstrSQL, cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
+        Catch
+            cn.DB_Disconnect(cnn)
+            Throw
+        End Try
 
         If lobjConfig.EOF Then
             ConfigUpdate_Open = "NG"

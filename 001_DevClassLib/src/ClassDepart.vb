@@ -625,7 +625,12 @@ Public Class ClassDepart
         lstrSQL = lstrSQL & " Where delflg = '0'"
         lstrSQL = lstrSQL & " AND   departcode = '" & SqlText(Trim(Wk_departCd)) & "'"
         ' Only this lookup trims the code. The other lookups compare the code exactly as given.
-        lobjDepart.Open(lstrSQL, cnn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic)
+        Try
+            lobjDepart.Open(lstrSQL, cnn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic)
+        Catch
+            clsFncDBA.DB_Disconnect(cnn)
+            Throw
+        End Try
 
         ' On no match, the connection is closed here and "NG" is returned. On "OK", both the
         ' connection and the recordset stay open for DepartUpdate to write to.

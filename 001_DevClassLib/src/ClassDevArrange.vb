@@ -827,7 +827,12 @@ err_rtn:
         lstrSQL = lstrSQL & " AND   ArrangeCode = '" & SqlText(Trim(Wk_配置Cd)) & "'"
 
         ' The optimistic lock lets DeviceUpdate change fields and call Update on this recordset.
-        lobjDevice.Open(lstrSQL, cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
+        Try
+            lobjDevice.Open(lstrSQL, cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
+        Catch
+            objDB.DB_Disconnect(cnn)
+            Throw
+        End Try
 
         If lobjDevice.EOF = True Then
             DeviceUpdate_Open = "NG"

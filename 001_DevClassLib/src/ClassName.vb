@@ -703,7 +703,12 @@ Public Class ClassName
         ' Forward-only with optimistic locking gives an editable recordset positioned on the first
         ' matching row. If nameDiv is blank and several divisions share the code, only that first
         ' row is later updated.
-        lobjName.Open(lstrSQL, cnn, adOpenForwardOnly, adLockOptimistic)
+        Try
+            lobjName.Open(lstrSQL, cnn, adOpenForwardOnly, adLockOptimistic)
+        Catch
+            clsClassDB.DB_Disconnect(cnn)
+            Throw
+        End Try
 
         ' No matching row gives "NG" and releases the connection here. On "OK" the connection is
         ' left open, and the recordset stays on the first matching row for NameUpdate or

@@ -267,7 +267,12 @@ Public Class ClassRoom
         lstrSQL = lstrSQL & " Where delflg = '0'"
         lstrSQL = lstrSQL & " AND   departcode = '" & Sql_Str(Trim(Wk_departCd)) & "'"
         lstrSQL = lstrSQL & " AND   Roomcode = '" & Sql_Str(Trim(Wk_RoomCd)) & "'"
-        lobjRoom.Open(lstrSQL, cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
+        Try
+            lobjRoom.Open(lstrSQL, cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
+        Catch
+            DB_Con.DB_Disconnect(cnn)
+            Throw
+        End Try
         If lobjRoom.EOF = True Then
             RoomUpdate_Open = "NG"
             DB_Con.DB_Disconnect(cnn)
