@@ -212,6 +212,7 @@ Public Class PhoneChangeDisp
         If PhoneName_Cnt = 0 Then
             MessageBox.Show("電話帳一覧のマスタ設定(PhoneName)がありません。マスタ内容を確認してください。", "設定エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Me.Close()
+            Exit Sub
         End If
 
         '初期表示
