@@ -1436,7 +1436,11 @@ Public Class PhoneChangeDisp
                     New System.IO.FileStream(filename, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
         '不要になった時点で，close する
-        Dim img As Image = Image.FromStream(fs)
+        ' The image keeps reading its source stream, so it gets an in-memory copy.
+        Dim ms As New System.IO.MemoryStream()
+        fs.CopyTo(ms)
+        ms.Position = 0
+        Dim img As Image = Image.FromStream(ms)
         fs.Close()
 
         Return img

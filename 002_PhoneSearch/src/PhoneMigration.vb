@@ -654,7 +654,11 @@ Public Class PhoneMigration
         'ファイルを開く
         Dim fs As New System.IO.FileStream(filename, IO.FileMode.Open, IO.FileAccess.Read)
         '画像として読み込む
-        Dim img As Image = Image.FromStream(fs)
+        ' The image keeps reading its source stream, so it gets an in-memory copy.
+        Dim ms As New System.IO.MemoryStream()
+        fs.CopyTo(ms)
+        ms.Position = 0
+        Dim img As Image = Image.FromStream(ms)
         'ファイルを閉じる
         fs.Close()
 
