@@ -297,7 +297,9 @@ Partial Public Class ClassExcel
         Dim R_End As Int64
         R_End = objSheet.UsedRange.Rows.Count
         '行の範囲を指定し、選択
-        objSheet.Range(R_First & ":" & R_End).Delete()
+        If R_End >= R_First Then
+            objSheet.Range(R_First & ":" & R_End).Delete()
+        End If
 
         ' 今回非表示のコラムが出来るので削除
 

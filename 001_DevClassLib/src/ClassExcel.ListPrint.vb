@@ -618,7 +618,9 @@ Partial Public Class ClassExcel
                         ' Columns.Count.
                         DataColumn1 = DataGridView.Columns.Count + Post_Colmn + 1
                         DataColumn2 = CType(objSheet.UsedRange.Columns.Count, Long)
-                        objSheet.Range(objSheet.Cells(1, DataColumn1), objSheet.Cells(1, DataColumn2)).EntireColumn.Delete()
+                        If DataColumn2 >= DataColumn1 Then
+                            objSheet.Range(objSheet.Cells(1, DataColumn1), objSheet.Cells(1, DataColumn2)).EntireColumn.Delete()
+                        End If
                 End Select
             End If
             Cursor.Current = Cursors.Default
