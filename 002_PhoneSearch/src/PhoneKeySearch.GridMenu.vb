@@ -376,6 +376,7 @@ Partial Public Class PhoneKeySearch
             Dim cnt As Integer
 
             If mode = "スペシャル" Then
+                If SpecialList_LoadFailed Then Throw New Exception("リストが読み込まれていないため追加できません。")
                 If SpecialList_Cnt >= 50 Then
                     MessageBox.Show("追加できるのは最大50件です。スペシャルリストから不要な項目を削除してください。",
                                     STR_Caption, MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -411,6 +412,7 @@ Partial Public Class PhoneKeySearch
                 If cPhoneSpecial IsNot Nothing Then cPhoneSpecial.NotifyProcess(Me.Name, "UpdatePersonal", tabIdx, RecordKey & "|" & OptData)
 
             Else
+                If PersonalList_LoadFailed Then Throw New Exception("リストが読み込まれていないため追加できません。")
                 If PersonalList_Cnt >= 50 Then
                     MessageBox.Show("追加できるのは最大50件です。パーソナルリストから不要な項目を削除してください。",
                                     STR_Caption, MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -513,6 +515,7 @@ Partial Public Class PhoneKeySearch
     ' PhonePersonal's 削除: drops the entries ("RecordKey|OptData") from the tab's list and writes it.
     Friend Sub PersonalList_Remove(tabIdx As Integer, mode As String, entries() As String)
         PersonalList_Load(tabIdx, mode)
+        If If(mode = "スペシャル", SpecialList_LoadFailed, PersonalList_LoadFailed) Then Exit Sub
         If mode = "スペシャル" Then
             SpecialList = SpecialList.Take(SpecialList_Cnt).Where(Function(p) Not entries.Contains(p.RecordKey & "|" & p.OptData)).ToArray()
             SpecialList_Cnt = SpecialList.Length

@@ -135,6 +135,7 @@ Partial Public Class PhoneKeySearch
         Dim PLTyp As PersonalList_Type
 
         Try
+            If mode = "スペシャル" Then SpecialList_LoadFailed = False Else PersonalList_LoadFailed = False
             ' Shared lists are keyed by AdminPassword, and personal lists by the current user
             ' code.
             Dim strKey As String = If(mode = "スペシャル", AdminPassword, R_UserCode)
@@ -227,6 +228,7 @@ Partial Public Class PhoneKeySearch
             End Select
 
         Catch exx As Exception
+            If mode = "スペシャル" Then SpecialList_LoadFailed = True Else PersonalList_LoadFailed = True
             MessageBox.Show(exx.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub

@@ -78,6 +78,8 @@ Partial Public Class PhoneKeySearch
     Private PersonalList_Cnt As Integer
     Private SpecialList() As PersonalList_Type
     Private SpecialList_Cnt As Integer
+    Private SpecialList_LoadFailed As Boolean
+    Private PersonalList_LoadFailed As Boolean
     Private MeisaiGrid_RowHeight As Integer
     Private MeisaiGrid_FontName As String
     ''' <summary>
