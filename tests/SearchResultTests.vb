@@ -30,6 +30,9 @@ Public Class SearchResultTests
         Assert.Equal("電話帳検索一覧　( 渡辺 渡邊 渡邉 )", d.Text)
         AssertNames(d, "渡辺 愛")
         AssertNames(Search("渡邉 愛", True), "渡辺 愛")
+        Query(site, "INSERT INTO M09_Name (namecode, namename, namedivision, line) VALUES ('加藤', '加藤', 'P02', 35)")
+        AssertNames(Search("加藤"), "加藤 一郎")
+        AssertNames(Search("加藤", True), "加藤 一郎")
     End Sub
 
     <Fact>

@@ -570,6 +570,7 @@ Partial Public Class PhoneDisp
         For i As Integer = 0 To srcNames.Length - 1
             strSrcTapName = srcNames(i)
             rclsName.KeyD_Name.M09_namecode = strSrcTapName
+            Dim wCountBefore As Integer = rlintCount
             If rclsName.NameSelect(13) = "OK" Then
                 For j As Integer = 1 To 10
                     strFamilyName = rclsName.Get_Back_Name(0).yobiTbl(j).Trim
@@ -577,7 +578,9 @@ Partial Public Class PhoneDisp
                         ReDim Preserve returnarry(rlintCount) : returnarry(rlintCount) = strFamilyName : rlintCount += 1
                     End If
                 Next
-            Else
+            End If
+            ' A name whose P02 entry adds no spelling is kept, as in GetRelatedFamilyName_Cmd.
+            If rlintCount = wCountBefore Then
                 If Not returnarry.Contains(strSrcTapName) Then
                     ReDim Preserve returnarry(rlintCount) : returnarry(rlintCount) = strSrcTapName : rlintCount += 1
                 End If
