@@ -241,12 +241,10 @@ Partial Public Class PhoneKeySearch
             ' イメージが作成され、かつPDFより新しいかどうか監視し返す
 
             For i As Integer = 0 To Me.PdfWaitTime
+                ' The image must be strictly newer than the PDF, so a PNG left from an older PDF is
+                ' never returned. GetPdfImagePath accepts equal times instead.
                 If File.Exists(imag101_000Path) AndAlso File.GetLastWriteTime(imag101_000Path) > pdfFileTime Then
-                    ' The image must be strictly newer than the PDF, so a PNG left from an older
-                    ' PDF is never returned. GetPdfImagePath accepts equal times instead.
-                    If File.GetLastWriteTime(imag101_000Path) > pdfFileTime Then
-                        Return CreateImage(imag101_000Path)
-                    End If
+                    Return CreateImage(imag101_000Path)
                 Else
                     If File.Exists(imag102_000Path) Then
                         If File.GetLastWriteTime(imag102_000Path) > pdfFileTime Then
