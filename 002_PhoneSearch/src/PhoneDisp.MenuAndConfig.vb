@@ -306,12 +306,9 @@ DataGridViewContentAlignment.MiddleRight Then
         Form_MinHeight = Val(PhoneDispConfig.M90_yobi5)
         Form_MinWidth = Val(PhoneDispConfig.M90_yobi6)
 
-        If cPhoneKeySearch IsNot Nothing Then
-            Select_Config_Phone()
-        End If
-
         ' OrderByString must already hold at least ten elements; exactly slots 0 to 9 are copied.
         If cPhoneKeySearch IsNot Nothing Then
+            Select_Config_Phone()
             For i As Integer = 0 To 9
                 OrderByString(i) = cPhoneKeySearch.OrderByString(i)
             Next
