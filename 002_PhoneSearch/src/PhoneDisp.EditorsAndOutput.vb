@@ -86,15 +86,9 @@ Partial Public Class PhoneDisp
                         End If
                     Next
 
-                    If i > 0 Then
-                        ReDim Preserve rtn(rtnCount)
-                        rtn(rtnCount) = "##)"
-                        rtnCount += 1
-                    Else
-                        ReDim Preserve rtn(rtnCount)
-                        rtn(rtnCount) = srcname
-                        rtnCount += 1
-                    End If
+                    ReDim Preserve rtn(rtnCount)
+                    rtn(rtnCount) = If(i > 0, "##)", srcname)
+                    rtnCount += 1
                 Case Else
                     ReDim Preserve rtn(rtnCount)
                     rtn(rtnCount) = srcname
