@@ -1432,18 +1432,7 @@ Public Class PhoneChangeDisp
         End Try
     End Sub
     Public Shared Function CreateImage(ByVal filename As String) As Image
-        Dim fs As System.IO.FileStream =
-                    New System.IO.FileStream(filename, System.IO.FileMode.Open, System.IO.FileAccess.Read)
-
-        '不要になった時点で，close する
-        ' The image keeps reading its source stream, so it gets an in-memory copy.
-        Dim ms As New System.IO.MemoryStream()
-        fs.CopyTo(ms)
-        ms.Position = 0
-        Dim img As Image = Image.FromStream(ms)
-        fs.Close()
-
-        Return img
+        Return PhoneKeySearch.CreateImage(filename)
     End Function
     Private Sub Button_SetParentImage(ByRef targetButton As Button, ByRef parentButton As Button, caption As String)
         Try

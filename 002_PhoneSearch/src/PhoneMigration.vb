@@ -651,18 +651,7 @@ Public Class PhoneMigration
     End Sub
 
     Public Shared Function CreateImage(ByVal filename As String) As Image
-        'ファイルを開く
-        Dim fs As New System.IO.FileStream(filename, IO.FileMode.Open, IO.FileAccess.Read)
-        '画像として読み込む
-        ' The image keeps reading its source stream, so it gets an in-memory copy.
-        Dim ms As New System.IO.MemoryStream()
-        fs.CopyTo(ms)
-        ms.Position = 0
-        Dim img As Image = Image.FromStream(ms)
-        'ファイルを閉じる
-        fs.Close()
-
-        Return img
+        Return PhoneKeySearch.CreateImage(filename)
     End Function
 
     Private Sub Button_SetParentImage(ByRef targetButton As Button, ByRef parentButton As Button, caption As String)
