@@ -1052,7 +1052,7 @@ Public Class PhoneChangeDisp
         Form_MinHeight = Val(PhoneChangeDispConfig.M90_yobi11)
         Form_MinWidth = Val(PhoneChangeDispConfig.M90_yobi12)
 
-        Select_Config_Phone()
+        If IsNothing(MainProc.cPhoneKeySearch) = False Then Select_Config_Phone()
     End Sub
     Private Sub Select_Config_PhoneChangeDisp(Optional w_diviceChange As String = "")
         Dim clsConfig As New ClassConfig
@@ -1504,15 +1504,11 @@ Public Class PhoneChangeDisp
             If .Result = "OK" Then
                 '管理者モードへの移行では入力具合をチェックしている
                 Dim resPass As String = .ResponseText.Trim
-                Dim resSnd As String = .ResponseUser.Trim
                 .Dispose()
 
-                If resSnd = "<ADMIN_USER>" AndAlso resPass = "<ADMIN_PASSWORD>" Then
-                Else
-                    If resPass <> inputPass Then
-                        MessageBox.Show("パスワードが違います", title, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                        Return False
-                    End If
+                If resPass <> inputPass Then
+                    MessageBox.Show("パスワードが違います", title, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Return False
                 End If
                 Return True
             Else

@@ -1042,10 +1042,8 @@ Recheck:
         End If
 
         Dim resPass As String = w_DialogInput.ResponseText.Trim
-        Dim resFname As String = w_DialogInput.ResponseUser.Trim
         w_DialogInput.Dispose()
-        If resFname = "MaintenanceUser" AndAlso resPass = "<MAINTENANCE_PASSWORD>" Then
-        ElseIf resPass <> confirmPass Then
+        If resPass <> confirmPass Then
             MessageBox.Show("パスワードが違います", title, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End If

@@ -281,14 +281,7 @@ Partial Public Class PhoneKeySearch
         End If
 
         Dim InputedPassword As String = InputDialog.ResponseText.Trim
-        Dim InputedUser As String = InputDialog.ResponseUser.Trim
         InputDialog.Dispose()
-
-        If InputedUser = "DevAdmin" AndAlso InputedPassword = "YOUR_DEV_PASSWORD" Then
-            '開発者用特別パス
-            Return True
-
-        End If
 
         If InputedPassword <> CheckPassword Then
             MessageBox.Show("パスワードが違います", title, MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -337,11 +330,6 @@ Partial Public Class PhoneKeySearch
             CheckUser = InputDialog.ResponseUser.Trim
             InputDialog.Dispose()
             If InputedPassword = CheckPassword Then
-                Return "OK"
-            End If
-
-            If CheckUser = "DevAdmin" AndAlso InputedPassword = "YOUR_DEV_PASSWORD" Then
-                '開発者用特別パス
                 Return "OK"
             End If
 
