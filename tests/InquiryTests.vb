@@ -110,6 +110,14 @@ Public Class InquiryTests
         Assert.Contains("写し", mail)
         Assert.Equal({"送信"}, Query(site, "SELECT yobi10 FROM M60_PhJournal WHERE recordkey = 9"))
         Assert.Contains("送信成功： 1 件", l.TxtMsg.Text)
+        ' A click that the run's DoEvents lets in while it sends sends nothing a second time.
+        For Each m In Directory.GetFiles(pickup)
+            File.Delete(m)
+        Next
+        Query(site, "INSERT INTO M60_PhJournal (delflg, recordkey, iraidepart, question, yobi1, yobi10, adddate) VALUES ('0', 10, '外科', 'a', '故障', '未送信', '2020/01/01'), ('0', 11, '外科', 'b', '故障', '未送信', '2020/01/01'), ('0', 12, '外科', 'c', '故障', '未送信', '2020/01/01')")
+        l.BeginInvoke(Sub() l.BtnAutoSend.PerformClick())
+        Ui.Answering("OK", Sub() l.BtnAutoSend.PerformClick())
+        Assert.Equal(3, Mails().Length)
     End Sub
 
     <Fact>
@@ -124,10 +132,17 @@ Public Class InquiryTests
         g.EditingControl.Text = "対応済み"
         g.CurrentCell = g(8, 0)
         Assert.Equal({"対応済み|U001"}, Query(site, "SELECT answer||'|'||updateid FROM M60_PhJournal WHERE recordkey = 3"))
+        ' A failed update is reported.
+        Query(site, "CREATE TRIGGER fail BEFORE UPDATE ON M60_PhJournal BEGIN SELECT RAISE(ABORT, 'busy'); END")
+        g.CurrentCell = g(7, 0)
+        g.EditingControl.Text = "再確認"
+        Ui.Answering("OK", Sub() g.CurrentCell = g(8, 0))
+        Assert.Contains(Ui.Answered, Function(a) a.Contains("問合せデータの更新に失敗しました"))
     End Sub
 
     <Fact>
     Public Sub ListFiltersAColumnFromARightClickOnItsHeader()
+        Query(site, "UPDATE M60_PhJournal SET yobi3 = '済' WHERE recordkey = 3")
         Dim l = List()
         Dim r = l.GridView1.GetCellDisplayRectangle(5, -1, False)
         GetType(DataGridView).GetMethod("OnMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(l.GridView1,
@@ -136,6 +151,9 @@ Public Class InquiryTests
         l.FilterTreeView.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "故障").Checked = False
         l.BtnFilterDisp.PerformClick()
         Assert.Equal({"1", "2"}, l.GridView1.Rows.Cast(Of DataGridViewRow).Where(Function(x) x.Visible).Select(Function(x) CStr(x.Cells(0).Value)).OrderBy(Function(x) x))
+        ' The filter still holds after the unprocessed-only box drops the done rows 3 and 1.
+        l.CheckBox1.Checked = True
+        Assert.Equal({"2"}, l.GridView1.Rows.Cast(Of DataGridViewRow).Where(Function(x) x.Visible).Select(Function(x) CStr(x.Cells(0).Value)))
     End Sub
 
     <Fact>

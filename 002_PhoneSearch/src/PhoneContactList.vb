@@ -608,6 +608,8 @@ Public Class PhoneContactList
             MeisaiGrid_ChangeBackColor()    '完了列に値ある行は色を着ける。
             LblCount.Tag = GridView1.RowCount
             LblCount.Text = LblCount.Tag.ToString & "件"
+            ' The reused rows still carry the last filter's visibility, so the column filters run again.
+            Call PhoneJournalRec_Filter()
         End If
     End Sub
 
@@ -1106,7 +1108,7 @@ Public Class PhoneContactList
                 ' colour check below reads them. One connection is opened and closed for each
                 ' marked row.
                 Call cDB.DB_Connect(cnn, HiKg, HiKan)       'DB Connect
-
+                Try
                 '問合せデータ
                 lstrSQL = "UPDATE M60_PhJournal SET " & R_SQLstr & "'"
                 lstrSQL = lstrSQL & ",updatedate           = '" & Format(Now, "yyyy/MM/dd HH:mm:ss") & "'"
@@ -1119,8 +1121,11 @@ Public Class PhoneContactList
                 lstrSQL = lstrSQL & " AND   recordkey      = " & R_PhJournalRec.M60_recordkey
 
                 cnn.Execute(lstrSQL)
-
+                Catch ex As Exception
+                    MessageBox.Show("問合せデータの更新に失敗しました。" & vbCrLf & "エラー内容：" & ex.Message, "問合せ一覧", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Finally
                 Call cDB.DB_Disconnect(cnn)       'DB Disconnect
+                End Try
 
                 '完了欄に値が入っている場合は色を着ける
                 If Not Trim(PhJournalRec(R_rno).M60_Yobi(3)) = "" Then
@@ -1991,6 +1996,8 @@ Public Class PhoneContactList
         Dim cPhj As New ClassPhJournal
 
         Try
+            ' The button stays off until this run ends, as DoEvents below lets its clicks run.
+            BtnAutoSend.Enabled = False
             TxtMsg.Text = "【未送信チェック＆メール自動送信】"
             TxtMsg.Text &= vbCrLf & "未送信メッセージを確認しています。"
             PnlMsg.Show()
@@ -2048,7 +2055,7 @@ Public Class PhoneContactList
                 End If
 
                 ' DoEvents refreshes the panel between sends. It also lets other clicks run in
-                ' mid-loop, including BtnAutoSend.
+                ' mid-loop; BtnAutoSend is off until the run ends.
                 System.Windows.Forms.Application.DoEvents()
 
             Next
@@ -2068,6 +2075,7 @@ Public Class PhoneContactList
             MessageBox.Show("未送信メールの代理送信処理が失敗しました。「未送信チェック」ボタンで再実行しても同様のエラーになる場合は、別な端末で実行してください。" & vbCrLf & "エラー内容：" & ex.Message, "代理送信(AutoSendMail)", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         Finally
+            BtnAutoSend.Enabled = True
             cPhj = Nothing
         End Try
 
@@ -2252,6 +2260,7 @@ Public Class PhoneContactList
 
         Catch ex As Exception
             UpdateContact = False
+            If cnn IsNot Nothing AndAlso cnn.State <> ADODB.ObjectStateEnum.adStateClosed Then cDB.DB_Disconnect(cnn)
         End Try
 
 
