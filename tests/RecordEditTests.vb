@@ -165,6 +165,13 @@ Public Class RecordEditTests
         Assert.Contains("名前", Headers(m.GridPhone))
         Assert.Contains("名前", Headers(cPhoneDisp.GridPhone))
         Assert.Contains("名前", Headers(cPhonePersonal.GridPhone))
+        ' A title and a department layout's position changed in one row are both saved on closing.
+        m.BtnNameEdit.PerformClick()
+        EditCell(cPhoneNameEdit.MeisaiGridView, 1, 6, "氏名")
+        cPhoneNameEdit.CmbTarget.SelectedIndex = 4
+        EditCell(cPhoneNameEdit.MeisaiGridView, 3, 6, "2")
+        Answering("Yes", Sub() cPhoneNameEdit.Close())
+        Assert.Equal({"氏名|2"}, Query(site, "SELECT a.yobi1||'|'||b.yobi4 FROM M90_Config a, M90_Config b WHERE a.line=107 AND b.line=207"))
     End Sub
 
     <Fact>
@@ -194,6 +201,13 @@ Public Class RecordEditTests
         Next
         Raise(g, "OnKeyPress", New KeyPressEventArgs(ChrW(22)))
         Assert.Equal({"5/5", "6/6"}, cPhoneNameEdit.PhoneNameConfig.Take(2).Select(Function(c) c.M90_yobi2 & "/" & c.M90_yobi26))
+        ' Delete on a selection in one row that reaches column 0.
+        g.CurrentCell = g(3, 2)
+        For c = 0 To 2
+            g(c, 2).Selected = True
+        Next
+        Raise(g, "OnKeyUp", New KeyEventArgs(Keys.Delete))
+        Assert.Equal("100/100", cPhoneNameEdit.PhoneNameConfig(2).M90_yobi2 & "/" & cPhoneNameEdit.PhoneNameConfig(2).M90_yobi26)
     End Sub
 
     <Fact>
@@ -217,9 +231,13 @@ Public Class RecordEditTests
         Dim ne = cPhoneNameEdit
         ne.BtnDepartEdit.PerformClick()
         Dim g = ne.GridDepartEdit
-        g(1, 1).Value = "外科" : g(2, 1).Value = "geka" : g(3, 1).Value = "16"
-        Answering("OK", Sub() ne.BtnDepartOK.PerformClick())
-        Assert.Contains(Answered, Function(a) a.Contains("レイアウト番号は 1～15"))
+        g(1, 1).Value = "外科" : g(2, 1).Value = "geka"
+        For Each bad In {"16", "x"}
+            g(3, 1).Value = bad
+            Answered.Clear()
+            Answering("OK", Sub() ne.BtnDepartOK.PerformClick())
+            Assert.Contains(Answered, Function(a) a.Contains("レイアウト番号は 1～15"))
+        Next
         g(3, 1).Value = "2"
         Answering("OK", Sub() ne.BtnDepartOK.PerformClick())
         Assert.Equal({"naika|内科|1|geka|外科|2"}, Query(site, "SELECT yobi4||'|'||yobi5||'|'||yobi6||'|'||yobi7||'|'||yobi8||'|'||yobi9 FROM M90_Config WHERE configname='PhonePassword'"))

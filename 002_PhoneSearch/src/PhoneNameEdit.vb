@@ -708,7 +708,7 @@ Public Class PhoneNameEdit
         RowIndex += 1
         If Not ColIndex = 0 And Me.MeisaiGridView(ColIndex, RowIndex).Selected Then
             ColIndex -= 1
-            Do While 0 <= ColIndex And Me.MeisaiGridView(ColIndex, RowIndex).Selected
+            Do While 0 <= ColIndex AndAlso Me.MeisaiGridView(ColIndex, RowIndex).Selected
                 ColIndex -= 1
             Loop
             ColIndex += 1
@@ -1304,8 +1304,7 @@ Public Class PhoneNameEdit
                     changeMoji1 = True
                     changeItem = "ExcelCol_50音Admin"
                     changeValue = wNameConfig(i).M90_yobi20 & " → " & PhoneNameConfig(i).M90_yobi20
-
-                Else
+                End If
                     ' 部門対応
                     If PhoneName2Config(i).M90_yobi4.Trim <> wName2Config(i).M90_yobi4.Trim Then
                         changeMoji2 = True
@@ -1368,7 +1367,6 @@ Public Class PhoneNameEdit
                         changeItem = "Pos_部門 15"
                         changeValue = wName2Config(i).M90_yobi46 & " → " & PhoneName2Config(i).M90_yobi46
                     End If
-                End If
                 If changeMoji1 = True OrElse changeMoji2 = True Then
                     msgWork &= " " & PhoneNameConfig(i).M90_yobi1 & " (" & changeItem & ") [" & changeValue & "]"
                     If saveMode = "CheckOnly" Then
@@ -1765,7 +1763,7 @@ Public Class PhoneNameEdit
                         wCell = Me.GridDepartEdit(colNo, i)
                         wValStr = If(wCell.Value Is Nothing, "", wCell.Value.ToString)
                         If wValStr.Trim = "" Then Continue For
-                        chkVal = CDbl(wValStr)
+                        chkVal = Val(wValStr)
                         If chkVal < 1 OrElse chkVal > 15 Then
                             wBad = True
                             wErrMsg = "レイアウト番号は 1～15 を入力してください。"
