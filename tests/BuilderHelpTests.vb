@@ -103,6 +103,11 @@ Public Class BuilderHelpTests
     <Fact>
     Public Sub Builder_SaveKeepsColumnsItDoesNotEdit()
         Command("#builder BuilderSample")
+        ' A save that fails on a row leaves the form open, and saving again writes the layout.
+        Query(site, "CREATE TRIGGER fail BEFORE INSERT ON M90_Config WHEN NEW.number = 2 BEGIN SELECT RAISE(ABORT, 'busy'); END")
+        Ui.Answering("OK", Sub() cDetailScreenBuilder.Pf_OK.PerformClick())
+        Assert.Single(Application.OpenForms.OfType(Of DetailScreenBuilder)())
+        Query(site, "DROP TRIGGER fail")
         Ui.Answering("OK", Sub() cDetailScreenBuilder.Pf_OK.PerformClick())
         Assert.Equal({"0:MANAGER:", "0:MANAGER:", "0:MANAGER:PHS内線外線"}, Query(site, "SELECT devicechange||':'||addid||':'||trim(yobi24||yobi25||yobi26) FROM M90_Config WHERE configname='BuilderSample1' ORDER BY number"))
     End Sub
@@ -145,6 +150,14 @@ Public Class BuilderHelpTests
         Dim r = p.GridView1.GetCellDisplayRectangle(1, 1, False)
         GetType(DataGridView).GetMethod("OnCellMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(p.GridView1, {New DataGridViewCellMouseEventArgs(1, 1, 3, 3, New MouseEventArgs(MouseButtons.Left, 1, r.X + 3, r.Y + 3, 0))})
         Assert.Equal("..\..\..\..\Data\Icon\\電話-内線(標準).png", iconPath)
+        ' A folder entered in the box stays after a resize, and a pick takes its icon from there.
+        Directory.CreateDirectory(Path.Combine(site, "Data", "Icon2"))
+        File.Copy(Path.Combine(site, "Data", "Icon", "電話-内線(標準).png"), Path.Combine(site, "Data", "Icon2", "電話-内線(標準).png"))
+        p.TextDir.Text = "..\..\..\..\Data\Icon2"
+        Raise(p.TextDir, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+        Raise(p, "OnResizeEnd", EventArgs.Empty)
+        GetType(DataGridView).GetMethod("OnCellMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(p.GridView1, {New DataGridViewCellMouseEventArgs(1, 0, 3, 3, New MouseEventArgs(MouseButtons.Left, 1, 3, 3, 0))})
+        Assert.Equal("..\..\..\..\Data\Icon2\電話-内線(標準).png", iconPath)
     End Sub
 
     <Fact>

@@ -172,8 +172,8 @@ Partial Public Class DetailScreenBuilder
         Call ShapeHandle_Init("Clear")
 
         If MessageBox.Show("変更内容を保存して終了します。", "処理確認", MessageBoxButtons.OKCancel, MessageBoxIcon.None) = DialogResult.OK Then
-            Save_DetailScreen()
-            Me.Close()
+            ' A failed save leaves the form open, so the layout can be saved again.
+            If Save_DetailScreen() Then Me.Close()
         Else
             Exit Sub
         End If
@@ -189,10 +189,11 @@ Partial Public Class DetailScreenBuilder
     ''' <summary>
     ''' The old rows are deleted before any insert, and each INSERT runs on its own. An exception
     ''' ends the loop, so entries after the failing one are not written, while the old rows are
-    ''' already gone.
+    ''' already gone; False is returned then.
     ''' </summary>
-    Private Sub Save_DetailScreen()
+    Private Function Save_DetailScreen() As Boolean
         Call Delete_DetailScreen()
+        Save_DetailScreen = True
 
         Dim class_db As New ClassDB
         Dim classConf As New ClassConfig
@@ -282,14 +283,14 @@ Partial Public Class DetailScreenBuilder
                 cnn.Execute(strSQL)
             Next
         Catch ex As Exception
-            ' The error is only shown, so Pf_OK_Click still closes the form after a failed save.
             ' badCtrlName is the control being written when the failure happened.
             MessageBox.Show("保存に失敗しました。DBを確認してください。" & "(" & badCtrlName & ")" & vbCrLf & ex.Message, "保存", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Save_DetailScreen = False
         End Try
         classConf = Nothing
         class_db.DB_Disconnect(cnn)
         class_db = Nothing
-    End Sub
+    End Function
     ''' <summary>
     ''' Deletes the stored rows of tabs 1 to 5 (configname = R_ProcName &amp; 1 through &amp; 5) so
     ''' the inserts that follow replace the layout rather than add to it. Errors here are ignored

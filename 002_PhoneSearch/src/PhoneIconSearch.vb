@@ -129,9 +129,9 @@ Public Class PhoneIconSearch
         Panel_Input.Top = 1
         Panel_Input.Left = 0
         Dim CLS_Common As New ClassCommon
-        ' ResizeEnd also calls this method, so every resize puts this text back to the configured
-        ' folder. The grid keeps whatever was loaded last.
-        TextDir.Text = CLS_Common.Get_Defalut("資料先Path") + CLS_Common.Get_Defalut("IconPath")
+        ' ResizeEnd also calls this method; the configured folder is set only while none is shown,
+        ' so the text stays the folder the grid was loaded from.
+        If TextDir.Text = "" Then TextDir.Text = CLS_Common.Get_Defalut("資料先Path") + CLS_Common.Get_Defalut("IconPath")
         TextDir.ReadOnly = True
         LblMsg.Text = ""
         '------------------------------------------------------------------
