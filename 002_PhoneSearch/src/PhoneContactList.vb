@@ -604,11 +604,10 @@ Public Class PhoneContactList
     Private Sub CheckBox1_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox1.CheckedChanged
         If Flg_Shown = True Then
             Call MeisaiGrid_Disp("Redisp")
-            MeisaiGrid_SetBackColor()   '背景色更新 
-            MeisaiGrid_ChangeBackColor()    '完了列に値ある行は色を着ける。
             LblCount.Tag = GridView1.RowCount
             LblCount.Text = LblCount.Tag.ToString & "件"
-            ' The reused rows still carry the last filter's visibility, so the column filters run again.
+            ' The reused rows still carry the last filter's visibility, so the column filters run
+            ' again; this also recolours the rows.
             Call PhoneJournalRec_Filter()
         End If
     End Sub
