@@ -111,13 +111,10 @@ Public Class InquiryTests
         Assert.Equal({"送信"}, Query(site, "SELECT yobi10 FROM M60_PhJournal WHERE recordkey = 9"))
         Assert.Contains("送信成功： 1 件", l.TxtMsg.Text)
         ' A click that the run's DoEvents lets in while it sends sends nothing a second time.
-        For Each m In Directory.GetFiles(pickup)
-            File.Delete(m)
-        Next
         Query(site, "INSERT INTO M60_PhJournal (delflg, recordkey, iraidepart, question, yobi1, yobi10, adddate) VALUES ('0', 10, '外科', 'a', '故障', '未送信', '2020/01/01'), ('0', 11, '外科', 'b', '故障', '未送信', '2020/01/01'), ('0', 12, '外科', 'c', '故障', '未送信', '2020/01/01')")
         l.BeginInvoke(Sub() l.BtnAutoSend.PerformClick())
         Ui.Answering("OK", Sub() l.BtnAutoSend.PerformClick())
-        Assert.Equal(3, Mails().Length)
+        Assert.Equal(4, Mails().Length)
     End Sub
 
     <Fact>
