@@ -101,6 +101,16 @@ Public Class LibraryTests
     Public Sub NewArrangeCodeFollowsTheCounter()
         Assert.Equal("00000011", New DevClassLib.ClassDepart().GetNewArrangeCode())
         Assert.Equal({"00000011"}, Query(site, "SELECT yobi2 FROM M10_Depart WHERE departcode = '0000'"))
+        ' Two terminals asking while a third writes get a code each.
+        Using db As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & Path.Combine(site, "Data", "PhoneSearch.db"))
+            db.Open()
+            Call New Mono.Data.Sqlite.SqliteCommand("BEGIN IMMEDIATE", db).ExecuteNonQuery()
+            Dim asks = {1, 2}.Select(Function(i) Task.Run(Function() New DevClassLib.ClassDepart().GetNewArrangeCode())).ToArray()
+            Threading.Thread.Sleep(1000)
+            Call New Mono.Data.Sqlite.SqliteCommand("ROLLBACK", db).ExecuteNonQuery()
+            Assert.True(Task.WaitAll(asks, 60000))
+            Assert.Equal({"00000012", "00000013"}, asks.Select(Function(t) t.Result).OrderBy(Function(c) c))
+        End Using
     End Sub
 
     <Fact>

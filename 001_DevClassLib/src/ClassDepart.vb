@@ -815,6 +815,9 @@ Public Class ClassDepart
 
         'データベースの接続
         clsFncDBA.DB_Connect(cnn, HiKg, HiKan)
+        ' The counter is read and written back in one transaction, so a second terminal waits and
+        ' then reads the new value.
+        cnn.BeginTrans()
 
         Try
 
@@ -835,6 +838,7 @@ Public Class ClassDepart
                 If wk_val > 99999999 Then
                     GetNewArrangeCode = ""
                     lobjDepart.Close()
+                    cnn.RollbackTrans()
                     clsFncDBA.DB_Disconnect(cnn)
                     Exit Function
                 End If
@@ -850,9 +854,11 @@ Public Class ClassDepart
             lstrSQL = lstrSQL & " WHERE delflg = '0' AND departcode = '0000'"
             'SQL実行(更新SQL)
             cnn.Execute(lstrSQL)
+            cnn.CommitTrans()
 
         Catch ex As Exception
             newcode = ""
+            cnn.RollbackTrans()
             ' Any failure in the read or the update returns "" after showing the error text.
             MessageBox.Show("NewArrangeCodeの取得・更新ができません。" & ex.Message, "レコード追加", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try

@@ -91,6 +91,21 @@ Namespace ADODB
             Return rs
         End Function
 
+        ''' <summary>BEGIN IMMEDIATE takes the write lock at once, so a second connection waits here
+        ''' until the first commits or rolls back.</summary>
+        Public Function BeginTrans() As Integer
+            Execute("BEGIN IMMEDIATE")
+            Return 1
+        End Function
+
+        Public Sub CommitTrans()
+            Execute("COMMIT")
+        End Sub
+
+        Public Sub RollbackTrans()
+            Execute("ROLLBACK")
+        End Sub
+
         Friend Function NewCommand(sql As String) As SqliteCommand
             If Db Is Nothing Then Throw New InvalidOperationException("接続が閉じています。")
             Return New SqliteCommand(sql, Db)
