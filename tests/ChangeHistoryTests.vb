@@ -146,7 +146,13 @@ Public Class ChangeHistoryTests
 
     <Fact>
     Public Sub JournalReplaceAllChangesOnlyTheFilteredRowsAndStampsThem()
+        Query(site, "UPDATE M90_Config SET yobi46 = '19' WHERE configname = 'PhoneName' AND line = 118")
         Dim h = OpenJournal()
+        ' Column 18 is a gap in the positions, with no value in its cells.
+        h.MeisaiGridView.FirstDisplayedScrollingColumnIndex = 17
+        RightClick(h.MeisaiGridView, 17, -1)
+        Assert.Equal({"（すべて選択）", "（空白）"}, h.FilterTreeView.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        h.MeisaiGridView.FirstDisplayedScrollingColumnIndex = 0
         RightClick(h.MeisaiGridView, 6, -1)
         For Each n As TreeNode In h.FilterTreeView.Nodes
             n.Checked = n.Text = "木村 さくら"

@@ -119,6 +119,7 @@ Public Class InquiryTests
 
     <Fact>
     Public Sub ListShowsInquiriesSinceTheDateHidesDoneOnesAndSavesCellEdits()
+        Query(site, "UPDATE M90_Config SET yobi2 = '8' WHERE configname = 'PhoneContactList' AND line = 401")
         Dim g = List().GridView1
         Assert.Equal({"3", "2", "1"}, g.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)))
         PhoneSearch.MainProc.cPhoneContactList.CheckBox1.Checked = True
@@ -135,13 +136,22 @@ Public Class InquiryTests
         g.EditingControl.Text = "再確認"
         Ui.Answering("OK", Sub() g.CurrentCell = g(8, 0))
         Assert.Contains(Ui.Answered, Function(a) a.Contains("問合せデータの更新に失敗しました"))
+        ' At 50% the 8 px No column is below the minimum width: the failure is shown, and so is the list.
+        Ui.Answering("OK", Sub() PhoneSearch.MainProc.cPhoneContactList.Cmb_DispScaling.SelectedItem = "50%")
+        Assert.Contains(Ui.Answered, Function(a) a.Contains("表示倍率の変更に失敗しました"))
+        Assert.True(g.Visible)
     End Sub
 
     <Fact>
     Public Sub ListFiltersAColumnFromARightClickOnItsHeader()
         Query(site, "UPDATE M60_PhJournal SET yobi3 = '済' WHERE recordkey = 3")
+        Query(site, "UPDATE M90_Config SET yobi1 = '11' WHERE configname = 'PhoneContactList' AND line = 410")
         Dim l = List()
-        Dim r = l.GridView1.GetCellDisplayRectangle(5, -1, False)
+        ' Column 10 is a gap in the positions, with no value in its cells: its items are select-all and blank.
+        Dim r = l.GridView1.GetCellDisplayRectangle(9, -1, False)
+        Ui.Raise(l.GridView1, "OnMouseClick", New MouseEventArgs(MouseButtons.Right, 1, r.X + 5, r.Y + 5, 0))
+        Assert.Equal({"（すべて選択）", "（空白）"}, l.FilterTreeView.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        r = l.GridView1.GetCellDisplayRectangle(5, -1, False)
         GetType(DataGridView).GetMethod("OnMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(l.GridView1,
             {New MouseEventArgs(MouseButtons.Right, 1, r.X + 5, r.Y + 5, 0)})
         Assert.True(l.PnlFilter.Visible)

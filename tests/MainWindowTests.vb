@@ -156,6 +156,13 @@ Public Class MainWindowTests
         RightClick(depart, -1)
         main.BtnFilterClose.PerformClick()
         Assert.False(main.PnlFilter.Visible)
+        ' In admin mode column 18 is a gap in the positions, with no value in its cells.
+        TestSite.Query(site, "UPDATE M90_Config SET yobi18 = '19' WHERE configname = 'PhoneName' AND line = 118")
+        EnterAdminMode("admin")
+        Tab("全表示")
+        main.GridPhone.FirstDisplayedScrollingColumnIndex = 17
+        RightClick(17, -1)
+        Assert.Equal({"（すべて選択）", "（空白）"}, main.FilterTreeView.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
     End Sub
 
     <Fact>

@@ -208,6 +208,14 @@ Public Class RecordEditTests
         Next
         Raise(g, "OnKeyUp", New KeyEventArgs(Keys.Delete))
         Assert.Equal("100/100", cPhoneNameEdit.PhoneNameConfig(2).M90_yobi2 & "/" & cPhoneNameEdit.PhoneNameConfig(2).M90_yobi26)
+        ' A pasted empty cell leaves a blank width, which sorts as 0 when the width header is clicked.
+        Clipboard.SetText(vbTab & "7")
+        g.ClearSelection()
+        g.CurrentCell = g(2, 3)
+        Raise(g, "OnKeyPress", New KeyPressEventArgs(ChrW(22)))
+        Dim sort As New DataGridViewSortCompareEventArgs(g.Columns(2), g(2, 3).Value, g(2, 4).Value, 3, 4)
+        Raise(g, "OnSortCompare", sort)
+        Assert.True(sort.Handled AndAlso sort.SortResult < 0)
     End Sub
 
     <Fact>
@@ -302,9 +310,15 @@ Public Class RecordEditTests
 
     <Fact>
     Public Sub FilteredRowsAreDeletedTogether()
+        Query(site, "UPDATE M90_Config SET yobi18 = '19' WHERE configname = 'PhoneName' AND line = 118")
         Dim m = Main()
         m.BtnRecListEdit.PerformClick()
         Dim le = cPhoneRecListEdit
+        ' Column 18 is a gap in the positions, with no value in its cells.
+        le.MeisaiGridView.FirstDisplayedScrollingColumnIndex = 17
+        Click(le.MeisaiGridView, 17, -1)
+        Assert.Equal({"（すべて選択）", "（空白）"}, le.FilterTreeView.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        le.MeisaiGridView.FirstDisplayedScrollingColumnIndex = 0
         Click(le.MeisaiGridView, 3, -1)
         For Each n As TreeNode In le.FilterTreeView.Nodes
             n.Checked = n.Text = "外科"

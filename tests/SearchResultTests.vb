@@ -92,6 +92,7 @@ Public Class SearchResultTests
 
     <Fact>
     Public Sub HeaderFilterShowsTheCheckedValuesUntilLifted()
+        Query(site, "UPDATE M90_Config SET yobi10 = '10' WHERE configname = 'PhoneName' AND line = 103")
         Dim d = Search("")
         RightClick(d.GridPhone, 2, -1)
         For Each n As TreeNode In d.FilterTreeView.Nodes
@@ -102,6 +103,9 @@ Public Class SearchResultTests
         RightClick(d.GridPhone, 2, -1)
         d.BtnFilterLift.PerformClick()
         Assert.Equal(13, VisibleNames(d).Length)
+        ' Column 9 is a gap in the positions, with no value in its cells.
+        RightClick(d.GridPhone, 8, -1)
+        Assert.Equal({"（すべて選択）", "（空白）"}, d.FilterTreeView.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
     End Sub
 
     ' Under Mono the right button once left only the clicked row of a selection selected, so only it was added.

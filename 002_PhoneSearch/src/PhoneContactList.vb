@@ -1357,8 +1357,8 @@ Public Class PhoneContactList
     Private Sub MeisaiGrid_ScaleChange()
 
         ' Widths, font and cell values are rewritten for the same rows in source order, which
-        ' replaces any sort. The index column is rewritten too, so lookups still match. Errors are
-        ' caught and ignored.
+        ' replaces any sort. The index column is rewritten too, so lookups still match. An error is
+        ' shown, and the list is shown again.
         Dim cPhj As New ClassPhJournal
 
         Try
@@ -1435,12 +1435,11 @@ Public Class PhoneContactList
                 Next
             End If
 
+        Catch ex As Exception
+            MessageBox.Show("表示倍率の変更に失敗しました。" & vbCrLf & "エラー内容：" & ex.Message, "問合せ一覧", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
             '一覧表示
             GridView1.Visible = True
-
-        Catch ex As Exception
-
-        Finally
             cPhj = Nothing
         End Try
     End Sub
@@ -1610,15 +1609,15 @@ Public Class PhoneContactList
 
                     ' Each pass of the loop checks Contains, so a value is added only once however
                     ' many passes run.
-                    If Not t_item.Contains(GridView1(targetcol, fi).Value.ToString) Then
+                    If Not t_item.Contains(Convert.ToString(GridView1(targetcol, fi).Value)) Then
                         'Not Found            
-                        If GridView1(targetcol, fi).Value.ToString.Trim = "" Then
+                        If Convert.ToString(GridView1(targetcol, fi).Value).Trim = "" Then
                             '空白項目あり
                             t_Space = True
                         Else
 
                             ReDim Preserve t_item(t_count)
-                            t_item(t_count) = GridView1(targetcol, fi).Value.ToString
+                            t_item(t_count) = Convert.ToString(GridView1(targetcol, fi).Value)
                             t_count += 1
                         End If
                     Else

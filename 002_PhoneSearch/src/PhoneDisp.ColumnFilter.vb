@@ -187,15 +187,15 @@ Partial Public Class PhoneDisp
         For Row As Integer = 0 To GridPhone.RowCount - 1
             'フィルター処理にて表示非表示が切り換わらない可能性があるため、非表示は対象外にする
             If GridPhone(targetcol, Row).Visible Then
-                If FilterViewItems.Contains(GridPhone(targetcol, Row).Value.ToString()) = False Then
+                If FilterViewItems.Contains(Convert.ToString(GridPhone(targetcol, Row).Value)) = False Then
 
                     'Trimをかけると前スペース分が消されるので、""に対してTrimを行う
-                    If GridPhone(targetcol, Row).Value.ToString().Trim = "" Then
+                    If Convert.ToString(GridPhone(targetcol, Row).Value).Trim = "" Then
                         flgBlank = True
                     Else
                         ReDim Preserve FilterViewItems(FilterViewCount)
 
-                        FilterViewItems(FilterViewCount) = GridPhone(targetcol, Row).Value.ToString()
+                        FilterViewItems(FilterViewCount) = Convert.ToString(GridPhone(targetcol, Row).Value)
                         FilterViewCount = FilterViewCount + 1
                     End If
                 End If

@@ -1551,12 +1551,12 @@ Public Class PhoneHisListEdit
         For row As Integer = 0 To MeisaiGridView.RowCount - 1
             If MeisaiGridView.Item(targetcol, row).Visible = True Then
                 For j As Integer = 0 To existsItem.Length - 1
-                    If Not existsItem.Contains(MeisaiGridView.Item(targetcol, row).Value.ToString) Then
-                        If MeisaiGridView.Item(targetcol, row).Value.ToString.Trim = "" Then
+                    If Not existsItem.Contains(Convert.ToString(MeisaiGridView.Item(targetcol, row).Value)) Then
+                        If Convert.ToString(MeisaiGridView.Item(targetcol, row).Value).Trim = "" Then
                             existsSpace = True
                         Else
                             ReDim Preserve existsItem(w_Cnt)
-                            existsItem(w_Cnt) = MeisaiGridView.Item(targetcol, row).Value.ToString
+                            existsItem(w_Cnt) = Convert.ToString(MeisaiGridView.Item(targetcol, row).Value)
                             w_Cnt += 1
                         End If
                     End If

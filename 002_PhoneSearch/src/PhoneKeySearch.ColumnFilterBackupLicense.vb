@@ -115,16 +115,16 @@ Partial Public Class PhoneKeySearch
             If GridPhone(targetcol, x).Visible Then
                 For z As Integer = 0 To arrAllSub.Length - 1
                     '該当行の当該項目の値が既出でない場合
-                    If Not arrAllSub.Contains(GridPhone(targetcol, x).Value.ToString) Then
+                    If Not arrAllSub.Contains(Convert.ToString(GridPhone(targetcol, x).Value)) Then
                         ' Blank and whitespace values are not collected. They are flagged and
                         ' appended after the sort as TV_Space.
-                        If GridPhone(targetcol, x).Value.ToString.Trim = "" Then
+                        If Convert.ToString(GridPhone(targetcol, x).Value).Trim = "" Then
                             '空白データは、後で、フィルタ手順の最後に追加する
                             blankfind = True
                         Else
                             '誰もいない文字データであれば、追加して、ソート
                             ReDim Preserve arrAllSub(arrsub)
-                            arrAllSub(arrsub) = GridPhone(targetcol, x).Value.ToString
+                            arrAllSub(arrsub) = Convert.ToString(GridPhone(targetcol, x).Value)
                             arrsub += 1
                         End If
                     End If

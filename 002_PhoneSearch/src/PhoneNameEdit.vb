@@ -693,7 +693,7 @@ Public Class PhoneNameEdit
     Private Sub MeisaiGridView_SortCompare(sender As Object, e As DataGridViewSortCompareEventArgs) Handles MeisaiGridView.SortCompare
         Select Case e.Column.Index
             Case COL_Width, COL_Pos
-                e.SortResult = CInt(e.CellValue1) - CInt(e.CellValue2)
+                e.SortResult = Val(Convert.ToString(e.CellValue1)).CompareTo(Val(Convert.ToString(e.CellValue2)))
                 e.Handled = True
         End Select
     End Sub

@@ -1632,12 +1632,12 @@ Public Class PhoneRecListEdit
             ' entry.
             If MeisaiGridView.Item(targetcol, ii).Visible Then
                 For ij As Integer = 0 To filterKey.Length - 1
-                    If Not filterKey.Contains(MeisaiGridView.Item(targetcol, ii).Value.ToString) Then
-                        If MeisaiGridView.Item(targetcol, ii).Value.ToString.Trim = "" Then
+                    If Not filterKey.Contains(Convert.ToString(MeisaiGridView.Item(targetcol, ii).Value)) Then
+                        If Convert.ToString(MeisaiGridView.Item(targetcol, ii).Value).Trim = "" Then
                             selSpace = True
                         Else
                             ReDim Preserve filterKey(keyCnt)
-                            filterKey(keyCnt) = MeisaiGridView.Item(targetcol, ii).Value.ToString
+                            filterKey(keyCnt) = Convert.ToString(MeisaiGridView.Item(targetcol, ii).Value)
                             keyCnt += 1                                                             '選択リスト用、リスト数管理
                         End If
                     End If
