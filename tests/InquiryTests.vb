@@ -152,8 +152,7 @@ Public Class InquiryTests
         Ui.Raise(l.GridView1, "OnMouseClick", New MouseEventArgs(MouseButtons.Right, 1, r.X + 5, r.Y + 5, 0))
         Assert.Equal({"（すべて選択）", "（空白）"}, l.FilterTreeView.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
         r = l.GridView1.GetCellDisplayRectangle(5, -1, False)
-        GetType(DataGridView).GetMethod("OnMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(l.GridView1,
-            {New MouseEventArgs(MouseButtons.Right, 1, r.X + 5, r.Y + 5, 0)})
+        Ui.Raise(l.GridView1, "OnMouseClick", New MouseEventArgs(MouseButtons.Right, 1, r.X + 5, r.Y + 5, 0))
         Assert.True(l.PnlFilter.Visible)
         l.FilterTreeView.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "故障").Checked = False
         l.BtnFilterDisp.PerformClick()
